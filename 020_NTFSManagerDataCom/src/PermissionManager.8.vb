@@ -88,7 +88,7 @@ Partial Public Class PermissionManager
             Dim subDirectories() As String = Directory.GetDirectories(strPath)
             If subDirectories.Count = 0 Then
                 SetStausTextnew(GetPathNameFromUNCPath(strPath), "", "Collecting Permissions report...", "")
-                CheckPatternAndExportPermissions(strPath)
+                If strPath <> currentSharedPath Then CheckPatternAndExportPermissions(strPath)
                 If blnApplySubFiles = True Then
                     CollectSelectedReplaceAccountFilePermissionswithSubfiles(strPath)
                 End If
@@ -176,8 +176,8 @@ Partial Public Class PermissionManager
         End Try
     End Sub
     ''' <summary>
-    ''' The root itself is always reported here, after its subfolders, whether or not
-    ''' Subfolderlevel is positive.
+    ''' The root itself is reported by the caller; its files are handled here, after its
+    ''' subfolders, whether or not Subfolderlevel is positive.
     ''' </summary>
     Private Sub CollectSelectedReplaceAccountPermissionsforSpecificLevel(ByVal strPath As String, ByVal blnApplySubFiles As Boolean)
         Try
@@ -192,7 +192,7 @@ Partial Public Class PermissionManager
                     ProcessFoldersUptoNlevelsPermissionsforReplace(strSubPath, Subfolderlevel, blnApplySubFiles)
                 Next
                 SetStausTextnew(GetPathNameFromUNCPath(strPath), "", "Collecting Permissions report...", "")
-                CheckPatternAndExportPermissions(strPath)
+                If strPath <> currentSharedPath Then CheckPatternAndExportPermissions(strPath)
                 If blnApplySubFiles Then
                     For Each fileItem In dirInfo.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(fileItem.FullName), "", "Collecting Permissions reports...", "")
@@ -202,7 +202,7 @@ Partial Public Class PermissionManager
 
             Else
                 SetStausTextnew(GetPathNameFromUNCPath(strPath), "", "Collecting Permissions report...", "")
-                CheckPatternAndExportPermissions(strPath)
+                If strPath <> currentSharedPath Then CheckPatternAndExportPermissions(strPath)
                 If blnApplySubFiles Then
                     For Each leafFileItem In dirInfo.GetFiles
                         SetStausTextnew(GetPathNameFromUNCPath(leafFileItem.FullName), "", "Collecting Permissions report...", "")
@@ -310,7 +310,7 @@ Partial Public Class PermissionManager
 
             Else
                 SetStausTextnew(GetPathNameFromUNCPath(strPath), "", "Collecting Permissions report...", "")
-                CollectSelectedReplaceAccountDirPermissionswithSubdir(strPath)
+                TraversetoCollectSelectedReplaceAccountDir(strPath)
                 If blnApplySubFiles Then
                     SetStausTextnew(GetPathNameFromUNCPath(strPath), "", "Collecting Permissions report...", "")
                     CollectSelectedReplaceAccountFilePermissionswithSubfiles(strPath)
@@ -325,9 +325,8 @@ Partial Public Class PermissionManager
         End Try
     End Sub
     ''' <summary>
-    ''' The folder passed in is reported only when it has no subfolders; otherwise only its
-    ''' descendants are, each before its own subfolders. In the plain subfolder mode the root is
-    ''' covered by the direct call after the dispatch.
+    ''' Only the descendants of the shared folder passed in are reported here, each before its
+    ''' own subfolders; the root itself is covered by the direct call after the dispatch.
     ''' </summary>
     Private Sub CollectSelectedReplaceAccountDirPermissionswithSubdir(ByVal strPath As String)
         Dim strSubPath As String
@@ -343,7 +342,7 @@ Partial Public Class PermissionManager
                     TraversetoCollectSelectedReplaceAccountDir(strSubPath)
                 Next
             Else
-                CheckPatternAndExportPermissions(strPath)
+                If strPath <> currentSharedPath Then CheckPatternAndExportPermissions(strPath)
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -360,13 +359,15 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub CheckPatternAndExportPermissions(ByVal strPath As String)
         Try
+            Dim blnReported As Boolean = False
             If SearchStartStringList.Count <> 0 Or SearchEndStringList.Count <> 0 Then
                 If SearchStartStringList.Count <> 0 Then
                     For Each strStartPattern In SearchStartStringList
                         Dim strStartName As String
                         strStartName = GetPathNameFromUNCPath(strPath)
-                        If strStartName.StartsWith(strStartPattern, StringComparison.InvariantCultureIgnoreCase) Then
+                        If blnReported = False AndAlso strStartName.StartsWith(strStartPattern, StringComparison.InvariantCultureIgnoreCase) Then
                             CollectSelectedReplaceAccountDirPermissions(strPath)
+                            blnReported = True
                         End If
                     Next
                 End If
@@ -374,8 +375,9 @@ Partial Public Class PermissionManager
                     For Each strEndPattern In SearchEndStringList
                         Dim strEndName As String
                         strEndName = GetPathNameFromUNCPath(strPath)
-                        If strEndName.EndsWith(strEndPattern, StringComparison.InvariantCultureIgnoreCase) Then
+                        If blnReported = False AndAlso strEndName.EndsWith(strEndPattern, StringComparison.InvariantCultureIgnoreCase) Then
                             CollectSelectedReplaceAccountDirPermissions(strPath)
+                            blnReported = True
                         End If
                     Next
                 End If
