@@ -106,6 +106,7 @@ Partial Public Class ADConnectionManager
                 ' ShowDialog is modal, so the grid reload below runs only after the dialog closes
                 ' and reflects any edits.
                 objConnDetails.ShowDialog()
+                objConnDetails.Dispose()
                 objConnDetails = Nothing
                 ' Only the first matching row opens the dialog.
                 Exit For
@@ -116,6 +117,9 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditExistingForestConnection")
         Finally
+            If objConnDetails IsNot Nothing Then
+                objConnDetails.Dispose()
+            End If
             objConnDetails = Nothing
         End Try
 
@@ -459,6 +463,7 @@ Handle:
                 Exit Function
             End If
 
+            domEntry.Dispose()
             ' Explicit credentials are used only outside local mode. In local mode the bind runs
             ' as the current Windows identity and Password is ignored.
             If Not IsLocal Then
@@ -503,6 +508,10 @@ Handle:
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeBindingInvisibleMode for domain=" & strDomainName)
             ' Any exception ends with False, whatever the error number.
             bln = False
+        Finally
+            If domEntry IsNot Nothing Then
+                domEntry.Dispose()
+            End If
         End Try
 
         Return bln
@@ -514,7 +523,7 @@ Handle:
     ''' </summary>
     Public Shared Function MakeForestBindingInvisibleMode(ByVal strDCName As String, ByVal Username As String, ByVal Password As String, Optional ByVal IsLocal As Boolean = False, Optional ByVal ParentWindow As System.Windows.Forms.IWin32Window = Nothing) As Boolean
 
-        Dim domEntryRoot As DirectoryServices.DirectoryEntry
+        Dim domEntryRoot As DirectoryServices.DirectoryEntry = Nothing
 
         MakeForestBindingInvisibleMode = False
 
@@ -560,6 +569,10 @@ Handle:
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeForestBindingInvisibleMode for DC=" & strDCName)
             MakeForestBindingInvisibleMode = False
+        Finally
+            If domEntryRoot IsNot Nothing Then
+                domEntryRoot.Dispose()
+            End If
         End Try
 
     End Function
@@ -703,6 +716,13 @@ Handle:
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainListWithUpdater")
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                CloseRecordset(objRs, True)
+                CloseConnection(objConn)
+            Else
+                CloseRecordsetEx(objRs)
+                CloseDBConnectionEx(objConn)
+            End If
             Exit Sub
         Finally
 
