@@ -368,14 +368,14 @@ L1:
                         If Not String.IsNullOrEmpty(strADDomainName) Then
                             objRecordset.Addnew()
                             objRecordset("Domain Name") = strADDomainName
-                            ' Forest Name receives the domain's DNS name (objDomain.Name), and the
+                            ' Forest Name receives the forest's name (objcurforest.Name), and the
                             ' same value goes to the connection table.
-                            objRecordset("Forest Name") = objDomain.Name.ToString()
+                            objRecordset("Forest Name") = objcurforest.Name
                             objRecordset.Update()
                             ' Rows added here count as saved credentials with status "Not
                             ' Connected", so no password reaches the temp table. An existing
                             ' domain is left unchanged, because edit mode is False.
-                            ADConnectionManager.SaveInConnectionTableForEnumDomains(strADDomainName, objDomain.Name.ToString(), 0, True, "", True, "Not Connected", "", False)
+                            ADConnectionManager.SaveInConnectionTableForEnumDomains(strADDomainName, objcurforest.Name, 0, True, "", True, "Not Connected", "", False)
                         End If
                     Next objDomain
                 End If
@@ -395,6 +395,13 @@ L1:
             Exit Sub
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListUsingContextFromForest")
+            If BackEndDatabase = 0 Then
+                CloseRecordset(objRecordset, True)
+                CloseConnection(objADOConnection)
+            Else
+                CloseRecordsetEx(objRecordset)
+                CloseDBConnectionEx(objADOConnection)
+            End If
         Finally
             If objADOConnection IsNot Nothing Then
                 objADOConnection = Nothing
