@@ -42,6 +42,7 @@ Partial Public Class ADConnectionManager
                 Exit Function
             End If
 
+            objDirectoryEntry_Domain.Dispose()
             If IsLocal = False Then
                 If Not String.IsNullOrEmpty(strDomainControllerName) Then
                     objDirectoryEntry_Domain = New DirectoryEntry("LDAP://" & strDomainControllerName, Username, Password)
@@ -71,6 +72,7 @@ Partial Public Class ADConnectionManager
                 ' strCuurentForestName is written only on success and otherwise keeps whatever the
                 ' caller passed in.
                 strCuurentForestName = CurrentForest.Name
+                CurrentForest.Dispose()
                 blnReturn = True
             End If
         Catch Ex As Exception
@@ -87,7 +89,7 @@ Partial Public Class ADConnectionManager
                 Else
                     MessageBox.Show("Logon failure : unknown username or bad password", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                If String.IsNullOrEmpty(strDomainControllerName) Then
+                If Not String.IsNullOrEmpty(strDomainControllerName) Then
                     Dim strComputerName As String = String.Empty
                     strComputerName = strDomainControllerName
                     If Not String.IsNullOrEmpty(strComputerName) Then
@@ -103,6 +105,10 @@ Partial Public Class ADConnectionManager
             End If
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeBindingWithoutDCName for domain=" & strDomainName)
             blnReturn = False
+        Finally
+            If Not objDirectoryEntry_Domain Is Nothing Then
+                objDirectoryEntry_Domain.Dispose()
+            End If
         End Try
         Return blnReturn
     End Function
