@@ -24,9 +24,9 @@ Partial Public Class ADConnectionManager
         Dim NewNode As New TreeNode
 
         vReturn = False
-        ' This is set once and never cleared, so the function returns True on every path,
-        ' including a failed open or a logged error.
-        GetADDomainsEX = True
+        ' This starts False and is set True only once the domain table has been read, so a
+        ' failed open or a logged error returns False.
+        GetADDomainsEX = False
         vRes = False
 
         ' Clearing both cache tables here also empties the computer cache. The HasData checks in
@@ -74,15 +74,20 @@ Partial Public Class ADConnectionManager
             If vRes = True Then
                 Do While Not rsADOX.EOF
 
+                    Dim strNodeKey As String = rsADOX("Domain Name").Value
+                    If ABOnlyDomains = False AndAlso ATree.FindForm.Name = "frmChooseComputers" Then
+                        strNodeKey = "D" & strNodeKey
+                    End If
+
                     If ABWithRoot Then
                         ' With a root, domains go under the first top-level node, which must
                         ' already exist. On an empty tree this raises an error that Err_Handler
                         ' logs.
-                        If ATree.Nodes.Item(0).Nodes.ContainsKey(rsADOX("Domain Name").Value) = False Then
+                        If ATree.Nodes.Item(0).Nodes.ContainsKey(strNodeKey) = False Then
                             NewNode = ATree.Nodes.Item(0).Nodes.Add(rsADOX("Domain Name").Value, rsADOX("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If ATree.Nodes.ContainsKey(rsADOX("Domain Name").Value) = False Then
+                        If ATree.Nodes.ContainsKey(strNodeKey) = False Then
                             NewNode = ATree.Nodes.Add(rsADOX("Domain Name").Value, rsADOX("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
@@ -107,6 +112,7 @@ Partial Public Class ADConnectionManager
 
                     rsADOX.MoveNext()
                 Loop
+                GetADDomainsEX = True
             End If
 
         End If
@@ -157,8 +163,8 @@ Err_Handler:
             End If
 
 
-            ' This is set to True before any work, so an exception after this point is logged and
-            ' the function still returns True.
+            ' This is set to True before any work, and an exception after this point is logged and
+            ' the function returns False.
             GetADComputersInDomain = True
 
             processupdater.OnProcessStatusUpdate("Enumerating servers....")
@@ -209,6 +215,7 @@ Err_Handler:
             ' In a Catch block, VB fills Err from the caught exception, so Err.Number and
             ' Err.Description describe ex.
             WriteToLog(Err.Number, Err.Description, "mGlob", "GetADComputersInDomain")
+            GetADComputersInDomain = False
         End Try
 
     End Function
