@@ -180,11 +180,11 @@ Partial Public Class ADConnectionManager
     ''' Callers treat both cases as "no computers".
     ''' </summary>
     Public Shared Function FindObjectsFromAD(strHostName As String, strUserName As String, strPassowrd As String, strLDAPFilter As String) As String()
+        Dim objSearchResultCollection As SearchResultCollection = Nothing
+        Dim objDirectorySearcher As DirectorySearcher = Nothing
+        Dim objDirectoryEntry As System.DirectoryServices.DirectoryEntry = Nothing
         Try
             Dim strNamingContext As String = ""
-            Dim objSearchResultCollection As SearchResultCollection = Nothing
-            Dim objDirectorySearcher As DirectorySearcher = Nothing
-            Dim objDirectoryEntry As System.DirectoryServices.DirectoryEntry = Nothing
             Dim strList As String() = New String(-1) {}
             GetDefaultNamingContext(strHostName, strUserName, strPassowrd, strNamingContext)
             If Not String.IsNullOrEmpty(strNamingContext) Then
@@ -223,6 +223,10 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "FindObjectsFromAD")
             Return Nothing
+        Finally
+            If objSearchResultCollection IsNot Nothing Then objSearchResultCollection.Dispose()
+            If objDirectorySearcher IsNot Nothing Then objDirectorySearcher.Dispose()
+            If objDirectoryEntry IsNot Nothing Then objDirectoryEntry.Dispose()
         End Try
     End Function
 
@@ -417,6 +421,13 @@ Partial Public Class ADConnectionManager
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputerListToDB")
+            If BackEndDatabase = 0 Then
+                Call CloseRecordset(Rs, True)
+                Call CloseConnection(Cn)
+            Else
+                Call CloseRecordsetEx(Rs)
+                Call CloseDBConnectionEx(Cn)
+            End If
         Finally
             If Cn Is Nothing = False Then
                 Cn = Nothing
