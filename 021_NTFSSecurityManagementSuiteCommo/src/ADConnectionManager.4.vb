@@ -315,6 +315,7 @@ Partial Public Class ADConnectionManager
                         Dim objFrst As [Forest] = Forest.GetForest(DC)
                         Dim strPlainDomainName As String = String.Empty
                         strCuurentForestName = objFrst.Name
+                        objFrst.Dispose()
                         blnIsValid = True
                     End If
                 End If
@@ -335,7 +336,7 @@ Partial Public Class ADConnectionManager
                 Else
                     MessageBox.Show("Logon failure : unknown username or bad password", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                If String.IsNullOrEmpty(domLDAPServer) = True Then
+                If String.IsNullOrEmpty(domLDAPServer) = False Then
                     strComputerName = String.Empty
                     strComputerName = domLDAPServer
                     If String.IsNullOrEmpty(strComputerName) = False Then
@@ -357,6 +358,8 @@ Partial Public Class ADConnectionManager
             End If
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeBinding for domain=" & strDomainName)
             Return False
+        Finally
+            If DirEntry IsNot Nothing Then DirEntry.Dispose()
         End Try
         Return blnIsValid
 
@@ -668,6 +671,8 @@ Partial Public Class ADConnectionManager
             blnIsLocal = blnIsLogonContext
         Catch ex As Exception
             WriteToLog(Err.Number, "Domain=" & strDomainName & Space(1) & Err.Description, MODULE_NAME, "GetBindingOptions")
+        Finally
+            ConMgr.Dispose()
         End Try
         ' After an exception the result stays whatever blnResultDialog held when it was raised,
         ' and False if no result had been set yet.
