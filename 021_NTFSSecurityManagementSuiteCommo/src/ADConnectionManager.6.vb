@@ -46,7 +46,7 @@ Partial Public Class ADConnectionManager
         Try
             processupdater.OnProcessStatusUpdate("Collecting existing connections...")
             If ConnectionTable.Rows.Count > 0 Then
-                dgStore.Rows.Clear()
+                dgStore.Invoke(New MethodInvoker(AddressOf dgStore.Rows.Clear))
                 ' Rows with an empty domain name are left out of the grid.
                 drConnections = ConnectionTable.Select("[Domain Name]<>" & Quotes(""))
                 For Each row As DataRow In drConnections
@@ -82,6 +82,8 @@ Partial Public Class ADConnectionManager
         Dim DBOpen As Boolean
         Dim FNDStatus As Boolean
         Dim dctFinalServerItems As Dictionary(Of String, String) = New Dictionary(Of String, String)
+        Dim dctEnumerated As Dictionary(Of String, String)
+        Dim bReadStored As Boolean = False
         objHostListRs = Nothing
         objCon = Nothing
         bIsLocal = False
@@ -107,38 +109,47 @@ Partial Public Class ADConnectionManager
                 If (IsADDomainControllers) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'DC'"
                     If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
-                        dctFinalServerItems = EnumerateDCComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
+                        dctEnumerated = EnumerateDCComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         ' A cancelled enumeration is not saved, so no rows exist for it and the
                         ' next call enumerates again.
                         If Not isCancelled Then
-                            SaveADComputerListToDB(strDomainName, dctFinalServerItems)
+                            SaveADComputerListToDB(strDomainName, dctEnumerated)
                         End If
+                        AddServerItems(dctFinalServerItems, dctEnumerated)
+                    Else
+                        bReadStored = True
                     End If
                 End If
 
                 If (IsADServers) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'Server'"
                     If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
-                        dctFinalServerItems = EnumerateServerComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
+                        dctEnumerated = EnumerateServerComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         If Not isCancelled Then
-                            SaveADComputerListToDB(strDomainName, dctFinalServerItems)
+                            SaveADComputerListToDB(strDomainName, dctEnumerated)
                         End If
+                        AddServerItems(dctFinalServerItems, dctEnumerated)
+                    Else
+                        bReadStored = True
                     End If
                 End If
 
                 If (IsADWorkstations) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'Workstation'"
                     If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
-                        dctFinalServerItems = EnumerateWorkstationComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
+                        dctEnumerated = EnumerateWorkstationComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         If Not isCancelled Then
-                            SaveADComputerListToDB(strDomainName, dctFinalServerItems)
+                            SaveADComputerListToDB(strDomainName, dctEnumerated)
                         End If
+                        AddServerItems(dctFinalServerItems, dctEnumerated)
+                    Else
+                        bReadStored = True
                     End If
                 End If
 
-                ' The stored list is read only when the enumerations above left nothing. Each
-                ' enumeration replaces dctFinalServerItems rather than adding to it.
-                If dctFinalServerItems.Count = 0 Then
+                ' The stored list is read when the enumerations above left nothing or a category
+                ' was already stored. Each enumeration is added to dctFinalServerItems.
+                If dctFinalServerItems.Count = 0 OrElse bReadStored Then
                     If BackEndDatabase = 0 Then
                         objCon = CreateObject("ADODB.Connection") ' Creates a Connection object
                         objHostListRs = CreateObject("ADODB.Recordset") ' Creates a Recordset object
@@ -157,10 +168,11 @@ Partial Public Class ADConnectionManager
                         If FNDStatus Then
                             Do While Not objHostListRs.EOF
                                 processupdater.OnProcessStatusUpdate("Enumerating servers for:" & Space(1) & strDomainName)
-                                ' Add throws on a duplicate host name. The Catch then skips the
-                                ' assignment to dctServerItems, so the caller's dictionary is left
-                                ' unchanged.
-                                dctFinalServerItems.Add(objHostListRs("Host Name").value, strDomainName)
+                                ' A host name already in the list, such as one enumerated above,
+                                ' is skipped.
+                                If Not dctFinalServerItems.ContainsKey(objHostListRs("Host Name").value) Then
+                                    dctFinalServerItems.Add(objHostListRs("Host Name").value, strDomainName)
+                                End If
 
                                 objHostListRs.MoveNext() ' Moves the pointer on one record
                             Loop
@@ -193,15 +205,25 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, System.Reflection.MethodInfo.GetCurrentMethod.Name)
         Finally
-            ' Only the references are dropped here. Connections are closed above, on the normal
-            ' path.
+            ' The recordset and connection are closed here as well, so an error path releases
+            ' them too.
+            If objHostListRs IsNot Nothing Then
+                If BackEndDatabase = 0 Then CloseRecordset(objHostListRs, True) Else CloseRecordsetEx(objHostListRs)
+            End If
             If objCon IsNot Nothing Then
+                If BackEndDatabase = 0 Then CloseConnection(objCon) Else CloseDBConnectionEx(objCon)
                 objCon = Nothing
             End If
             If objHostListRs IsNot Nothing Then
                 objHostListRs = Nothing
             End If
         End Try
+    End Sub
+
+    Private Shared Sub AddServerItems(ByVal dctTarget As Dictionary(Of String, String), ByVal dctSource As Dictionary(Of String, String))
+        For Each kvp As KeyValuePair(Of String, String) In dctSource
+            If Not dctTarget.ContainsKey(kvp.Key) Then dctTarget.Add(kvp.Key, kvp.Value)
+        Next
     End Sub
 
 #End Region
@@ -291,7 +313,7 @@ Partial Public Class ADConnectionManager
         End If
         DomainName = strDomainName
         ' When binding fails, stored computers for the domain are deleted, and _dctADComputerList
-        ' is still written out below.
+        ' is emptied before it is written out below.
         If (GetBindingOptions(strDomainName, blnIsLocal, Nothing, True)) Then
             Dim strADDomainQuery As String = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'"
             Dim strDBNameADDomainValue As String
@@ -309,6 +331,7 @@ Partial Public Class ADConnectionManager
             ElseIf (BackEndDatabase = 1) Then
                 ZapSQLTable("[" & strADDomainsTable & "tblADServers]", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))
             End If
+            _dctADComputerList = New Dictionary(Of String, String)
         End If
 
         If (BackEndDatabase = 0) Then
