@@ -23,7 +23,7 @@ Partial Public Class ADConnectionManager
                 For Each dr In drColl
                     processupdater.OnProcessStatusUpdate("Loading connection information...")
                     objConnectionInfo.OperationMode = 1
-                    If String.Equals(dr(2).ToString(), "1", StringComparison.InvariantCultureIgnoreCase) Then
+                    If String.Equals(dr(1).ToString(), "1", StringComparison.InvariantCultureIgnoreCase) Then
                         objConnectionInfo.SelectDomain = True
                         Dim intSel As Integer = -1
                         objConnectionInfo.DomainName = dr(0).ToString()
@@ -48,6 +48,7 @@ Partial Public Class ADConnectionManager
                     'shows the text in the title of the dialog box
                     objfrmEnumeration.Text = "Edit domain"
                     objfrmEnumeration.ShowDialog()
+                    objfrmEnumeration.Dispose()
                     objfrmEnumeration = Nothing
                     Exit For
                 Next
@@ -58,6 +59,9 @@ Partial Public Class ADConnectionManager
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EditExistingConnection")
         Finally
+            If objfrmEnumeration IsNot Nothing Then
+                objfrmEnumeration.Dispose()
+            End If
             objfrmEnumeration = Nothing
         End Try
     End Sub
@@ -238,7 +242,7 @@ Partial Public Class ADConnectionManager
         Dim ConnectionString1 As String
         Dim strSQLTableName As Object = String.Empty
         If BackEndDatabase = 1 Then
-            strSQLTableName = "MainDB"
+            strSQLTableName = GetSQLTablesName() & "MainDB"
         End If
         Try
             ConnectionString = "Select [Domain Name] from [" & strSQLTableName & "tblADDomains] where [Domain Name]=" & Quotes(DomainName)
@@ -386,7 +390,7 @@ L1:
 
             '' If User Choices Servers Load Servers.
             If IsADServers Then
-                SqlString = "Select * from [" & strSQLTableName & "tblADServers" & "] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " AND [Server Type] = 'DC'"
+                SqlString = "Select * from [" & strSQLTableName & "tblADServers" & "] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " AND [Server Type] = 'Server'"
                 strTargetFile = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
                 If Not HasData(SqlString, strTargetFile) Then
                     CRs = EnumerateServerComputersTreeNode(strDomain, UserName, Password, LocalBinding)
