@@ -120,16 +120,28 @@ Partial Public Class ADConnectionManager
             Else
                 CloseDBConnectionEx(qstADOConnect)
             End If
+            qstADORs_ADDomains = Nothing
+            qstADOConnect = Nothing
         Catch ex As Exception
             '// common error handler
             mGlob.WriteToLog(Err.Number, Err.Description,
              MODULE_NAME, "LoadADDomainList")
         Finally
-            If qstADOConnect IsNot Nothing Then
-                qstADOConnect = Nothing
-            End If
             If qstADORs_ADDomains IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseRecordset(qstADORs_ADDomains, True)
+                Else
+                    CloseRecordsetEx(qstADORs_ADDomains)
+                End If
                 qstADORs_ADDomains = Nothing
+            End If
+            If qstADOConnect IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(qstADOConnect)
+                Else
+                    CloseDBConnectionEx(qstADOConnect)
+                End If
+                qstADOConnect = Nothing
             End If
         End Try
     End Sub
@@ -208,15 +220,27 @@ Partial Public Class ADConnectionManager
             Else
                 CloseDBConnectionEx(qstADOConnect)
             End If
+            qstADORs_ADDomains = Nothing
+            qstADOConnect = Nothing
         Catch ex As Exception
             '// common error handler
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainList")
         Finally
-            If qstADOConnect IsNot Nothing Then
-                qstADOConnect = Nothing
-            End If
             If qstADORs_ADDomains IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseRecordset(qstADORs_ADDomains, True)
+                Else
+                    CloseRecordsetEx(qstADORs_ADDomains)
+                End If
                 qstADORs_ADDomains = Nothing
+            End If
+            If qstADOConnect IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(qstADOConnect)
+                Else
+                    CloseDBConnectionEx(qstADOConnect)
+                End If
+                qstADOConnect = Nothing
             End If
         End Try
 
@@ -311,16 +335,28 @@ Partial Public Class ADConnectionManager
             Else
                 CloseDBConnectionEx(qstADOConnect)
             End If
+            qstADORs_ADDomains = Nothing
+            qstADOConnect = Nothing
         Catch ex As Exception
             '// common error handler
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListUsingContext")
         Finally
-            If qstADOConnect IsNot Nothing Then
-                qstADOConnect = Nothing
-            End If
             If qstADORs_ADDomains IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseRecordset(qstADORs_ADDomains, True)
+                Else
+                    CloseRecordsetEx(qstADORs_ADDomains)
+                End If
                 qstADORs_ADDomains = Nothing
 
+            End If
+            If qstADOConnect IsNot Nothing Then
+                If BackEndDatabase = 0 Then
+                    CloseConnection(qstADOConnect)
+                Else
+                    CloseDBConnectionEx(qstADOConnect)
+                End If
+                qstADOConnect = Nothing
             End If
         End Try
 
@@ -334,9 +370,9 @@ Partial Public Class ADConnectionManager
                                                 Optional ByVal ParentWindow As IWin32Window = Nothing) As String
 
         Dim DnsNetBiosName As String = String.Empty
-        Dim deSearchRoot As DirectoryEntry
-        Dim deConfigurationNC As DirectoryEntry
-        Dim searcher As DirectorySearcher
+        Dim deSearchRoot As DirectoryEntry = Nothing
+        Dim deConfigurationNC As DirectoryEntry = Nothing
+        Dim searcher As DirectorySearcher = Nothing
 
         Dim strConfigurationNC As String = String.Empty
         Dim strPDCName As String = String.Empty
@@ -404,6 +440,10 @@ Partial Public Class ADConnectionManager
             End If
             '//Call the common error handler procedure.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetNetbiosDomainName")
+        Finally
+            If searcher IsNot Nothing Then searcher.Dispose()
+            If deSearchRoot IsNot Nothing Then deSearchRoot.Dispose()
+            If deConfigurationNC IsNot Nothing Then deConfigurationNC.Dispose()
         End Try
 
         Return DnsNetBiosName
@@ -469,7 +509,7 @@ Partial Public Class ADConnectionManager
     Public Shared Function MakeForestBinding(ByVal strDCName As String,
                                              ByVal Username As String, ByVal Password As String, Optional ByVal IsLocal As Boolean = False,
                                              Optional ByVal ParentWindow As IWin32Window = Nothing) As Boolean
-        Dim deMainContainer As DirectoryEntry
+        Dim deMainContainer As DirectoryEntry = Nothing
         Dim blnBinding As Boolean = False
 
         Try
@@ -519,6 +559,8 @@ Partial Public Class ADConnectionManager
 
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeForestBinding for DC=" & strDCName)
             blnBinding = False
+        Finally
+            If deMainContainer IsNot Nothing Then deMainContainer.Dispose()
         End Try
         Return blnBinding
 
