@@ -256,20 +256,26 @@ Partial Public Class ADConnectionManager
                         End If
                     Next
                 End If
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(objRs, True)
-                Else
-                    CloseRecordsetEx(objRs)
-                End If
-            End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(objCon)
-            Else
-                CloseDBConnectionEx(objCon)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainListFromConnectedEntries")
         Finally
+            Try
+                If blnOpen Then
+                    If BackEndDatabase = 0 Then
+                        CloseRecordset(objRs, True)
+                    Else
+                        CloseRecordsetEx(objRs)
+                    End If
+                End If
+                If BackEndDatabase = 0 Then
+                    CloseConnection(objCon)
+                Else
+                    CloseDBConnectionEx(objCon)
+                End If
+            Catch exClose As Exception
+                WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainListFromConnectedEntries")
+            End Try
             If objCon IsNot Nothing Then
                 objCon = Nothing
             End If
@@ -407,20 +413,26 @@ Partial Public Class ADConnectionManager
                         End If
                     Next
                 End If
-                If BackEndDatabase = 0 Then
-                    CloseRecordset(objRs, True)
-                Else
-                    CloseRecordsetEx(objRs)
-                End If
-            End If
-            If BackEndDatabase = 0 Then
-                CloseConnection(objCon)
-            Else
-                CloseDBConnectionEx(objCon)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListForConnectedEntries")
         Finally
+            Try
+                If blnOpen Then
+                    If BackEndDatabase = 0 Then
+                        CloseRecordset(objRs, True)
+                    Else
+                        CloseRecordsetEx(objRs)
+                    End If
+                End If
+                If BackEndDatabase = 0 Then
+                    CloseConnection(objCon)
+                Else
+                    CloseDBConnectionEx(objCon)
+                End If
+            Catch exClose As Exception
+                WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListForConnectedEntries")
+            End Try
             If objCon IsNot Nothing Then
                 objCon = Nothing
             End If
@@ -465,6 +477,7 @@ Partial Public Class ADConnectionManager
             objfrmForestManager.ShowDialog()
 
             GetConnectedForestEntries()
+            objfrmForestManager.Dispose()
             objfrmForestManager = Nothing
             ' True unless an exception was thrown; the dialog result is not checked.
             blnSuccess = True
@@ -584,6 +597,7 @@ Partial Public Class ADConnectionManager
                             ForestEnumUserName = strUserName
                             ForestEnumPassword = objfrmPasswordConnect.txtPassword.Text.Trim()
                         End If
+                        objfrmPasswordConnect.Dispose()
                     End If
                     If blnIsLocal = False Then
                         If Not String.IsNullOrEmpty(ForestEnumUserName) AndAlso Not String.IsNullOrEmpty(ForestEnumPassword) Then
@@ -599,6 +613,7 @@ Partial Public Class ADConnectionManager
         Catch eEstablishLDAPForestConnection As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "EstablishLDAPForestConnection")
         End Try
+        EstablishLDAPForestConnection = blnSucess
     End Function
 
 End Class
