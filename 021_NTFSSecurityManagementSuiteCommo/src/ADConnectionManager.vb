@@ -826,6 +826,7 @@ L1:
                             ' stay in the table.
                             ADORecordSet.Update()
                         End If
+                        objEntry.Dispose()
                     Next
 
                 End If
@@ -848,7 +849,18 @@ L1:
         Catch ex As Exception
             'Write error in log file...
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainList_temp")
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                CloseRecordset(ADORecordSet, True)
+                CloseConnection(ADOConnection)
+            Else
+                CloseRecordsetEx(ADORecordSet)
+                CloseDBConnectionEx(ADOConnection)
+            End If
         Finally
+            If objEntry IsNot Nothing Then
+                objEntry.Dispose()
+            End If
+            en.Dispose()
 
             If ADOConnection IsNot Nothing Then
                 ADOConnection = Nothing
