@@ -160,18 +160,18 @@ Public Class ActiveDirectoryObjectParser
 
                 Case ActiveDirectorySyntax.DNWithBinary
                     Dim dnBinary As IADsDNWithBinary
-                    Dim guidSyntax As Guid
+                    Dim strBinHex As String = String.Empty
 
                     dnBinary = CType(ActiveDirectoryResultObject, IADsDNWithBinary)
-                    ' A value that is not a byte array leaves guidSyntax as Guid.Empty. New Guid
-                    ' needs exactly 16 bytes; any other length is logged by the outer handler.
+                    ' A value that is not a byte array leaves strBinHex empty. Any byte length is
+                    ' written out as hex digits.
                     Dim btArray As Byte() = TryCast(dnBinary.BinaryValue, Byte())
                     If btArray IsNot Nothing Then
-                        guidSyntax = New Guid(btArray)
+                        strBinHex = BitConverter.ToString(btArray).Replace("-", "")
                     End If
 
                     '   length of Binary data   in hex:dnString of the distinguished name
-                    Return "B:32" + ":" + guidSyntax.ToString + ":" + dnBinary.DNString
+                    Return "B:" + strBinHex.Length.ToString() + ":" + strBinHex + ":" + dnBinary.DNString
 
                 Case Else
                     ' Values that cannot become a String raise InvalidCastException, which is
