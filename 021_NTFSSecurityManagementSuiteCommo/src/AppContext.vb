@@ -99,6 +99,7 @@ Public Class DirectoryServiceUtilities
             For Each strDC As String In DCList
                 strADSPath = "LDAP://" & strDC & "/" & GetValidDNSegment(DistinguishedName)
                 objDirectoryEntry = Nothing
+                Try
                 If OpenDirectoryEntryObject(strADSPath, UserName, PassWord, AuthenticationTypes.Secure, objDirectoryEntry) Then
                     Dim objresult As Object
                     ' The DirectoryEntry constructor does not contact the server, so a bad
@@ -125,7 +126,9 @@ Public Class DirectoryServiceUtilities
                     End If
 
                 End If
-                objDirectoryEntry.Dispose()
+                Finally
+                    objDirectoryEntry.Dispose()
+                End Try
             Next
 
             ' When no controller yields a date, the function returns False and DateValue keeps
