@@ -139,12 +139,12 @@ Public Class CustomCSVExport
 #End Region
 
     ''' <summary>
-    ''' Name and value are stored already wrapped in double quotes. A duplicate name makes
-    ''' Dictionary.Add throw; the error is logged and the first value is kept.
+    ''' Name and value are stored as given and quoted when StartReportProcessing writes them. A
+    ''' duplicate name makes Dictionary.Add throw; the error is logged and the first value is kept.
     ''' </summary>
     Public Function AddReportHeader(ByVal HeaderName As String, ByVal HeaderValue As String) As Boolean
         Try
-            Me.ReportHeaders.Add(Me.DblQuotes(HeaderName), Me.DblQuotes(HeaderValue))
+            Me.ReportHeaders.Add(HeaderName, HeaderValue)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, callerPath, "AddReportHeader")
         End Try
@@ -392,12 +392,12 @@ Public Class CustomCSVExport
                     Dim strCellData As String
                     For x = 0 To grd.Columns.Count - 1
                         If grd.Columns.Count >= 1 Then
-                            If row.Cells(x).Value.ToString().Contains(vbNewLine) Then
+                            If Convert.ToString(row.Cells(x).Value).Contains(vbNewLine) Then
                                 strCellData = String.Empty
-                                strCellData = row.Cells(x).Value.ToString().Replace(vbNewLine, " ")
+                                strCellData = Convert.ToString(row.Cells(x).Value).Replace(vbNewLine, " ")
                                 strData.Append(DblQuotes(strCellData)).Append(",")
                             Else
-                                strData.Append(DblQuotes(row.Cells(x).Value.ToString())).Append(",")
+                                strData.Append(DblQuotes(Convert.ToString(row.Cells(x).Value))).Append(",")
                             End If
                         End If
 
@@ -426,6 +426,8 @@ Public Class CustomCSVExport
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, callerPath, "AppendDataFromGridView")
+        Finally
+            If CSVWriter IsNot Nothing Then CSVWriter.Close()
         End Try
     End Function
 
