@@ -189,9 +189,12 @@ Public Class CustomExcelExport
             ExcelReportwriter.WriteStartElement(New Worksheet())
             ExcelReportwriter.WriteStartElement(New SheetData())
 
+            Return True
+
         Catch ex As Exception
 
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "StartReportProcessing")
+            Return False
 
         End Try
 
@@ -684,6 +687,10 @@ closeCurrentWriter:
                             ExcelReportwriter.WriteStartElement(New Row())
                         Else
                             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "Exiting since there are no more sheets to fill data")
+                            ExcelReportwriter.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
+                            ExcelReportwriter.WriteEndElement()
+                            ExcelReportwriter.Close()
                             GoTo closeCurrentWriter
                         End If
 
@@ -861,11 +868,10 @@ closeCurrentWriter:
                         ExcelReportwriter.WriteStartElement(myrow)
 
                         Dim csvLine As String = csvReader.ReadLine()
-                        ' Splits on every comma, drops empty fields, then strips all double
-                        ' quotes. For a,"b,c",,d this gives four cells: a, b, c, d. Quoted commas
-                        ' do not keep a field together, and an empty field moves later values one
-                        ' column left.
-                        Dim lineValues As IEnumerable(Of String) = csvLine.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(splitteditems) splitteditems.Replace("""", ""))
+                        ' Splits on commas outside double quotes, keeps empty fields, and removes
+                        ' the enclosing quotes. For a,"b,c",,d this gives four cells: a, b,c, an
+                        ' empty cell, d.
+                        Dim lineValues As IEnumerable(Of String) = SplitCsvLine(csvLine)
 
                         For Each lineValue As String In lineValues
 
@@ -902,6 +908,10 @@ closeCurrentWriter:
                                 ExcelReportwriter.WriteStartElement(New Row())
                             Else
                                 WriteToLog(Err.Number, Err.Description, MODULE_NAME, "Exiting since there are no more sheets to fill data")
+                                ExcelReportwriter.WriteEndElement()
+                                ExcelReportwriter.WriteEndElement()
+                                ExcelReportwriter.WriteEndElement()
+                                ExcelReportwriter.Close()
                                 ' Exit Sub leaves both Using blocks, which dispose the reader and
                                 ' the document.
                                 Exit Sub
@@ -926,6 +936,30 @@ closeCurrentWriter:
 
         End Try
     End Sub
+
+    Private Function SplitCsvLine(csvLine As String) As List(Of String)
+        Dim values As New List(Of String)
+        Dim field As New StringBuilder
+        Dim inQuotes As Boolean = False
+        For i As Integer = 0 To csvLine.Length - 1
+            Dim ch As Char = csvLine(i)
+            If ch = """"c Then
+                If inQuotes AndAlso i + 1 < csvLine.Length AndAlso csvLine(i + 1) = """"c Then
+                    field.Append(""""c)
+                    i += 1
+                Else
+                    inQuotes = Not inQuotes
+                End If
+            ElseIf ch = ","c AndAlso Not inQuotes Then
+                values.Add(field.ToString())
+                field.Length = 0
+            Else
+                field.Append(ch)
+            End If
+        Next
+        values.Add(field.ToString())
+        Return values
+    End Function
 
     ''' <summary>
     ''' Exact text match on the two version strings. Any other value leaves RowsPerPage as it was.
@@ -1459,8 +1493,8 @@ closeCurrentWriter:
 
     ''' <summary>
     ''' Callers must close the current writer first. This closes myDoc, which saves what was
-    ''' streamed so far, appends a sheet through a separate open, then reopens the file. The writer
-    ''' is then left pointing at Items(StartIndex) with Worksheet and SheetData open.
+    ''' streamed so far, appends a sheet through a separate open, then reopens the file. The part
+    ''' is then left in worksheetPartItem as Items(StartIndex) for the caller's new writer.
     ''' </summary>
     Private Sub InsertNewSheetAndUpdateSheetsIndex()
         Try
@@ -1472,8 +1506,6 @@ closeCurrentWriter:
                 InsertNewWorksheets(InputFileName)
             Next
 
-            Items = workbookPart.WorksheetParts.Select(Function(it) it).ToList
-
             ' Part objects from the closed document cannot be reused, so the workbook part and the
             ' list are fetched again from the new instance.
             myDoc = SpreadsheetDocument.Open(InputFileName, True)
@@ -1483,11 +1515,6 @@ closeCurrentWriter:
             If Items.Count > 0 Then
                 worksheetPartItem = Items(StartIndex)
             End If
-
-            ExcelReportwriter = OpenXmlWriter.Create(worksheetPartItem)
-
-            ExcelReportwriter.WriteStartElement(New Worksheet())
-            ExcelReportwriter.WriteStartElement(New SheetData())
 
         Catch ex As Exception
 
