@@ -87,10 +87,37 @@ Namespace System.Data.OleDb
             Return New OleDbCommand() With {.Connection = Me}
         End Function
 
+        ''' <summary>Rows of the file's tables (TABLE_NAME, TABLE_TYPE), restricted as Jet's are by name and type; only Tables is served.</summary>
+        Public Function GetOleDbSchemaTable(ByVal schema As Guid, ByVal restrictions As Object()) As DataTable
+            If Db Is Nothing Then Throw New InvalidOperationException("Invalid operation. The connection is closed.")
+            If schema <> OleDbSchemaGuid.Tables Then Throw New NotSupportedException()
+            Dim result As New DataTable("Tables")
+            For Each column In {"TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_NAME", "TABLE_TYPE"}
+                result.Columns.Add(column)
+            Next
+            Using cmd As New SqliteCommand("SELECT name, type FROM sqlite_master WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%'", Db)
+                Using reader = cmd.ExecuteReader()
+                    While reader.Read()
+                        Dim row As Object() = {Nothing, Nothing, reader.GetString(0), If(reader.GetString(1) = "view", "VIEW", "TABLE")}
+                        Dim keep As Boolean = True
+                        For i = 2 To Math.Min(3, If(restrictions Is Nothing, 0, restrictions.Length - 1))
+                            If restrictions(i) IsNot Nothing AndAlso Not String.Equals(CStr(restrictions(i)), CStr(row(i)), StringComparison.OrdinalIgnoreCase) Then keep = False
+                        Next
+                        If keep Then result.Rows.Add(row)
+                    End While
+                End Using
+            End Using
+            Return result
+        End Function
+
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then Close()
             MyBase.Dispose(disposing)
         End Sub
+    End Class
+
+    Public NotInheritable Class OleDbSchemaGuid
+        Public Shared ReadOnly Tables As New Guid("c8b52229-5cf3-11ce-ade5-00aa0044773d")
     End Class
 
     Public Class OleDbParameter
