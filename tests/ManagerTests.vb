@@ -276,6 +276,27 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub CheckDb_MovesAnOldScheduleRowThatHasNoPrinter()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        Dim strFile As String = objData.DbName("Filter")
+        CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFile)
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, strFile))
+        cn.Execute("Create Table [tblScheduleMast]  ([TaskName] Text(255), [Src Name] Text(255), [Export] Text(1), [Export Path] Text(255), [Export Format] Text(25), [Print] Text(1), [Printer] Text(255), [File Name] Text(255), [Report Title] Text(255),[Email] text(6),[Email Format] text(6),[To Address] memo,[From Address] memo,[Mail Subject] Text(255),[Mail Body] memo,[SMTP Server] text(50),[Is Zip] text(6),[Display Name] memo)")
+        cn.Execute("Create Table [tblSchedules] ([TaskName] Text(255), [Src Name] Text(255), [RLevel] Text(25), [STab] Text(50), [Option] Text(50))")
+        cn.Execute("Create table tblDomSummaryHostsList (TaskName Text(255),[Domain Name] Text(25), [Host Name] Text(25))")
+        cn.Execute("Create table tblDomScanOption (TaskName Text(255),[Domain Name] Text(25), [Option Number] Integer)")
+        ' A schedule that only exports: no printer was ever chosen.
+        cn.Execute("Insert into [tblScheduleMast] ([TaskName], [Src Name], [Export], [Print], [File Name], [Report Title]) values ('Weekly', 'Grant', 'Y', 'N', 'weekly.htm', 'Weekly grants')")
+        mGlob.CloseConnection(cn)
+
+        objData.CheckDb("Filter")
+        Assert.True(mGlob.HasData("Select * from [tblScheduledReports] where [TaskName] = 'Weekly' and [Report Title] = 'Weekly grants'", strFile))
+        Assert.True(mGlob.HasData("Select * from [tblManagerScheduledReports] where [TaskName] = 'Weekly'", strFile))
+    End Sub
+
+    <Fact>
     Public Sub Resource_AnErrorLoggedByTheLastCollectionStopsTheNextOne()
         Dim objData As New DataHandler()
         objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
