@@ -121,6 +121,11 @@ Partial Public Class DataHandler
 
          If Not bCancelUpdate Then
             rs.Update
+            If Err.Number Then
+                    mGlob.WriteToLog(Err.Number, Err.Description, "DataHandler", GStr_Tab & "- ExportAsMDB")
+               rs.CancelUpdate
+               Err.Clear()
+            End If
          Else
             rs.CancelUpdate
          End If
