@@ -27,7 +27,7 @@ Partial Public Class DataHandler
 			intOptionNumber = 0
 			' Option 0 rows are copied without checking whether the summary task exists.
 			OpenRecordsetExWithLocation(cnFind, rsDomainScan, "Select [TaskName], [Domain Name], [Option Number] from " & lpszDomSummOptionsTable & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & intOptionNumber, NTFSSecurityManagementSuiteCommon.mGlob.CursorLocationEnum.adUseClient)
-			Do While Not rsDomainScan.EOF
+			Do While rsDomainScan.State <> 0 AndAlso Not rsDomainScan.EOF
 				strSQL = strSQL2 & ") Values(" & Quotes(rsDomainScan("Domain Name").Value) & ", " & intOptionNumber & ", " & Quotes("Domains-Summary") & ")"
 				' 128 is ADO's adExecuteNoRecords, so no recordset is built for the insert.
 				cnFind.Execute(strSQL, , 128S)
@@ -44,7 +44,7 @@ Partial Public Class DataHandler
 			blnSummaryTaskExists = HasData(strSQL, lpszServer)
 			intOptionNumber = 1
 			OpenRecordsetEx(cnFind, rsDomainScan, "Select [TaskName], [Domain Name], [Option Number] from " & lpszDomSummOptionsTable & " Where [TaskName] = " & Quotes("summary") & " And [Option Number] = " & intOptionNumber)
-			Do While Not rsDomainScan.EOF
+			Do While rsDomainScan.State <> 0 AndAlso Not rsDomainScan.EOF
 				strSQL = "Select [TaskName] from [" & lpszManagerDBName & "tblDomSummaryHostsList]  where [TaskName] = " & Quotes("summary") & " and [Domain Name] = " & Quotes(rsDomainScan("Domain Name").Value)
 				bln = HasData(strSQL, lpszServer)
 				' Cleared so that a domain with a host list but no "summary" standard task
@@ -67,7 +67,7 @@ Partial Public Class DataHandler
 			' Rows of other tasks keep their own option number and are carried over only while
 			' that task exists in tblScheduleMain.
 			OpenRecordsetEx(cnFind, rsDomainScan, "Select [TaskName], [Domain Name], [Option Number] from " & lpszDomSummOptionsTable & " Where [TaskName] <> " & Quotes("summary"))
-			Do While Not rsDomainScan.EOF
+			Do While rsDomainScan.State <> 0 AndAlso Not rsDomainScan.EOF
 				' build scan settings for domain summary reports from task scan settings
 				' get scan settings from task and put into summary report table
 				strSQL = "Select [TaskName] from [" & lpszManagerDBName & "tblScheduleMain] where [TaskName] = " & Quotes(rsDomainScan("TaskName").Value)
