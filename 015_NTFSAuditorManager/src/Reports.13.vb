@@ -73,12 +73,11 @@ Partial Public Class Reports
                         serverCount = 0
                         For itemIndex = 0 To UBound(servers)
                             If Trim(servers(itemIndex)) <> "" Then
-                                statusText = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(servers(itemIndex)) & "And ReportName Like " & mGlob.Quotes(reportId & "%" & groups(groupIndex) & "%")
+                                statusText = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(servers(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex))
                                 statusFile = .DbName(".")
                                 ' Sources that already have a status row for this report and group
                                 ' are left out, so only unreported ones are queried. The row
-                                ' written later is named reportId-group, which the Like pattern
-                                ' matches.
+                                ' written later is named reportId-group, which the test matches.
                                 If Not (mGlob.HasData(statusText, statusFile)) Then
                                     serverCount = serverCount + 1
                                     ' The array is sized one larger than the count, so two pending
@@ -120,7 +119,7 @@ Partial Public Class Reports
                         domainCount = 0
                         For itemIndex = 0 To UBound(domains)
                             If Trim(domains(itemIndex)) <> "" Then
-                                statusFile = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(domains(itemIndex)) & "And ReportName Like " & mGlob.Quotes(reportId & "%" & groups(groupIndex) & "%")
+                                statusFile = "Select ReportStatus from tblStatus Where Src=" & mGlob.Quotes(domains(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex))
                                 statusText = .DbName(".")
                                 If Not (mGlob.HasData(statusFile, statusText)) Then
                                     domainCount = domainCount + 1
