@@ -265,7 +265,7 @@ Public Class Domain
 					' the filter text.
 					Case "Domains-Shares" : OrderClause = " order by [Host Name],[Share Name]"
 					Case "Domains-Applications" : OrderClause = " order by [Host Name],[Application Name],[Installed Date]"
-					Case "Domains-Summary" : OrderClause = "order by [Host Name],[Attribute]"
+					Case "Domains-Summary" : OrderClause = " order by [Host Name],[Attribute]"
 					
 				End Select
 				
@@ -430,11 +430,11 @@ L0:
 				' "where 1=2" returns no rows but carries the table's columns, which gives the
 				' collector an empty recordset to add rows to. Any failure here exits before
 				' anything is collected.
-				If Not GetSQLRecordSet(dataSource, rsSQLConnct, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk] where 1=2") Then Exit Function
-				If Not GetSQLRecordSet(dataSource, rsSQLConSec, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") Then Exit Function
-				If Not GetSQLRecordSet(dataSource, rsShareothers, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblOther] where 1=2") Then Exit Function
-				If Not GetSQLRecordSet(dataSource, rsStatus, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblStatus] where 1=2") Then Exit Function
-				If Not GetSQLRecordSet(dataSource, rsErrorInfo, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblError] where 1=2") Then Exit Function
+				If Not GetSQLRecordSet(dataSource, rsSQLConnct, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDisk] where 1=2") Then GoTo L2
+				If Not GetSQLRecordSet(dataSource, rsSQLConSec, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") Then GoTo L2
+				If Not GetSQLRecordSet(dataSource, rsShareothers, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblOther] where 1=2") Then GoTo L2
+				If Not GetSQLRecordSet(dataSource, rsStatus, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblStatus] where 1=2") Then GoTo L2
+				If Not GetSQLRecordSet(dataSource, rsErrorInfo, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblError] where 1=2") Then GoTo L2
 				
 				' Option 0 leaves rsEnumeration as Nothing. Option 1 takes hosts from the domain
 				' summary host list, and option 2 takes them from the computer list of the named
@@ -445,7 +445,7 @@ L0:
 					ElseIf AScanOption = 2 Then 
 						strSQLTblEnumRecordset = "Select * from [" & mPobjDataHandler.Gstr_TableTimeStamp & "tblProfileComputerList] where [Domain Name]=" & Quotes(mPobjDataHandler.GStr_Domain) & " AND [Profile Name]=" & Quotes(strScanProfileName)
 					End If
-					If Not GetSQLRecordSet(dataSource, rsEnumeration, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", strSQLTblEnumRecordset) Then Exit Function
+					If Not GetSQLRecordSet(dataSource, rsEnumeration, "" & NTFS_AUDITOR & "-" & My.Computer.Name & "", strSQLTblEnumRecordset) Then GoTo L2
 				End If
 				
 				' The recordsets must be handed over before GetDomainDetails runs. They are closed
@@ -487,11 +487,23 @@ L0:
 		
 		Exit Function
 		
-' Any runtime error in Collect ends here. It shows the message and returns whatever Collect held
-' at that moment.
+' Any runtime error in Collect ends here. It shows the message, then releases what was opened
+' and returns False, as does a recordset that fails to open.
 L1: 
 		
 		MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Domain - Collect")
+		
+L2: 
+		Collect = False
+		If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+			CloseRecordsetEx(rsSQLConnct)
+			CloseRecordsetEx(rsSQLConSec)
+			CloseRecordsetEx(rsShareothers)
+			CloseRecordsetEx(rsStatus)
+			CloseRecordsetEx(rsErrorInfo)
+			CloseRecordsetEx(rsEnumeration)
+			CloseDBConnectionEx(dataSource)
+		End If
 		
 	End Function
 	
