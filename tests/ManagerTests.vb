@@ -319,6 +319,33 @@ Public Class ManagerTests
         Assert.Equal("Error", strStatus)
     End Sub
 
+    <Fact>
+    Public Sub Resource_AnUnattendedRunKeepsAFinishedCollectionAsItIs()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        Assert.True(objData.CheckDb("Resources"))
+        objData.GStr_Resource = "Resources"
+        objData.GStr_Tab = "Resources-Shares"
+        objData.GStr_Host = "127.0.0.1"
+        objData.GStr_Interactive = "N"
+        ' The share collection of this host finished earlier and its rows are stored.
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, objData.DbName(".")))
+        cn.Execute("Insert into [tblStatus] ([Src], [ReportName], [ReportStatus], [ReportDate]) values ('\\127.0.0.1', '" & objData.CollectionKey() & "', 'D', '12-01-2026')")
+        cn.Execute("Insert into [tblDisk] ([Host Name], [Share Name], [Path]) values ('\\127.0.0.1', 'Data', 'D:\Data')")
+        mGlob.CloseConnection(cn)
+
+        Dim objResource As New Resource()
+        objResource.GObj_DataHandler = objData
+        Dim strStatus As String = ""
+        Dim strDate As String = ""
+        ' Without anyone to ask, the finished collection is neither purged nor collected again.
+        Assert.True(objResource.Collect(strStatus, False, strDate))
+        Assert.Equal("Done", strStatus)
+        Assert.Equal("12-01-2026", strDate)
+        Assert.True(mGlob.HasData("Select * from [tblDisk] where [Share Name] = 'Data'", objData.DbName(".")))
+    End Sub
+
     ''' <summary>
     ''' Runs act, which opens a dialog from the program's code, and hands that dialog to drive
     ''' inside its modal loop.
