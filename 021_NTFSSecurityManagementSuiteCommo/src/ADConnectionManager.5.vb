@@ -249,6 +249,7 @@ Partial Public Class ADConnectionManager
                                 ' Leading and trailing spaces typed in the password are dropped.
                                 ServerEnumPassword = dlgPassword.txtPassword.Text.Trim
                             End If
+                            dlgPassword.Dispose()
                         End If
                     End If
 
