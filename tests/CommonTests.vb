@@ -70,4 +70,33 @@ Public Class CommonTests
         Assert.DoesNotContain("user11", strHtmlText)
     End Sub
 
+    <Fact>
+    Public Sub StoredComputersOfADomainAreAllReadWhenAHostWasSavedTwice()
+        ' The computer cache (tblADServers of NTFSSAMain.lst, as the program's start makes it) holds
+        ' the servers of a connected domain, one of them saved twice; the domain scan reads them back.
+        Dim objData As New NTFSAuditorManager.DataHandler()
+        objData.GStr_Path = mGlob.CurrentPath("", True)
+        objData.CheckDb("DomainList")
+        Dim blnTypes() As Boolean = {ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations}
+        ADConnectionManager.IsADDomainControllers = False
+        ADConnectionManager.IsADServers = True
+        ADConnectionManager.IsADWorkstations = False
+        ADConnectionManager.SaveInConnectionTable(Nothing, "CORP", "corp.example.test", 0, True, "", True, "Connected", "")
+        Try
+            ADConnectionManager.SaveADComputerListToDB("CORP", New Dictionary(Of String, String) From {{"FS01", "Server"}, {"FS02", "Server"}})
+            ADConnectionManager.SaveADComputerListToDB("CORP", New Dictionary(Of String, String) From {{"FS01", "Server"}})
+
+            Dim dctServers As Dictionary(Of String, String) = Nothing
+            ADConnectionManager.StoredADComputersForDomain("CORP", dctServers)
+
+            Assert.NotNull(dctServers)
+            Assert.Equal({"FS01", "FS02"}, dctServers.Keys.OrderBy(Function(strHost) strHost).ToArray())
+        Finally
+            ADConnectionManager.ConnectionTable.Rows.Remove(ADConnectionManager.ConnectionTable.Rows.Find("CORP"))
+            ADConnectionManager.IsADDomainControllers = blnTypes(0)
+            ADConnectionManager.IsADServers = blnTypes(1)
+            ADConnectionManager.IsADWorkstations = blnTypes(2)
+        End Try
+    End Sub
+
 End Class
