@@ -491,7 +491,7 @@ Handle:
 
             If Not Err.Number = -2147467259 Then
 
-                If Err.Number = -2147023677 AndAlso String.IsNullOrEmpty(strDefaultDC) Then
+                If Err.Number = -2147023677 AndAlso Not String.IsNullOrEmpty(strDefaultDC) Then
                     'here close the local connection
                     Dim strComputer As String = String.Empty
 
