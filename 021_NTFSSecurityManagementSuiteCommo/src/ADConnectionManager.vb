@@ -715,16 +715,22 @@ Partial Public Class ADConnectionManager
             If blboolRESET = True Then
                 Do While Not ADORecordSet.EOF
 
+                    Dim strNodeKey As String = ADORecordSet("Domain Name").Value
+                    If ABOnlyDomains = False AndAlso ATree.FindForm.Name = "frmChooseComputers" Then
+                        strNodeKey = "D" & strNodeKey
+                    End If
+
                     If ABWithRoot = True Then
                         ' With a root, domains go under the first top-level node, so the tree must
                         ' already hold at least one node or the loop stops with an error.
-                        If Not ATree.Nodes(0).Nodes.ContainsKey(ADORecordSet("Domain Name").Value) Then
-                            ' The domain name is both key and text, so ContainsKey skips a domain
-                            ' already in the tree, on top of the distinct query.
+                        If Not ATree.Nodes(0).Nodes.ContainsKey(strNodeKey) Then
+                            ' The key is the domain name (with the "D" prefix it gets below on the
+                            ' computer chooser), so ContainsKey skips a domain already in the
+                            ' tree, on top of the distinct query.
                             RootNode = ATree.Nodes(0).Nodes.Add(ADORecordSet("Domain Name").Value, ADORecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     Else
-                        If Not ATree.Nodes.ContainsKey(ADORecordSet("Domain Name").Value) Then
+                        If Not ATree.Nodes.ContainsKey(strNodeKey) Then
                             RootNode = ATree.Nodes.Add(ADORecordSet("Domain Name").Value, ADORecordSet("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                         End If
                     End If
