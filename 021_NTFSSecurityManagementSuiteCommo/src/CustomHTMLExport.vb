@@ -283,14 +283,14 @@ Public Class CustomHTMLExport
 
                         For i = 0 To objRecords.Columns.Count - 1
                             If objRecords.Columns.Count >= 1 Then
-                                If IsDBNull(row.Cells(i).Value.ToString) Then
+                                If IsDBNull(Convert.ToString(row.Cells(i).Value)) Then
                                     sb.Append(Replace(Replace(Replace("", "<", "&lt;"), ">", "&gt;"), vbCrLf, "<Br/>"))
                                     If sb.ToString = "" Then sb.Append("&nbsp;")
                                     .WriteLine("     <Td>" & sb.ToString & "</Td>")
                                 Else
                                     ' Same escaping as the recordset export: < and > become
                                     ' entities and CRLF becomes a line break.
-                                    sb.Append(Replace(Replace(Replace(row.Cells(i).Value.ToString, "<", "&lt;"), ">", "&gt;"), vbCrLf, "<Br/>"))
+                                    sb.Append(Replace(Replace(Replace(Convert.ToString(row.Cells(i).Value), "<", "&lt;"), ">", "&gt;"), vbCrLf, "<Br/>"))
                                     If sb.ToString = "" Then sb.Append("&nbsp;")
                                     .WriteLine("     <Td>" & sb.ToString & "</Td>")
                                 End If
@@ -320,6 +320,8 @@ Public Class CustomHTMLExport
 
         Catch ex As Exception
             Call WriteToLog(Err.Number, Err.Description, callerPath, "AppendDataFromGridView")
+        Finally
+            If HTMLWriter IsNot Nothing Then HTMLWriter.Close()
         End Try
     End Function
     ''' <summary>
