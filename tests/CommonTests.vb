@@ -99,4 +99,27 @@ Public Class CommonTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub GridExportsWriteTheRowsAfterAnEmptyCell()
+        Dim grdReport As New Windows.Forms.DataGridView
+        grdReport.Columns.Add("Account", "Account Name")
+        grdReport.Columns.Add("Rights", "Permissions")
+        grdReport.Rows.Add("user1", "Read")
+        grdReport.Rows.Add("user2", Nothing)
+        grdReport.Rows.Add("user3", "Full Control")
+        Dim strCsv As String = Path.Combine(mDataFolder, "grid.csv")
+        Dim objCsv As New CustomCSVExport With {.InputFileName = strCsv}
+        objCsv.StartReportProcessing()
+        objCsv.AppendDataFromGridView(grdReport)
+        objCsv.EndReportProcessing()
+        Dim strHtml As String = Path.Combine(mDataFolder, "grid.html")
+        Dim objHtml As New CustomHTMLExport With {.InputFileName = strHtml}
+        objHtml.StartReportProcessing()
+        objHtml.AppendDataFromGridView(grdReport)
+        objHtml.EndReportProcessing()
+
+        Assert.Equal({"""user1"",""Read""", """user2"",""""", """user3"",""Full Control"""}, File.ReadAllLines(strCsv).Where(Function(strLine) strLine.StartsWith("""user")).ToArray())
+        Assert.Contains("Full Control", File.ReadAllText(strHtml))
+    End Sub
+
 End Class
