@@ -56,6 +56,35 @@ Public Class ChangeAuditorJobsTests
     End Sub
 
     <Fact>
+    Public Sub AccessAllShareChangesReportOfAChosenShareMovesOnlyThatSharesRows()
+        Dim strDatabase As String = NewListenerDatabase()
+        NewReportSearch(strDatabase, Nothing)
+        Dim objConnection As Object = AddShareEvents(strDatabase, {"HOST1|alice|5140|12/01/2026", "HOST1|bob|5142|12/01/2026", "HOST2|carol|5143|12/01/2026"})
+        objConnection.Execute("UPDATE [NTFS_Listener_Share_Events] SET [Share Name] = '\\HOST1\Public' WHERE [Change made by] = 'bob'", , 128)
+
+        ' The All Changes share report of HOST1's share Docs only, as the report window hands it to
+        ' the status updater.
+        Dim objUpdater As New NTFSChangeAuditorDataCom.ReportStatusupdater()
+        Dim tblReport As New DataTable()
+        Dim strQuery As String = ""
+        With objUpdater
+            .EventID = "5140, 5142, 5143, 5144"
+            .IsEntireDB = True
+            .ShareSettingsCollection = New List(Of NTFSChangeAuditorDataCom.HostShareSettings) From {New NTFSChangeAuditorDataCom.HostShareSettings With {.HostName = "HOST1", .DomainName = "DOMAIN1", .ShareList = "\\HOST1\Docs"}}
+            .MDBName = strDatabase
+            .SourceTable = "NTFS_Listener_Share_Events"
+            .TargetTable = "NTFS_Share_Events_Dumps"
+            .ReportName = "Share Activity Reports - (All Changes)"
+            .CollectDataTable(Nothing, Nothing, tblReport, strQuery)
+        End With
+
+        Assert.Equal({"HOST1|alice"}, tblReport.Rows.Cast(Of DataRow).Select(Function(r) r("Host Name") & "|" & r("Change made by")))
+        Assert.Equal({"HOST1|alice"}, ReadRows(objConnection, "NTFS_Share_Events_Dumps"))
+        Assert.Equal({"HOST1|bob", "HOST2|carol"}, ReadRows(objConnection, "NTFS_Listener_Share_Events"))
+        objConnection.Close()
+    End Sub
+
+    <Fact>
     Public Sub AccessShareReportShowsItsRowsOnANewDataFolderBeforeAnySearch()
         AddShareEvents(NewListenerDatabase(), {"HOST1|alice|5140|12/01/2026"}).Close()
 
