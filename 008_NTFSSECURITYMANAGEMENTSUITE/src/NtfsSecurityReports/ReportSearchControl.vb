@@ -666,10 +666,10 @@ Friend Class ReportSearchControl
                         ' D keeps every row before midnight of day D+1.
                         sbWhere.Append(String.Format("({0}) AND ({1}) AND ([Change made on] >=  #" & .StartDate.ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "# AND  [Change made on] < #" & .ToDate.AddDays(1).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#)", eidQuery, sHostQuery))
                     Else
-                        ' Here the upper bound is ToDate plus one day plus one second, exclusive.
-                        ' Both bounds are passed as quoted strings in invariant-culture format for
-                        ' SQL Server to convert.
-                        sbWhere.Append(String.Format("({0}) AND ({1}) AND ([Change made on] >={2} AND [Change made on] < DATEADD(second,1,{3}))", eidQuery, sHostQuery, NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.StartDate.ToString(System.Globalization.CultureInfo.InvariantCulture)), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.ToDate.AddDays(1).ToString(System.Globalization.CultureInfo.InvariantCulture))))
+                        ' Here too the upper bound is ToDate plus one day, exclusive. Both bounds
+                        ' are passed as quoted strings in invariant-culture format for SQL Server
+                        ' to convert.
+                        sbWhere.Append(String.Format("({0}) AND ({1}) AND ([Change made on] >={2} AND [Change made on] < {3})", eidQuery, sHostQuery, NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.StartDate.ToString(System.Globalization.CultureInfo.InvariantCulture)), NTFSSecurityManagementSuiteCommon.mGlob.Quotes(.ToDate.AddDays(1).ToString(System.Globalization.CultureInfo.InvariantCulture))))
                     End If
 
                 End If
