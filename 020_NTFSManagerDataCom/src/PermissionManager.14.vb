@@ -77,7 +77,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "checkandReplaceSelectedAccountforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "checkandReplaceSelectedAccountforDir")
         End Try
     End Sub
     ''' <summary>
@@ -124,7 +124,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "checkandReplaceSelectedAccountforFile", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "checkandReplaceSelectedAccountforFile")
         End Try
     End Sub
     ''' <summary>
@@ -165,7 +165,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "checkandRemoveSelectedAccountforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "checkandRemoveSelectedAccountforDir")
         End Try
 
     End Sub
@@ -194,7 +194,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "UpdateAdvancedAllowpermissiononAccount", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateAdvancedAllowpermissiononAccount")
 
         End Try
     End Sub
@@ -241,7 +241,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "UpdateAdvancedAllowpermissiononAccountforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateAdvancedAllowpermissiononAccountforDir")
         End Try
     End Sub
     ''' <summary>
@@ -277,7 +277,7 @@ Partial Public Class PermissionManager
             If ErrorDescription.Contains(Err.Description) = False Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, " UpdateAdvancedAllowpermissiononAccountforFile", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateAdvancedAllowpermissiononAccountforFile")
         End Try
     End Sub
 
@@ -385,7 +385,7 @@ Partial Public Class PermissionManager
                 If ErrorDescription.Contains(SharedFolder + " not found") = False Then
                     ErrorDescription.Add(SharedFolder + " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, SharedFolder + " not found", "RemoveBasicEmptyAllowRightsAccount", "DataCom-Permission Manager")
+                mGlob.WriteToLog(Err.Number, SharedFolder + " not found", "DataCom-Permission Manager", "RemoveBasicEmptyAllowRightsAccount")
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
