@@ -43,7 +43,7 @@ Partial Public Class PermissionManager
                 If Not ErrorDescription.Contains(SharedFolder & " not found") Then
                     ErrorDescription.Add(SharedFolder & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "RemoveBasicEmptyDenyRightsAccount", "DataCom-Permission Manager")
+                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "RemoveBasicEmptyDenyRightsAccount")
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
@@ -104,7 +104,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "RemoveBasicEmptyAllowRightsAccountforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveBasicEmptyAllowRightsAccountforDir")
         End Try
     End Sub
 
@@ -145,7 +145,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "RemoveBasicEmptyAllowRightsAccountforFile", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveBasicEmptyAllowRightsAccountforFile")
         End Try
     End Sub
 
@@ -185,7 +185,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "RemoveBasicEmptyDenyRightsAccountforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveBasicEmptyDenyRightsAccountforDir")
         End Try
     End Sub
 
@@ -224,7 +224,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "RemoveBasicEmptyDenyRightsAccountforFile", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "RemoveBasicEmptyDenyRightsAccountforFile")
         End Try
     End Sub
 
@@ -244,14 +244,14 @@ Partial Public Class PermissionManager
                 If Not ErrorDescription.Contains(SharedFolder & " not found") Then
                     ErrorDescription.Add(SharedFolder & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "UpdateBasicAllowpermissiononAccount", "DataCom-Permission Manager")
+                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "UpdateBasicAllowpermissiononAccount")
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "UpdateBasicAllowpermissiononAccount", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicAllowpermissiononAccount")
         End Try
     End Sub
 
@@ -267,14 +267,14 @@ Partial Public Class PermissionManager
                 If Not ErrorDescription.Contains(SharedFolder & " not found") Then
                     ErrorDescription.Add(SharedFolder & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "UpdateBasicDenypermissiononAccount", "DataCom-Permission Manager")
+                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "UpdateBasicDenypermissiononAccount")
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "UpdateBasicDenypermissiononAccount", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "UpdateBasicDenypermissiononAccount")
         End Try
     End Sub
 
@@ -293,14 +293,14 @@ Partial Public Class PermissionManager
                 If Not ErrorDescription.Contains(SharedFolder & " not found") Then
                     ErrorDescription.Add(SharedFolder & " not found")
                 End If
-                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "PersistSpecialAllowpermissions", "DataCom-Permission Manager")
+                mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "PersistSpecialAllowpermissions")
             End If
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "PersistSpecialAllowpermissions", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "PersistSpecialAllowpermissions")
         End Try
     End Sub
 
@@ -319,7 +319,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(SharedFolder & " not found") Then
                 ErrorDescription.Add(SharedFolder & " not found")
             End If
-            mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "PersistSpecialDenypermissions", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "PersistSpecialDenypermissions")
         End If
     End Sub
 
@@ -396,7 +396,7 @@ Partial Public Class PermissionManager
             If Not ErrorDescription.Contains(Err.Description) Then
                 ErrorDescription.Add(Err.Description)
             End If
-            mGlob.WriteToLog(Err.Number, Err.Description, "PersistSpecialAllowpermissionsforDir", "DataCom-Permission Manager")
+            mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Permission Manager", "PersistSpecialAllowpermissionsforDir")
         End Try
     End Sub
 
