@@ -169,8 +169,8 @@ Partial Public Class PermissionManager
                         RemoveDirectorySelectedReplaceAccountswithApplySubDir(SharingFolder)
                     End If
 
-                    'Applies if i select only replace selected accounts on files and subfolder except replace selected accounts on leafnodes option
-                    If ApplySubFiles = True And ReplaceafterNlevel = False And ReplaceUptoNlevel = False And ReplaceonNlevel = False And ReplaceLeafNodes = False Then
+                    'Applies if i select replace selected accounts on files, unless a level or leaf nodes routine above already took them with the subfolders
+                    If ApplySubFiles = True And (ApplySubDirs = False Or (ReplaceafterNlevel = False And ReplaceUptoNlevel = False And ReplaceonNlevel = False And ReplaceLeafNodes = False)) Then
                         RemoveFileSelectedReplaceAccountswithApplySubFiles(SharingFolder)
                     End If
 
