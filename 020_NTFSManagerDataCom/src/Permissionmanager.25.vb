@@ -142,9 +142,9 @@ Partial Public Class PermissionManager
                 currentFileAcl = File.GetAccessControl(FileName, AccessControlSections.Access)
                 For Each existingRule In currentFileAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     ' Stripping rights can leave an entry holding only Synchronize. This pass
-                    ' removes any explicit entry whose rights are exactly Synchronize. It matches
-                    ' on rights alone, so it applies to every identity, not only orphaned ones.
-                    If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
+                    ' removes any explicit entry of an orphaned SID whose rights are exactly
+                    ' Synchronize.
+                    If existingRule.IsInherited = False And OrphanedSID.Contains(existingRule.IdentityReference.ToString) And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
                         _Rule3 = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                         currentFileAcl.RemoveAccessRule(_Rule3)
                         blnRecheckInheritance = True
