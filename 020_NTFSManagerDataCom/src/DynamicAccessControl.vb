@@ -14,8 +14,9 @@ Namespace DynamicAccessControl
         ''' </summary>
         Public Sub GetAppliedCAPonFolders(ByVal FolderPath As String, ByRef AppliedCAP As String)
             AppliedCAP = String.Empty
+            Dim rs As Runspace = Nothing
             Try
-                Dim rs As Runspace = RunspaceFactory.CreateRunspace()
+                rs = RunspaceFactory.CreateRunspace()
                 rs.Open()
                 rs.SessionStateProxy.SetVariable("folderPath", FolderPath)
                 Dim pipeLine1 As Pipeline = rs.CreatePipeline()
@@ -27,6 +28,10 @@ Namespace DynamicAccessControl
                 Next
             Catch ex As Exception
                 NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "DataCom-Dynamic Access Control", "GetAppliedCAPonFolders")
+            Finally
+                If rs IsNot Nothing Then
+                    rs.Dispose()
+                End If
             End Try
         End Sub
 
@@ -71,18 +76,19 @@ Namespace DynamicAccessControl
 
         Private Function InvokeDACScript(ByVal DomainController As String, ByVal PolicyName As String, ByVal RuleName As String, ByVal Script As String) As List(Of String)
             Dim result As New List(Of String)
-            Dim rs As Runspace = RunspaceFactory.CreateRunspace()
-            rs.Open()
-            rs.SessionStateProxy.SetVariable("dc", DomainController)
-            rs.SessionStateProxy.SetVariable("cap", PolicyName)
-            rs.SessionStateProxy.SetVariable("car", RuleName)
-            Dim pipeLine1 As Pipeline = rs.CreatePipeline()
-            pipeLine1.Commands.AddScript(Script)
-            Dim output As Collection(Of PSObject) = pipeLine1.Invoke()
-            rs.Close()
-            For Each item As PSObject In output
-                If item IsNot Nothing Then result.Add(item.ToString())
-            Next
+            Using rs As Runspace = RunspaceFactory.CreateRunspace()
+                rs.Open()
+                rs.SessionStateProxy.SetVariable("dc", DomainController)
+                rs.SessionStateProxy.SetVariable("cap", PolicyName)
+                rs.SessionStateProxy.SetVariable("car", RuleName)
+                Dim pipeLine1 As Pipeline = rs.CreatePipeline()
+                pipeLine1.Commands.AddScript(Script)
+                Dim output As Collection(Of PSObject) = pipeLine1.Invoke()
+                rs.Close()
+                For Each item As PSObject In output
+                    If item IsNot Nothing Then result.Add(item.ToString())
+                Next
+            End Using
             Return result
         End Function
     End Class
