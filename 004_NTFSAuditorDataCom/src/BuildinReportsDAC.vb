@@ -53,8 +53,9 @@ Namespace NTFSAuditorDynamicAccesscontrol
 
         Private Function RunScript(ByVal strScript As String, ByVal strTarget As String, ByVal strFunctionName As String) As List(Of String)
             Dim lstLines As New List(Of String)
+            Dim rs As Runspace = Nothing
             Try
-                Dim rs As Runspace = RunspaceFactory.CreateRunspace()
+                rs = RunspaceFactory.CreateRunspace()
                 rs.Open()
                 rs.SessionStateProxy.SetVariable("target", strTarget)
                 Dim objPipeline As Pipeline = rs.CreatePipeline()
@@ -66,6 +67,10 @@ Namespace NTFSAuditorDynamicAccesscontrol
                 Next
             Catch ex As Exception
                 NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, ex.Message, "DataCom-Dynamic Access Control", strFunctionName)
+            Finally
+                If rs IsNot Nothing Then
+                    rs.Dispose()
+                End If
             End Try
             Return lstLines
         End Function
