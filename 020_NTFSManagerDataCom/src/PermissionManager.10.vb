@@ -143,9 +143,10 @@ Partial Public Class PermissionManager
         Try
             objdir = New DirectoryInfo(FolderPath)
             SetStausTextnew(LTStatus, "", "Collecting permissions report...", "")
-            ' With no subfolders, this folder's own explicit rules are collected directly.
+            ' The selected folder's own rules are collected by the caller, so a folder without
+            ' subfolders adds nothing here.
             If objdir.GetDirectories.Count = 0 Then
-                CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
+                If FolderPath <> currentSharedPath Then CheckPatternAndCollectRevokeAccount(FolderPath, strCurrentPage)
             Else
                 For Each objfol In objdir.GetDirectories
                     sPath = objfol.FullName

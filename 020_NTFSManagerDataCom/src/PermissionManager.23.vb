@@ -314,6 +314,7 @@ Partial Public Class PermissionManager
     ''' </summary>
     Private Sub CheckPatternAndCollectRevokeAccount(ByVal filePath As String, ByVal selection As String)
         Dim startString, endString, pathName As String
+        Dim blnCollected As Boolean = False
         Try
             ' With no filters at all, every folder reaching this point is collected. A selection
             ' matching none of the three names collects nothing.
@@ -326,14 +327,13 @@ Partial Public Class PermissionManager
                     ProcessOrphanedAccountDirPermission(filePath)
                 End If
             Else
-                ' Prefixes and suffixes are combined as alternatives. Each matching entry triggers
-                ' its own collect call, so a path matching two prefixes, or both a prefix and a
-                ' suffix, is collected that many times.
+                ' Prefixes and suffixes are combined as alternatives. A path is collected once,
+                ' however many of them it matches.
                 If SearchStartStringList.Count <> 0 Then
                     For Each startString In SearchStartStringList
                         pathName = GetPathNameFromUNCPath(filePath)
                         ' The comparison ignores case, so a prefix of "Data" also matches "DATA".
-                        If pathName.StartsWith(startString, StringComparison.InvariantCultureIgnoreCase) Then
+                        If blnCollected = False AndAlso pathName.StartsWith(startString, StringComparison.InvariantCultureIgnoreCase) Then
                             If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
                                 CollectSelectedAccountDirPermissions(filePath)
                             ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
@@ -341,13 +341,14 @@ Partial Public Class PermissionManager
                             ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
                                 ProcessOrphanedAccountDirPermission(filePath)
                             End If
+                            blnCollected = True
                         End If
                     Next
                 End If
                 If SearchEndStringList.Count <> 0 Then
                     For Each endString In SearchEndStringList
                         pathName = GetPathNameFromUNCPath(filePath)
-                        If (pathName.EndsWith(endString, StringComparison.InvariantCultureIgnoreCase)) Then
+                        If blnCollected = False AndAlso pathName.EndsWith(endString, StringComparison.InvariantCultureIgnoreCase) Then
                             If String.Equals(selection, "SearchselectedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
                                 CollectSelectedAccountDirPermissions(filePath)
                             ElseIf String.Equals(selection, "Searchselectedpath", StringComparison.InvariantCultureIgnoreCase) Then
@@ -355,6 +356,7 @@ Partial Public Class PermissionManager
                             ElseIf String.Equals(selection, "SearchOrphanedAccountpath", StringComparison.InvariantCultureIgnoreCase) Then
                                 ProcessOrphanedAccountDirPermission(filePath)
                             End If
+                            blnCollected = True
                         End If
                     Next
                 End If
@@ -406,8 +408,7 @@ Partial Public Class PermissionManager
     ''' <summary>
     ''' Only leaf folders, those with no subfolders, are collected. The folders above them are
     ''' walked but never checked. For example, with share\A\B and share\C, B and C are collected,
-    ''' while A and the share are not. A start folder with no subfolders is itself a leaf and is
-    ''' collected.
+    ''' while A and the share are not; the share itself is collected by the caller.
     ''' </summary>
     Private Sub TraverseDirstoCollectRevokeAccountfromLeafNodes(ByVal directorypath As String, ByVal selection As String, ByVal applyfilepermission As Boolean)
         Dim subDirectoriesEntries As String()
@@ -417,7 +418,7 @@ Partial Public Class PermissionManager
             subDirectoriesEntries = Directory.GetDirectories(directorypath)
             If subDirectoriesEntries.Count = 0 Then
                 SetStausTextnew(GetPathNameFromUNCPath(directorypath), "", "Collecting permissions report...", "")
-                CheckPatternAndCollectRevokeAccount(directorypath, selection)
+                If directorypath <> currentSharedPath Then CheckPatternAndCollectRevokeAccount(directorypath, selection)
                 If applyfilepermission Then
                     ' TraverseFilestoRevokeAccount recurses too, but a leaf has no subfolders, so
                     ' only this folder's files are read.
@@ -517,7 +518,7 @@ Partial Public Class PermissionManager
     ''' <summary>
     ''' Same shape as the depth-limited revoke. Subfolders go through
     ''' ProcessFoldersUptoNlevelstoCollectRevokePermissions with Subfolderlevel first, then the
-    ''' share itself through the prefix and suffix filters, then the share's own files.
+    ''' share's own files; the share itself is collected by the caller.
     ''' </summary>
     Private Sub TraverseShareforSpecificleveltoCollectRevokeAccount(ByVal sharepath As String, ByVal selection As String, ByVal applyfilepermission As Boolean)
         Try
@@ -531,11 +532,8 @@ Partial Public Class PermissionManager
                     'Check And Process all subdirectory
                     ProcessFoldersUptoNlevelstoCollectRevokePermissions(folderpath, selection, Subfolderlevel, applyfilepermission)
                 Next
-                'Process Each directory
                 SetStausTextnew(GetPathNameFromUNCPath(sharepath), "", "Collecting permissions report...", "")
-                CheckPatternAndCollectRevokeAccount(sharepath, selection)
-                ' The share's files are collected whenever applyfilepermission is set, whether or
-                ' not the share path passed the filters above.
+                ' The share's files are collected whenever applyfilepermission is set.
                 If applyfilepermission Then
                     For Each fi As FileInfo In dirinfo.GetFiles()
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Collecting permissions report...", "")
@@ -549,9 +547,7 @@ Partial Public Class PermissionManager
                     Next
                 End If
             Else
-                'Process Each directory
                 SetStausTextnew(GetPathNameFromUNCPath(sharepath), "", "Collecting permissions report...", "")
-                CheckPatternAndCollectRevokeAccount(sharepath, selection)
                 If applyfilepermission Then
                     For Each fi As FileInfo In dirinfo.GetFiles()
                         SetStausTextnew(GetPathNameFromUNCPath(fi.FullName), "", "Collecting permissions report...", "")

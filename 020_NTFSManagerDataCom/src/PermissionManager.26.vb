@@ -183,7 +183,7 @@ Partial Public Class PermissionManager
                     Traverse_DirPermission(FolderName)
                 Next
             Else
-                ProcessOrphanedAccountDirPermission(path)
+                If path <> currentSharedPath Then ProcessOrphanedAccountDirPermission(path)
             End If
         Catch Ex As Exception
             IsErrorFreeStatus = False

@@ -115,8 +115,10 @@ Partial Public Class PermissionManager
 
             For Each strPath In SharedFolderList
                 ' strSelectedPath keeps the top-level selection so status text from the nested
-                ' walks still shows which selected path is being processed.
+                ' walks still shows which selected path is being processed. currentSharedPath
+                ' lets the walks leave this folder itself to the direct collection after them.
                 strSelectedPath = strPath
+                currentSharedPath = strPath
                 SetStausTextnew(strSelectedPath, "", "Collecting permissions report...", "")
                 If Directory.Exists(strPath) = True Then
 
@@ -300,6 +302,7 @@ Partial Public Class PermissionManager
             ZapDataTable()
             For Each strPath In SharedFolderList
                 strSelectedPath = strPath
+                currentSharedPath = strPath
                 SetStausTextnew(strSelectedPath, "", "Collecting permissions report...", "")
                 If Directory.Exists(strPath) = True Then
                     If ApplyLeafNodes = True Then
