@@ -425,8 +425,8 @@ Imports NTFSSecurityManagementSuiteCommon
         rsEnumeration = Nothing
 
         With lobj_DataHandler
-            ' The result is set to True before any check. Every early Exit Function below,
-            ' including a failed recordset open, returns True. Only Cancel in the dialog returns
+            ' The result is set to True before any check. Every early exit below, including a
+            ' failed recordset open, returns True. Only Cancel in the dialog returns
             ' False.
             CollectCustomizedShares = True
 
@@ -482,13 +482,13 @@ StartCollector:
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
                 ' Each "where 1=2" query returns no rows but carries the table's columns. The
                 ' collector gets these empty recordsets to append to. All of them share lobj_CN,
-                ' which is closed last after collection.
-                If GetSQLRecordSet(lobj_CN, lobj_RS, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, lobj_rs1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, rsShareothers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, rsStatus, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then Exit Function
+                ' which is closed last after collection, or at CloseCollector when an open fails.
+                If GetSQLRecordSet(lobj_CN, lobj_RS, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, lobj_rs1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, rsShareothers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, rsStatus, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo CloseCollector
 
-                If GetSQLRecordSet(lobj_CN, rsErrorInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then Exit Function
+                If GetSQLRecordSet(lobj_CN, rsErrorInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo CloseCollector
                 ' Scan option 1 takes hosts from tblDomainSummaryHostsList, and 2 takes hosts from
                 ' tblProfileComputerList for the named profile. With 0 the enumeration recordset
                 ' stays Nothing.
@@ -498,7 +498,7 @@ StartCollector:
                     ElseIf (AScanOption = 2) Then
                         lstrQuery = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblProfileComputerList] where [Domain Name]=" & Quotes(.GStr_Domain) & " AND [Profile Name]=" & Quotes(strScanProfileName)
                     End If
-                    If GetSQLRecordSet(lobj_CN, rsEnumeration, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), lstrQuery) = False Then Exit Function
+                    If GetSQLRecordSet(lobj_CN, rsEnumeration, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), lstrQuery) = False Then GoTo CloseCollector
                 End If
 
 
@@ -540,6 +540,17 @@ StartCollector:
 ' Shows the error text and returns whatever result was set before the failure, usually True.
 errHandler:
         MsgBox(Err.Description, , "Domain - Collect")
+' Releases the SQL recordsets and the connection left open by a failed open or an error.
+CloseCollector:
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            CloseRecordsetEx(lobj_RS)
+            CloseRecordsetEx(lobj_rs1)
+            CloseRecordsetEx(rsShareothers)
+            CloseRecordsetEx(rsStatus)
+            CloseRecordsetEx(rsErrorInfo)
+            CloseRecordsetEx(rsEnumeration)
+            CloseDBConnectionEx(lobj_CN)
+        End If
     End Function
 
     ''' <summary>
@@ -652,13 +663,13 @@ StartCollector:
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
                 ' Each "where 1=2" query returns no rows but carries the table's columns, so the
                 ' collector can append to it. All of them share lobj_CN, which is closed after
-                ' GetDomainDetails.
-                If GetSQLRecordSet(lobj_CN, lobj_RS, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, lobj_rs1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, rsShareothers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then Exit Function
-                If GetSQLRecordSet(lobj_CN, rsStatus, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then Exit Function
+                ' GetDomainDetails, or at CloseCollector when an open fails.
+                If GetSQLRecordSet(lobj_CN, lobj_RS, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDisk] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, lobj_rs1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblDiskSecurity] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, rsShareothers, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblOther] where 1=2") = False Then GoTo CloseCollector
+                If GetSQLRecordSet(lobj_CN, rsStatus, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus] where 1=2") = False Then GoTo CloseCollector
 
-                If GetSQLRecordSet(lobj_CN, rsErrorInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then Exit Function
+                If GetSQLRecordSet(lobj_CN, rsErrorInfo, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError] where 1=2") = False Then GoTo CloseCollector
                 ' Scan option 1 takes hosts from tblDomainSummaryHostsList, and 2 takes hosts from
                 ' tblProfileComputerList for the named profile. With 0 the enumeration recordset
                 ' stays Nothing.
@@ -668,7 +679,7 @@ StartCollector:
                     ElseIf (AScanOption = 2) Then
                         lstrQuery = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblProfileComputerList] where [Domain Name]=" & Quotes(.GstrCustomDomainName) & " AND [Profile Name]=" & Quotes(strScanProfileName)
                     End If
-                    If GetSQLRecordSet(lobj_CN, rsEnumeration, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), lstrQuery) = False Then Exit Function
+                    If GetSQLRecordSet(lobj_CN, rsEnumeration, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), lstrQuery) = False Then GoTo CloseCollector
                 End If
 
 
@@ -711,6 +722,17 @@ StartCollector:
 ' Shows the error text and returns whatever result was set before the failure, usually True.
 errHandler:
         MsgBox(Err.Description, , "Domain - Collect")
+' Releases the SQL recordsets and the connection left open by a failed open or an error.
+CloseCollector:
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            CloseRecordsetEx(lobj_RS)
+            CloseRecordsetEx(lobj_rs1)
+            CloseRecordsetEx(rsShareothers)
+            CloseRecordsetEx(rsStatus)
+            CloseRecordsetEx(rsErrorInfo)
+            CloseRecordsetEx(rsEnumeration)
+            CloseDBConnectionEx(lobj_CN)
+        End If
     End Function
     ''' <summary>
     ''' Returns True when the remote Uninstall key can be opened or an interactive connection to
@@ -834,7 +856,11 @@ errHandler:
                 ' permission rows.
                 Select Case Replace(.GStr_Tab, "Resources-", "")
                     Case "Folders"
-                        Str_GroupBy = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], [Inherited], [Apply To]"
+                        If (ListOption = "Contents") Then
+                            Str_GroupBy = " GROUP BY [Folder Name], [Folder Path]"
+                        Else
+                            Str_GroupBy = " GROUP BY [Share Name], [Folder Path], [Sub-Folders], [Owner], [User Name], [Security], [Inherited], [Apply To]"
+                        End If
                     Case "Files"
                         Str_GroupBy = " GROUP BY [Share Name], [Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner], [User Name], [Security], [Inherited], [Apply To], [SNo]"
                     Case Else
@@ -964,6 +990,13 @@ StartCollector1:
             ' HideIdenticalPermissions must be set before this call, because they are read only
             ' here.
             lobj_data.GetFolderDetails(.GStr_Host, .CollectionKey, ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, Str_DbName)
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                CloseRecordsetEx(lobj_RS)
+                CloseRecordsetEx(lobj_rs1)
+                CloseRecordsetEx(lobj_rsStatus)
+                CloseRecordsetEx(lobj_rsErrorInfo)
+                CloseDBConnectionEx(lobj_CN)
+            End If
 
             lobj_data = Nothing
 
@@ -1079,6 +1112,13 @@ StartCollector:
             ' ListOfShares, Enumerate, SubFolderLevel and HideIdenticalPermissions must be set
             ' before this call.
             lobj_data.GetFileDetails(.GStr_Host, .CollectionKey, ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, Str_DbName)
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                CloseRecordsetEx(lobj_RS)
+                CloseRecordsetEx(lobjr_sshares)
+                CloseRecordsetEx(rsStatus)
+                CloseRecordsetEx(rsErrorInfo)
+                CloseDBConnectionEx(lobj_CN)
+            End If
 
             lobj_data = Nothing
 
