@@ -174,18 +174,19 @@ Partial Public Class Reports
                         For Each Item As String In ShareFolders
 
                             'Share
-                            If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None Then
+                            If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None And WndHandle > 0 Then
                                 ' The prompt appears at most once per call, for the first
-                                ' share or folder met with "C". dlgResult is never reset, so an
-                                ' answer carries over to later entries. Before any prompt it holds
-                                ' None, and entries are added.
+                                ' share or folder met with "C", and only with a positive
+                                ' WndHandle. dlgResult is never reset, so an answer carries over
+                                ' to later entries. Before any prompt it holds None, and entries
+                                ' are added.
                                 dlgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                             End If
 
                             ' The Yes branch and the fall-through branch add identical entries.
                             ' Only a No with a positive WndHandle differs: it leaves the Sub,
                             ' discarding the entries gathered so far and running no report. With
-                            ' WndHandle zero or below, No does not stop collection.
+                            ' WndHandle zero or below, no prompt is shown and every entry is added.
                             If dlgResult = System.Windows.Forms.DialogResult.Yes And WndHandle > 0 Then
                                 ' CountOUs is a Short, so a 32768th entry overflows and the error
                                 ' handler takes over.
@@ -259,7 +260,7 @@ Partial Public Class Reports
                         Next
                     Else
 
-                        If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None Then
+                        If StartTime = "C" And dlgResult = System.Windows.Forms.DialogResult.None And WndHandle > 0 Then
                             dlgResult = MessageBox.Show("The previous data collection was canceled." & vbCrLf & "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                         End If
 
