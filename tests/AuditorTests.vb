@@ -45,6 +45,25 @@ Public Class AuditorTests
     End Sub
 
     <Fact>
+    Public Sub FileOwnershipReportListsTheStoredFiles()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Reports")
+        objData.GStr_Tab = "Reports-Report210"
+        Dim objReports As New Reports()
+        objReports.GObj_DataHandler = objData
+
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        objConnection.Execute("Insert into [tblFiles-UserGroups] ([Full Path], [Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner]) values ('\\SRV\data\hr', '\\SRV\data\hr', 'plan.txt', 'File', 'admin')")
+        Dim objRecords As Object = objConnection.Execute(objReports.Query)
+        Assert.False(objRecords.EOF)
+        Assert.Equal("plan.txt", objRecords.Fields("Folder/File Name").Value)
+        objConnection.Close()
+    End Sub
+
+    <Fact>
     Public Sub ReportCatalogueSortsPermissionReportsIntoTheirCategory()
         Dim objReports As New Reports()
         Assert.Equal(2S, objReports.GetReportCategoryIDForReport("Report222"))
