@@ -371,7 +371,7 @@ Imports NTFSSecurityManagementSuiteCommon
                 Case "Domains-Applications"
                     Str_OrderBy = " order by [Host Name],[Application Name],[Installed Date]"
                 Case "Domains-Summary"
-                    Str_OrderBy = "order by [Host Name],[Attribute]"
+                    Str_OrderBy = " order by [Host Name],[Attribute]"
             End Select
         End Get
     End Property
