@@ -507,6 +507,13 @@ Namespace ADODB
             _adding = False
         End Sub
 
+        ''' <summary>adEditNone (0), adEditInProgress (1) while a field is changed, or adEditAdd (2) after AddNew.</summary>
+        Public ReadOnly Property EditMode As Integer
+            Get
+                Return If(_edit Is Nothing, 0, If(_adding, 2, 1))
+            End Get
+        End Property
+
         Public Sub Delete()
             CheckUpdatable()
             If _pos >= _rows.Count OrElse _deleted Then Throw NoCurrentRecord()
