@@ -110,7 +110,7 @@ Public Class AuditorJobsTests
         Dim tmrDrive As New Timer With {.Interval = 300}
         AddHandler tmrDrive.Tick, Sub()
                                       For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing OrElse frmOpen.GetType().Namespace = "System.Windows.Forms" Then Continue For
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse frmOpen.MdiParent IsNot Nothing OrElse frmOpen.GetType().Namespace = "System.Windows.Forms" OrElse Not TestData.IsLoaded(frmOpen) Then Continue For
                                           tmrDrive.Stop()
                                           frmDriven = frmOpen
                                           drive(frmOpen)

@@ -53,7 +53,7 @@ Public Class CommonJobsTests
         Dim tmrDrive As New Timer With {.Interval = 300}
         AddHandler tmrDrive.Tick, Sub()
                                       For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible Then Continue For
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse Not TestData.IsLoaded(frmOpen) Then Continue For
                                           If Not blnDriven AndAlso frmOpen.GetType().Name = strFormType Then
                                               blnDriven = True
                                               drive(frmOpen)

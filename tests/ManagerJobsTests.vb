@@ -78,7 +78,7 @@ Public Class ManagerJobsTests
         Dim tmrSteps As New Timer With {.Interval = 300}
         AddHandler tmrSteps.Tick, Sub()
                                       For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse lstDriven.Contains(frmOpen) OrElse Not frmOpen.Modal Then Continue For
+                                          If frmOpen Is frmMain OrElse Not frmOpen.Visible OrElse lstDriven.Contains(frmOpen) OrElse Not frmOpen.Modal OrElse Not TestData.IsLoaded(frmOpen) Then Continue For
                                           lstDriven.Add(frmOpen)
                                           ' A progress dialog runs its job and closes itself.
                                           If frmOpen.GetType().Name.Contains("Progress") Then Continue For

@@ -52,6 +52,13 @@ Friend Module TestData
         Next
     End Sub
 
+    ' Whether a form's Load has ended. Mono makes a form Visible before its Load runs, and a Load
+    ' that shows a status dialog lets the tests' timers tick inside it: a form driven or hidden
+    ' there stays open after its Load. Mono's own is_loaded field tells.
+    Friend Function IsLoaded(ByVal frmOpen As Form) As Boolean
+        Return CBool(GetType(Form).GetField("is_loaded", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmOpen))
+    End Function
+
     ' The table names of an Access file, through ADOX.
     Friend Function TableNames(ByVal strDbFile As String) As List(Of String)
         Dim lstNames As New List(Of String)
