@@ -72,6 +72,7 @@ Public Class DataUtilities
             ' Each item is replaced by its first non-empty piece between the removal characters:
             ' "[abc]" gives "abc", "x[y]" gives "x".
             For i = 0 To (listArr.Count - 1)
+                If listArr(i).Trim().Length > 0 Then listArr(i) = listArr(i).TrimStart()
                 arrOFValues(i) = RemoveNonAlphaCharacters(listArr(i), arrBoundedRemovalChars)
             Next
 
@@ -100,7 +101,7 @@ Public Class DataUtilities
         Dim tmpString As String = strWord
         ' Nothing or empty input is left unchanged.
         If String.IsNullOrEmpty(tmpString) = False Then
-            tmpString.Trim()
+            If tmpString.Trim().Length > 0 Then tmpString = tmpString.Trim()
             ' The rest is lowered, so "hELLO" becomes "Hello".
             tmpString = tmpString.ToLower()
             Dim chFirstLetter As Char = tmpString.Chars(0)
@@ -191,6 +192,7 @@ Public Class DataUtilities
 
             'Get Type
             GetSidUsage(sidType, Type)
+            Return AcctB <> 0
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, strClass, "TranslateAccountSid")
