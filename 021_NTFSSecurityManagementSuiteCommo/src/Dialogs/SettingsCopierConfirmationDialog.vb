@@ -37,7 +37,9 @@ Namespace Dialogs
 			InitializeComponent()
 			' Takes the 16x16 image of the system question icon, which is drawn at that size
 			' inside the larger picture box.
-			Me.QueryTypePictureBox.Image = New Icon(SystemIcons.Question, 16, 16).ToBitmap()
+			Using questionIcon As New Icon(SystemIcons.Question, 16, 16)
+				Me.QueryTypePictureBox.Image = questionIcon.ToBitmap()
+			End Using
 
 		End Sub
 	End Class
