@@ -110,6 +110,7 @@ Public Class ExcelExport1
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, ModuleName, "CreateSpreadsheetWorkbook")
+            Throw
         End Try
     End Sub
     Public Sub CreateSpreadsheetWorkbook(ByVal filepath As String)
@@ -145,6 +146,7 @@ Public Class ExcelExport1
 
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, ModuleName, "CreateSpreadsheetWorkbook")
+            Throw
         End Try
 
     End Sub
