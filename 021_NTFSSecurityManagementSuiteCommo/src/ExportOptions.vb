@@ -34,7 +34,7 @@ Public Class ExportOptions
 				cmbFileType.Items.Add("HTML")
 				cmbFileType.Items.Add("CSV")
 				cmbFileType.Items.Add("XLS")
-				If _exporSettingsInfo.IsSQLExportSupported = False Then
+				If _exporSettingsInfo.IsSQLExportSupported = True Then
 					cmbFileType.Items.Add("SQL")
 				End If
 			Else
@@ -357,6 +357,9 @@ Public Class ExportOptions
 		Finally
 
 			If Not gl_cn Is Nothing Then
+				If gl_cn.state = 1 Then 'adStateOpen
+					gl_cn.close()
+				End If
 				gl_cn = Nothing
 			End If
 
