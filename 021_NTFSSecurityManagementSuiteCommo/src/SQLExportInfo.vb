@@ -917,13 +917,13 @@ errHandler:
                     SQlBLKCopy.BatchSize = 1000
                     SQlBLKCopy.WriteToServer(ResultTable)
                 End If
-                TerminateSQlConnection(SqlConnection)
             Catch ex As Exception
                 WriteToLog(Err().Number, Err().Description, MODULE_NAME, "ExportTOSQLUsingBULKCopy1")
             Finally
                 If SQlBLKCopy IsNot Nothing Then
                     SQlBLKCopy.Close()
                 End If
+                TerminateSQlConnection(SqlConnection)
             End Try
         Catch ex As Exception
             WriteToLog(Err().Number, Err().Description, MODULE_NAME, "ExportDataTableTOSQL")
@@ -994,13 +994,13 @@ errHandler:
 
 
                 End If
-                TerminateSQlConnection(SqlConnection)
             Catch ex As Exception
                 WriteToLog(Err().Number, Err().Description, MODULE_NAME, "ExportDataGridContentsToSQL")
             Finally
                 If SQlBLKCopy IsNot Nothing Then
                     SQlBLKCopy.Close()
                 End If
+                TerminateSQlConnection(SqlConnection)
             End Try
         Catch ex As Exception
             WriteToLog(Err().Number, Err().Description, MODULE_NAME, "ExportDataTableTOSQL")
@@ -1191,8 +1191,8 @@ errHandler:
         Dim ResultSQLCommand As SqlCommand
         Dim ReportSQLReader As SqlDataReader
 
-        Dim ADSqlConnection As SqlConnection
-        Dim SqlConnection As SqlConnection
+        Dim ADSqlConnection As SqlConnection = Nothing
+        Dim SqlConnection As SqlConnection = Nothing
         Dim _IRowCount As Integer
         Try
 
@@ -1251,10 +1251,11 @@ errHandler:
                     End Try
                 Next
             End If
-            TerminateSQlConnection(ADSqlConnection)
-            TerminateSQlConnection(SqlConnection)
         Catch ex As Exception
             WriteToLog(Err().Number, Err().Description, MODULE_NAME, "ExportTOSQLinInteractiveMode")
+        Finally
+            TerminateSQlConnection(ADSqlConnection)
+            TerminateSQlConnection(SqlConnection)
         End Try
     End Sub
     ''' <summary>
