@@ -445,9 +445,9 @@ Public Class frmEnumeration
                 ' logon both profile-saving branches below are skipped.
                 strPassword = CredentialCache.DefaultNetworkCredentials.Password
             Else
-                ' Surrounding spaces are trimmed from the typed password before binding. This
-                ' matches the trimmed emptiness check in ValidateContextDetails.
-                strPassword = txtPassword.Text.Trim
+                ' The typed password is used exactly as entered. ValidateContextDetails has
+                ' already rejected a whitespace-only password.
+                strPassword = txtPassword.Text
             End If
 
 
