@@ -148,6 +148,7 @@ Partial Public Module mGlob
                 Next
             End If
             For Each DC As IO.DirectoryInfo In source.GetDirectories
+                If String.Compare(DC.FullName.TrimEnd("\"c), New DirectoryInfo(CommonUserDataPath).FullName.TrimEnd("\"c), StringComparison.InvariantCultureIgnoreCase) = 0 Then Continue For
                 Try
                     ' Each subfolder is created, or reused if it already exists, under the
                     ' destination before recursing into it, so the tree shape is preserved.
