@@ -139,7 +139,7 @@ Partial Public Module mGlob
 	End Function
 
 	''' <summary>
-	''' Any value outside 1 to 8 yields "".
+	''' Any value outside 1 to 9 yields "".
 	''' </summary>
 	Public Sub GetSidUsage(ByVal iType As Long, ByRef SidType As String)
 		Try
@@ -158,8 +158,10 @@ Partial Public Module mGlob
 				Case 6
 					SidType = "Deleted Account"
 				Case 7
-					SidType = "Unknown"
+					SidType = "Invalid"
 				Case 8
+					SidType = "Unknown"
+				Case 9
 					SidType = "Computer"
 				Case Else
 					SidType = ""
@@ -303,6 +305,22 @@ Partial Public Module mGlob
 									Else
 										ATree.Nodes.Add("D" & lDomainName & "\" & SQLRs("Host Name").value, SQLRs("Host Name").value, AStr_SelPict, AStr_SelPict).Tag = "server"
 									End If
+								ElseIf lServer = "Server" Then
+									If Not ANodeDomain Is Nothing Then
+										If ANodeDomain.Nodes.ContainsKey(SC_KEY) = False Then
+											lTreenode = ANodeDomain.Nodes.Add(SC_KEY, SC_TEXT)
+											lTreenode.Tag = SC_KEY
+										End If
+										If ANodeDomain.Nodes.Item(SC_KEY).Nodes.ContainsKey("D" & ANodeDomain.Text & "\" & SQLRs("Host Name").value) = False Then
+											lTreenode = ANodeDomain.Nodes.Item(SC_KEY).Nodes.Add("D" & ANodeDomain.Text & "\" & SQLRs("Host Name").value, SQLRs("Host Name").value, AStr_SelPict, AStr_SelPict)
+											lTreenode.Tag = "server"
+											If ABWithSelectedPicture = True Then
+												lTreenode.SelectedImageKey = "greencomputersel"
+											End If
+										End If
+									Else
+										ATree.Nodes.Add("D" & lDomainName & "\" & SQLRs("Host Name").value, SQLRs("Host Name").value, AStr_SelPict, AStr_SelPict).Tag = "server"
+									End If
 								Else
 									If Not ANodeDomain Is Nothing Then
 										If ANodeDomain.Nodes.ContainsKey(WK_KEY) = False Then
@@ -339,6 +357,16 @@ Partial Public Module mGlob
 				CloseDBConnectionEx(SQLLocal)
 			End If
 		Catch ex As Exception
+			Try
+				If ADConnectionManager.BackEndDatabase = backendDatabase.MSAccess Then
+					If bOpenRS Then CloseRecordset(SQLRs, True)
+					CloseConnection(SQLLocal)
+				Else
+					If bOpenRS Then CloseRecordsetEx(SQLRs)
+					CloseDBConnectionEx(SQLLocal)
+				End If
+			Catch
+			End Try
 			If SQLLocal IsNot Nothing Then
 				SQLLocal = Nothing
 			End If
