@@ -391,6 +391,7 @@ Module modComparison
                             keyName = m_PrimaryKeys(index)
                             If Not keyName Is Nothing Then
                                 containsKeys = data.Tables(0).Columns.Contains(keyName)
+                                If Not containsKeys Then Exit For
                             End If
                         Next
                     End If
@@ -536,7 +537,7 @@ Module modComparison
         Dim row As DataRow
         Dim rowIndex As Integer
         Dim isWritten As Boolean = False
-        Dim writer As System.IO.StreamWriter
+        Dim writer As System.IO.StreamWriter = Nothing
         Dim table As DataTable
         Dim columnCount As Integer
         Dim rowCount As Integer
@@ -592,7 +593,7 @@ Module modComparison
                                 ' value in the DataSet, so a grid bound to it shows the new
                                 ' format.
                                 reportDate = CDate(row.Item(1))
-                                row.Item(1) = Format(reportDate, "dddd, MMM d yyyy HH:mm:ss tt")
+                                row.Item(1) = Format(reportDate, "dddd, MMM d yyyy hh:mm:ss tt")
                                 cellValue = row.Item(1)
                             End If
                             If columnIndex <= columnCount Then
@@ -615,6 +616,10 @@ Module modComparison
         Catch ex As Exception
             isWritten = False
             System.Windows.Forms.MessageBox.Show(ex.Message, "WriteToCsv")
+        Finally
+            If Not writer Is Nothing Then
+                writer.Close()
+            End If
         End Try
         Return isWritten
     End Function
@@ -1098,6 +1103,9 @@ Module modComparison
         Dim query As String = BuildComparisonQuery(outputFileName, ComparisonType.Modified)
         FillComparisonData(m_ModifiedData, query)
         Dim resultData As New DataSet
+        If m_ModifiedData Is Nothing OrElse m_ModifiedData.Tables.Count = 0 Then
+            Exit Sub
+        End If
         m_ReportGrid.DataSource = m_ModifiedData.Tables(0)
         HighlightPrimaryKeys(m_ReportGrid, m_PrimaryKeys)
         HighlightModifiedValues(m_ReportGrid)
@@ -1610,10 +1618,10 @@ Module modComparison
                 If m_ComparisonResult.Tables("Modified").Rows.Count > 0 Then
                     For Each row In m_ComparisonResult.Tables("Modified").Rows
                         If row.Item(_FILE_PATH_COLUMN_ALIAS) = IO.Path.GetDirectoryName(AbsoluteReferenceFile) Then
-                            referenceValues.Add(row(propertyName))
+                            referenceValues.Add(row(propertyName).ToString)
                             referenceItems.Add(row(2).ToString)
                         Else
-                            comparedValues.Add(row(propertyName))
+                            comparedValues.Add(row(propertyName).ToString)
                             comparedItems.Add(row(2).ToString)
                         End If
                     Next
