@@ -216,6 +216,9 @@ Friend Class BrowseComputersForm
             Me.Close()
 
         Catch objex
+            If Not mGlob.ISEmpty(lstrErrorLogFileName) Then
+                AppHelpers.WriteToLogFile(lstrErrorLogFileName, Err.Number, Err.Description, C_STR_PROCNAME, "TransferSelectedServers", Nothing)
+            End If
 
         End Try
 
