@@ -210,11 +210,11 @@ Partial Friend Class ComputerTreeForm
                             While Not rslocal.EOF
 
                                 StrServerType = rslocal("Server Type").value.ToString
-                                ' This branch has no "Server" case, so servers are filed under
-                                ' Workstations, unlike the rooted branch above.
+                                ' Without a root every host is added flat to the tree, whatever
+                                ' its type.
                                 If StrServerType = "DC" Then
 
-                                    If ANodeDomain Is Nothing = False Then
+                                    If ABWithRoot = True And ANodeDomain Is Nothing = False Then
 
                                         If ANodeDomain.Nodes.ContainsKey("DC") = False Then
                                             NodRoot = ANodeDomain.Nodes.Add("DC", "Domain Controllers")
@@ -244,7 +244,7 @@ Partial Friend Class ComputerTreeForm
 
                                 Else
 
-                                    If ANodeDomain Is Nothing = False Then
+                                    If ABWithRoot = True And ANodeDomain Is Nothing = False Then
 
                                         If ANodeDomain.Nodes.ContainsKey("WKC") = False Then
                                             NodRoot = ANodeDomain.Nodes.Add("WKC", "Workstations")
@@ -301,14 +301,30 @@ Partial Friend Class ComputerTreeForm
 
         Catch ex As System.Exception
 
-            ' Only the references are dropped here. Nothing is closed and no error is reported to
-            ' the caller.
-            If ConnLocal Is Nothing = False Then
-                ConnLocal = Nothing
+            ' The recordset and connection are closed and the references dropped here. No error
+            ' is reported to the caller.
+            If rslocal Is Nothing = False Then
+                Try
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
+                        NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(rslocal, True)
+                    Else
+                        NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordsetEx(rslocal)
+                    End If
+                Catch
+                End Try
+                rslocal = Nothing
             End If
 
-            If rslocal Is Nothing = False Then
-                rslocal = Nothing
+            If ConnLocal Is Nothing = False Then
+                Try
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
+                        NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(ConnLocal)
+                    Else
+                        NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(ConnLocal)
+                    End If
+                Catch
+                End Try
+                ConnLocal = Nothing
             End If
 
         Finally
