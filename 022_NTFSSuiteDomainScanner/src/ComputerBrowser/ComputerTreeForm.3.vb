@@ -78,6 +78,8 @@ Partial Friend Class ComputerTreeForm
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.CloseRecordsetEx(sqlRecordset)
                 mGlob.CloseDBConnectionEx(sqlConnection)
+                sqlRecordset = Nothing
+                sqlConnection = Nothing
             End If
             arkInfo = Nothing
         End If
@@ -256,6 +258,8 @@ Exit_Label:
         Else
             mGlob.CloseRecordsetEx(recordset)
             mGlob.CloseDBConnectionEx(connection)
+            If Not sqlRecordset Is Nothing Then mGlob.CloseRecordsetEx(sqlRecordset)
+            If Not sqlConnection Is Nothing Then mGlob.CloseDBConnectionEx(sqlConnection)
         End If
         Return result
 Err_Handler:
