@@ -178,7 +178,11 @@ L1:
             ' ** Set the selected option for report
             ' BugId:688
 
-            SetPermissionReportHostInputOption(strReportName, ReportHostInputOption, strProfileName, ScanProfileType, strSearchReportName)
+            If IsSearchReport = False Then
+                SetPermissionReportHostInputOption(strReportName, ReportHostInputOption, strProfileName, ScanProfileType, strSearchReportName)
+            Else
+                SetReportHostInputOption(strReportName, strSearchReportName, True, ReportHostInputOption, strProfileName, ScanProfileType)
+            End If
         End If
 
     End Sub
