@@ -65,6 +65,8 @@ Namespace ComputerBrowser
                     ' finished with them.
                     mGlob.CloseRecordsetEx(sqlRecordset)
                     mGlob.CloseDBConnectionEx(sqlConnection)
+                    sqlRecordset = Nothing
+                    sqlConnection = Nothing
                 End If
                 arkInfo = Nothing
             End If
@@ -172,7 +174,7 @@ Namespace ComputerBrowser
                     Do While Not recordset.EOF
                         listServerType = recordset("Server Type").value.ToString()
                         If listServerType = "DC" Then
-                            If Not domainNode Is Nothing Then
+                            If useDomainNode And Not domainNode Is Nothing Then
                                 If domainNode.Nodes.ContainsKey("DC") = False Then
                                     groupNode = domainNode.Nodes.Add("DC", "Domain Controllers")
                                     groupNode.Tag = "DC"
@@ -189,7 +191,7 @@ Namespace ComputerBrowser
                                 serverTree.Nodes.Add("D" & domainName & "\" & recordset("Host Name").value, recordset("Host Name").value, imageKey, imageKey).Tag = "server"
                             End If
                         Else
-                            If Not domainNode Is Nothing Then
+                            If useDomainNode And Not domainNode Is Nothing Then
                                 If domainNode.Nodes.ContainsKey("WKC") = False Then
                                     groupNode = domainNode.Nodes.Add("WKC", "Workstations")
                                     groupNode.Tag = "WKC"
@@ -212,6 +214,8 @@ Namespace ComputerBrowser
             End If
 
 CleanUp:
+            If Not sqlRecordset Is Nothing Then mGlob.CloseRecordsetEx(sqlRecordset)
+            If Not sqlConnection Is Nothing Then mGlob.CloseDBConnectionEx(sqlConnection)
             ' Close routines are chosen by back end to match how the connection and recordset were
             ' opened above.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
