@@ -82,6 +82,7 @@ Partial Friend Class ComputerTreeForm
                                         ' Node keys are "D" + domain + "\" + host, for example
                                         ' "DSALES\PC01".
                                         hostName = "D" & hostNames("Domain Name").value & "\" & hostNames("Host Name").value
+                                        hostNode = Nothing
                                         hostNode = treeControl.Nodes.Find(hostName, True)(0)
                                         If hostNode IsNot Nothing Then
                                             ' Clearing an existing node first lets the toggle
