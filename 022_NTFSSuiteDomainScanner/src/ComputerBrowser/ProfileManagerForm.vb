@@ -94,10 +94,10 @@ Friend Class ProfileManagerForm
             Dim selectedProfile As String
             Dim profileType As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum
             selectedProfile = VB6.GetItemString(lstProfiles, lstProfiles.SelectedIndex)
-            ' Only an item data of -1 is passed to ApplyProfile as not dirty. LoadProfiles stores
-            ' 0, New stores 1 and Edit stores 1 or 0, so every entry added by this form is applied
+            ' Only an item data of 0 is passed to ApplyProfile as not dirty. LoadProfiles stores
+            ' 0, New stores 1 and Edit stores 1 or 0, so only entries marked 1 are applied
             ' as dirty.
-            If VB6.GetItemData(lstProfiles, lstProfiles.SelectedIndex) <> -1 Then
+            If VB6.GetItemData(lstProfiles, lstProfiles.SelectedIndex) <> 0 Then
                 isDirty = True
             Else
                 isDirty = False
@@ -199,7 +199,7 @@ ErrorHandler:
                 .ShowDialog()
             End With
             frmDetails = Nothing
-            ' Both values differ from -1, so cmdApply_Click treats the entry as dirty either way.
+            ' cmdApply_Click treats 1 as dirty and 0 as not dirty.
             If mProfileObject.IsDirty Then
                 VB6.SetItemData(lstProfiles, lstProfiles.SelectedIndex, 1)
             Else
@@ -489,6 +489,7 @@ ErrorHandler:
                             ' opened.
                             CopyToComputerSavedProfileDetails(tblProfileData)
                             mGlob.CloseRecordset(recordset, True)
+                            recordsetOpened = False
                         End If
 
                         mGlob.CloseConnection(connection)
@@ -498,6 +499,12 @@ ErrorHandler:
             End With
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyComputerSavedProfileDetails", Nothing)
+            If recordsetOpened Then
+                mGlob.CloseRecordset(recordset, True)
+            End If
+            If connectionOpened Then
+                mGlob.CloseConnection(connection)
+            End If
         Finally
             connection = Nothing
             recordset = Nothing
@@ -541,6 +548,7 @@ ErrorHandler:
             mGlob.CloseSQLConnection(objConnectionComputerSavedProfileDetail, False)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyToComputerSavedProfileDetails", Nothing)
+            mGlob.CloseSQLConnection(objConnectionComputerSavedProfileDetail, False)
         Finally
             objConnectionComputerSavedProfileDetail = Nothing
             blnIsConnectioncmConnectDialogSQL = False
@@ -599,6 +607,7 @@ ErrorHandler:
                             Loop
                             CopyToComputerSavedProfiles(tblProfileData)
                             mGlob.CloseRecordset(recordset, True)
+                            recordsetOpened = False
                         End If
                         mGlob.CloseConnection(connection)
                     End If
@@ -606,6 +615,12 @@ ErrorHandler:
             End With
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyComputerSavedProfiles", Nothing)
+            If recordsetOpened Then
+                mGlob.CloseRecordset(recordset, True)
+            End If
+            If connectionOpened Then
+                mGlob.CloseConnection(connection)
+            End If
         Finally
             connection = Nothing
             recordset = Nothing
@@ -641,6 +656,7 @@ ErrorHandler:
             mGlob.CloseSQLConnection(objConnectionComputerSavedProfile, False)
         Catch ex As Exception
             AppHelpers.WriteToLogFile(ErrorLogFileName, Err.Number, Err.Description, "frmScanProfileMgr", "CopyToComputerSavedProfiles", Nothing)
+            mGlob.CloseSQLConnection(objConnectionComputerSavedProfile, False)
         Finally
             objConnectionComputerSavedProfile = Nothing
             blnIsConnectioncmConnectDialogSQL = False
