@@ -261,7 +261,7 @@ Public Class ProcessingDialog
     Public Sub ShowMarquee(ByVal blnShow As Boolean)
         If Not objProgressDlg Is Nothing Then
             If bolIsShown Then
-                objProgressDlg.pbrProgress.Style = ProgressBarStyle.Marquee
+                objProgressDlg.pbrProgress.Style = If(blnShow, ProgressBarStyle.Marquee, ProgressBarStyle.Blocks)
             End If
         End If
     End Sub
