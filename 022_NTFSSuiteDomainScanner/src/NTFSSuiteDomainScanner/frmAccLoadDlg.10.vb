@@ -48,7 +48,10 @@ Partial Public Class frmAccLoadDlg
                 NodeTok.Checked = IIf(NodeTok.Checked = True, False, True)
                 ' MouseButtons.None marks this as a click raised from code rather than from the
                 ' mouse.
+                _isUpdating = False
                 ToggleNodeChecked(tvwScanProfiles, New TreeNodeMouseClickEventArgs(NodeTok, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
+                _isUpdating = True
+                NodeTok.Checked = IIf(NodeTok.Checked = True, False, True)
             End If
         End If
         ' A "server" node whose first child carries SHARE_TAG still holds the placeholder. It is
@@ -173,10 +176,10 @@ Partial Public Class frmAccLoadDlg
                 End If
             End If
 
-            If (NodeTok.Tag = "rootscan") Then
-                Me.TraverseEachServerNodeAndEnumerateUsers(NodeTok)
-            End If
             System.Windows.Forms.Application.DoEvents()
+        End If
+        If (NodeTok.Tag = "rootscan") Then
+            Me.TraverseEachServerNodeAndEnumerateUsers(NodeTok)
         End If
 
     End Sub
@@ -225,10 +228,9 @@ Partial Public Class frmAccLoadDlg
         ' from code.
         Dim nodeIncrement As Short
         Dim oItem As TreeNode = [as].Node
-        ' From here on, a statement that fails is skipped and the handler carries on. For example,
-        ' FirstNode is Nothing on a node without children, which makes the test at the share check
-        ' fail.
-        On Error Resume Next
+        ' From here on, a statement that fails ends the handler and the error is logged. FirstNode
+        ' is Nothing on a node without children, so the share check tests it first.
+        On Error GoTo ToggleNodeChecked_Error
         If KeyboardInputIgnored = True Then Exit Sub
         ' The guard applies only to nodes with these two images. Either flag consumes exactly one
         ' toggle and clears both flags.
@@ -264,7 +266,7 @@ Partial Public Class frmAccLoadDlg
             TraverseEachServerNodeAndEnumerateUsers(oItem)
         End If
 
-        If (oItem.Tag = "server") And (oItem.FirstNode.Tag = SHARE_TAG) Then
+        If (oItem.Tag = "server") AndAlso (Not oItem.FirstNode Is Nothing) AndAlso (oItem.FirstNode.Tag = SHARE_TAG) Then
             If (oItem.Nodes.ContainsKey(SHARE_TAG)) Then
                 oItem.Nodes(SHARE_TAG).Remove()
             End If
@@ -416,6 +418,9 @@ Partial Public Class frmAccLoadDlg
                 _checkedNodeCount = _checkedNodeCount - nodeIncrement
             End If
         End If
+        Exit Sub
+ToggleNodeChecked_Error:
+        NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "ToggleNodeChecked")
     End Sub
 #End Region
 
