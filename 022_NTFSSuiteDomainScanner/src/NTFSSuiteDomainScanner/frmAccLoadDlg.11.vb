@@ -18,6 +18,7 @@ Partial Public Class frmAccLoadDlg
             ''Add all the domains to the tree
             FillTreeWithDomainsEXWithSeperator(tvwUserListServers, False, False, "unchecked", False)
         End If
+        frmEnum.Dispose()
     End Sub
     Private Sub OnNetworkSharesClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNetworkShares.Click
         'this loads Network browsing treeview
@@ -156,7 +157,7 @@ Partial Public Class frmAccLoadDlg
     ''' This runs on clicks of the servers box.
     ''' </summary>
     Private Sub OnAdDomainControllersCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkADServers.Click
-        RequireServersWhenDcAndWorkstationsUnchecked()
+        EnsureAnyAdOptionChecked()
     End Sub
 
     Private Sub ShowBrowseToolTip(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
