@@ -261,10 +261,10 @@ Partial Public Class frmAccLoadDlg
                     End If
                 End If
             End If
-            If objCurrentNode.Tag = ROOT_SCAN Then
-                TraverseEachServerNodeAndEnumerateUsers(objCurrentNode)
-            End If
             Application.DoEvents()
+        End If
+        If objCurrentNode.Tag = ROOT_SCAN Then
+            TraverseEachServerNodeAndEnumerateUsers(objCurrentNode)
         End If
         Me.Cursor = Cursors.Default
 
