@@ -12,7 +12,7 @@ Partial Public Class frmAccLoadDlg
     Inherits Form
 
     Public Sub AddDCAllAccountsListToListView(ReferenceNode As TreeNode, ByRef strServerName As String, ByRef strDBName As String, ByVal IsProfile As Boolean)
-        On Error Resume Next
+        On Error GoTo ErrHandler
         Dim strQuery As String = String.Empty
         Dim objConnection, objRecordset As Object
         objConnection = Nothing
@@ -52,7 +52,10 @@ Partial Public Class frmAccLoadDlg
             End If
         End If
 
-
+        Exit Sub
+ErrHandler:
+        WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AddDCAllAccountsListToListView")
+        CloseConnection(objConnection)
     End Sub
     Private Sub AddListViewItem(ByRef o As ListView, ByVal Cname As String, ByVal Comment As String, ByVal Nname As String)
         Dim objItem As ListViewItem = o.Items.Add(Cname, Cname, "")
@@ -69,7 +72,7 @@ Partial Public Class frmAccLoadDlg
 
     End Sub
     Public Sub AddAllWksAccountsListToListView(ReferenceNode As TreeNode, ByRef ServerName As String, ByRef strDBName As String, ByVal IsProfile As Boolean)
-        On Error Resume Next
+        On Error GoTo ErrHandler
         Dim strQuery As String = String.Empty
         Dim objConnection, objRecordset As Object
         objConnection = Nothing
@@ -111,7 +114,10 @@ Partial Public Class frmAccLoadDlg
             End If
         End If
 
-
+        Exit Sub
+ErrHandler:
+        WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AddAllWksAccountsListToListView")
+        CloseConnection(objConnection)
     End Sub
     Public Sub LoadDCAllAccountsListToListView(ByRef objgrdview As DataGridView, ByRef strServerName As String, ByRef strDBName As String)
         On Error Resume Next
