@@ -13,8 +13,8 @@ Partial Public Class frmAccLoadDlg
         Dim newnodedm As New TreeNode, newnode As New TreeNode, Strsl As String = String.Empty, rsSQLConnct As Object = Nothing, rsSQLrecordset As Object = Nothing, bConnectStatus As Boolean = False, bRecordSetStatus As Boolean = False
         Dim objARKInfo As Object
         Dim Conct As Object, Rcset As Object
-        ' The result is set True here and no later line changes it, so callers get True even after
-        ' an error or an early exit.
+        ' The result is set True here; EH sets it False after an error, while an early exit still
+        ' returns True.
         PopulateDomainTree = True
 
         ' Emptying the domain and server tables makes HasData below find no rows, so the support
@@ -63,6 +63,8 @@ Partial Public Class frmAccLoadDlg
             If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
                 CloseRecordsetEx(rsSQLrecordset)
                 CloseDBConnectionEx(rsSQLConnct)
+                rsSQLrecordset = Nothing
+                rsSQLConnct = Nothing
             End If
             objARKInfo = Nothing
         End If
@@ -98,7 +100,7 @@ Partial Public Class frmAccLoadDlg
                             End If
                             ' Each domain node is keyed by its name, so a domain already in the
                             ' tree is not added twice.
-                            If TreevList.Nodes.Item(0).Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item(0).Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
+                            If TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
                         Else
                             If TreevList.Nodes.ContainsKey("Slash") = False Then
                                 newnode = TreevList.Nodes.Add("Slash", "Domains", dts, dts)
@@ -107,7 +109,7 @@ Partial Public Class frmAccLoadDlg
                                 newnode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                                 newnode.Text &= ""
                             End If
-                            If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add("", Rcset("Domain Name").Value, dts, dts)
+                            If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
                         End If
                     Else
                         If TreevList.Nodes.ContainsKey("Slash") = False Then
@@ -117,7 +119,7 @@ Partial Public Class frmAccLoadDlg
                             newnode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                             newnode.Text &= ""
                         End If
-                        If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add("", Rcset("Domain Name").Value, dts, dts)
+                        If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
                     End If
 
 
@@ -148,12 +150,15 @@ Err_Handler:
         Else
             CloseRecordsetEx(Rcset)
             CloseDBConnectionEx(Conct)
+            If rsSQLrecordset IsNot Nothing Then CloseRecordsetEx(rsSQLrecordset)
+            If rsSQLConnct IsNot Nothing Then CloseDBConnectionEx(rsSQLConnct)
         End If
 
         Exit Function
 EH:
 
         WriteToLog(Err.Number, Err.Description, "mGlob", "GetDomainsEXWithSeperator")
+        PopulateDomainTree = False
         Resume Err_Handler
     End Function
 
