@@ -821,8 +821,10 @@ Err_Handler:
     ''' </summary>
     Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
         Dim ShareDomWrapper As New List(Of ShareDomainWrapper)
+        Dim blnValid As Boolean = False
         Try
-            If ValidateInputs() = True Then
+            blnValid = ValidateInputs()
+            If blnValid = True Then
                 ShareInfo.ProfileName = txtProfileName.Text.Trim()
                 DeleteShareProfileInDB(ShareInfo.ProfileName, ShareInfo.DatabasePath, ShareInfo.ErrorLogFile)
                 ShareDomWrapper = CollectShareFolders(Me.grdFolders)
@@ -833,10 +835,11 @@ Err_Handler:
             ' With SQL Server as the back end (1), the profile is also written to the Access
             ' database at MDBDatabasePath. BackEndDatabase is switched to 0 so the shared helpers
             ' pick Access table names and connections, then set back to 1. If anything in between
-            ' throws, the Catch below leaves it at 0. This block runs whether or not
+            ' throws, the Finally sets it back to 1. This block runs only when
             ' ValidateInputs passed.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = 1 And blnValid = True Then
                 ADConnectionManager.BackEndDatabase = 0
+                Try
                 ' The Access copy is deleted before ValidateInputsforMDB runs, so its
                 ' duplicate-name check no longer finds this profile.
                 If IsSavedProfileExists(ShareInfo.MDBDatabasePath, txtProfileName.Text.Trim()) Then
@@ -849,7 +852,9 @@ Err_Handler:
                     SaveProfileInMDB(ShareInfo, ShareDomWrapper)
                     Me.DialogResult = DialogResult.OK
                 End If
-                ADConnectionManager.BackEndDatabase = 1
+                Finally
+                    ADConnectionManager.BackEndDatabase = 1
+                End Try
             End If
 
         Catch ex As Exception
@@ -1538,7 +1543,7 @@ Err_Handler:
             End If
             ReportStatus = "Error"
         Finally
-            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             If Not (objRecordset Is Nothing) Then
                 If objRecordset.State Then
                     objRecordset.Close()
