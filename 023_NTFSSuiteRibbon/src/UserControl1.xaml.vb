@@ -361,7 +361,7 @@ Partial Public Class UserControl1
     ''' <summary>
     ''' This puts back the default welcome text set on AuxText in the markup.
     ''' </summary>
-    Private Sub ribMenu_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ConfigSettings.MouseLeave, About.MouseLeave, [Exit].MouseLeave
+    Private Sub ribMenu_MouseLeave(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles ConfigSettings.MouseLeave, About.MouseLeave, btnHelp.MouseLeave, [Exit].MouseLeave
         AuxText.Text = "Welcome to Pelvera NTFS Security Management Suite"
     End Sub
 
