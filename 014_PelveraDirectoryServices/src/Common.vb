@@ -789,7 +789,7 @@ Module Common
         Try
             Dim strTemp As String = strWord
             If Not String.IsNullOrEmpty(strTemp) Then
-                strTemp.Trim()
+                If strTemp.Trim().Length > 0 Then strTemp = strTemp.Trim()
                 strTemp = strTemp.ToLower()
                 Dim ch As Char = strTemp(0)
                 ch = Char.ToUpper(ch)
