@@ -137,8 +137,8 @@ Public Class frmForestEnumeration
         Dim strDCName As String = txtDCName.Text.Trim()
         Dim blnIsLocal As Boolean = chkConnectas.Checked
         Dim strUserName As String = If(blnIsLocal, My.User.Name, cboUserName.Text.Trim())
-        Dim strPassword As String = If(blnIsLocal, String.Empty, txtPassword.Text.Trim())
-        If String.IsNullOrEmpty(strDCName) OrElse (Not blnIsLocal AndAlso (String.IsNullOrEmpty(strUserName) OrElse String.IsNullOrEmpty(strPassword))) Then
+        Dim strPassword As String = If(blnIsLocal, String.Empty, txtPassword.Text)
+        If String.IsNullOrEmpty(strDCName) OrElse (Not blnIsLocal AndAlso (String.IsNullOrEmpty(strUserName) OrElse String.IsNullOrWhiteSpace(strPassword))) Then
             MessageBox.Show(Me, "Enter the domain controller name and the credentials to connect with.", GStr_MsgCap, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
