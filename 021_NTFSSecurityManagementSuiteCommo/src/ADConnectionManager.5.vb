@@ -246,8 +246,7 @@ Partial Public Class ADConnectionManager
                             ' below.
                             If dlgPassword.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK Then
                                 ServerEnumUserName = strUserName
-                                ' Leading and trailing spaces typed in the password are dropped.
-                                ServerEnumPassword = dlgPassword.txtPassword.Text.Trim
+                                ServerEnumPassword = dlgPassword.txtPassword.Text
                             End If
                             dlgPassword.Dispose()
                         End If
