@@ -595,7 +595,7 @@ Partial Public Class ADConnectionManager
                         objfrmPasswordConnect.IsForestEnum = True
                         If objfrmPasswordConnect.ShowDialog(processupdater.UpdaterUI) = DialogResult.OK Then
                             ForestEnumUserName = strUserName
-                            ForestEnumPassword = objfrmPasswordConnect.txtPassword.Text.Trim()
+                            ForestEnumPassword = objfrmPasswordConnect.txtPassword.Text
                         End If
                         objfrmPasswordConnect.Dispose()
                     End If
