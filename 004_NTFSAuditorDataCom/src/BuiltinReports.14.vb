@@ -53,9 +53,12 @@ Partial Public Class BuiltinReports
                     SidType = "Deleted Account"
                     Exit Select
                 Case 7
-                    SidType = "Unknown"
+                    SidType = "Invalid"
                     Exit Select
                 Case 8
+                    SidType = "Unknown"
+                    Exit Select
+                Case 9
                     SidType = "Computer"
                     Exit Select
                 Case Else
