@@ -596,7 +596,7 @@ Partial Public Class PermissionManager
 
     ''' <summary>
     ''' Maps the account-type number from LookupAccountSid to a label. SidType is cleared first, and
-    ''' any number outside 1 to 8 leaves it empty.
+    ''' any number outside 1 to 9 leaves it empty.
     ''' </summary>
     Public Sub GetSidUsage(ByVal iType As Long, ByRef SidType As String)
         'Routine takes an integer and matches it the the corresponding SID type.
@@ -616,8 +616,10 @@ Partial Public Class PermissionManager
                 Case 6
                     SidType = "Deleted Account"
                 Case 7
-                    SidType = "Unknown"
+                    SidType = "Invalid"
                 Case 8
+                    SidType = "Unknown"
+                Case 9
                     SidType = "Computer"
                 Case Else
                     SidType = ""
