@@ -426,7 +426,7 @@ Module ComparisonModule
                             ' table.
                             If dataColumn.ToString = _FOLDER_DATE_COLUMN_ALIAS Then
                                 dateTime = dataRow.Item(1)
-                                dataRow.Item(1) = Format(dateTime, "dddd, MMM d yyyy HH:mm:ss tt")
+                                dataRow.Item(1) = Format(dateTime, "dddd, MMM d yyyy hh:mm:ss tt")
                                 strDataToBeWritten = dataRow.Item(1)
                             End If
                             If columnIndex <= columnCount Then
