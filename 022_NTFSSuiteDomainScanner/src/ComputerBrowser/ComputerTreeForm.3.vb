@@ -201,9 +201,9 @@ Partial Friend Class ComputerTreeForm
             Else
                 Do While Not recordset.EOF
                     serverTypeName = recordset("Server Type").value.ToString
-                    ' Only "DC" is told apart here; "Server" rows fall to the Workstations branch.
+                    ' Outside node mode every computer is added flat to the tree, whatever its type.
                     If serverTypeName = "DC" Then
-                        If Not domainNode Is Nothing Then
+                        If useNodeText = True And Not domainNode Is Nothing Then
                             If Not domainNode.Nodes.ContainsKey("DC") Then
                                 groupNode = domainNode.Nodes.Add("DC", "Domain Controllers")
                                 groupNode.Tag = "DC"
@@ -224,7 +224,7 @@ Partial Friend Class ComputerTreeForm
                             computerTree.Nodes.Add("D" & domain & "\" & recordset("Host Name").value, recordset("Host Name").value, "unchecked1", "unchecked1").Tag = "server"
                         End If
                     Else
-                        If Not domainNode Is Nothing Then
+                        If useNodeText = True And Not domainNode Is Nothing Then
                             If Not domainNode.Nodes.ContainsKey("WKC") Then
                                 groupNode = domainNode.Nodes.Add("WKC", "Workstations")
                                 groupNode.Tag = "WKC"
