@@ -166,8 +166,8 @@ Partial Public Class frmAccLoadDlg
                 End While
             End If
         Else
-            ' Without a parent node the tree is cleared and only "DC" is told apart. "Server" rows
-            ' are grouped with the workstations.
+            ' Without a parent node (or without useParentNode) the tree is cleared and every
+            ' computer is added flat to it, whatever its type.
             tvwTarget.Nodes.Clear()
             If pRecordset.EOF Then
                 tvwTarget.Nodes.Add("", "No Servers/Workstations found", "domainerror")
@@ -176,10 +176,7 @@ Partial Public Class frmAccLoadDlg
                 While Not pRecordset.EOF
                     ServerType_t = pRecordset("Server Type").value.ToString
                     If ServerType_t = DC_KEY Then
-                        ' When parentNode is given but useParentNode is False, the groups still go
-                        ' under parentNode; only a Nothing parentNode puts computers flat at the
-                        ' tree root.
-                        If parentNode IsNot Nothing Then
+                        If useParentNode And parentNode IsNot Nothing Then
                             If Not parentNode.Nodes.ContainsKey(DC_KEY) Then
                                 typenode = parentNode.Nodes.Add(DC_KEY, DC_TEXT)
                                 typenode.Tag = DC_KEY
@@ -198,7 +195,7 @@ Partial Public Class frmAccLoadDlg
                             tvwTarget.Nodes.Add("D" + domainName + "\" & pRecordset("Host Name").value, pRecordset("Host Name").value, "unchecked1", "unchecked1").Tag = "server" 'add new node here
                         End If
                     Else
-                        If parentNode IsNot Nothing Then
+                        If useParentNode And parentNode IsNot Nothing Then
                             If Not parentNode.Nodes.ContainsKey(WK_KEY) Then
                                 typenode = parentNode.Nodes.Add(WK_KEY, WK_TEXT)
                                 typenode.Tag = WK_KEY
@@ -231,6 +228,8 @@ ErrorHandler:
         Else
             mGlob.CloseRecordsetEx(pRecordset)
             mGlob.CloseDBConnectionEx(pConnection)
+            mGlob.CloseRecordsetEx(pRecord)
+            mGlob.CloseDBConnectionEx(pRecordConnection)
         End If
 
         Exit Function
