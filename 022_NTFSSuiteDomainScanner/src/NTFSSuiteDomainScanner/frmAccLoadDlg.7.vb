@@ -30,6 +30,7 @@ Public Sub FillTreeWithScanProfileComputersWithDomains(ByRef ATTreeView As TreeV
     LockWindowUpdate(ATTreeView.FindForm().Handle.ToInt32)
 
     Dim AStr_Item As Object = Nothing
+    Try
     ' Processing stays True for the whole fill and is cleared only at the end.
     Processing = True
     If AB_Forced = True Then
@@ -133,9 +134,11 @@ Public Sub FillTreeWithScanProfileComputersWithDomains(ByRef ATTreeView As TreeV
 
         End If
     End If
+    Finally
     Processing = False
     LockWindowUpdate(0)
     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+    End Try
 End Sub
 
 Public Sub SetParentNodeChkImage(ByRef ANode As TreeNode)
