@@ -98,6 +98,7 @@ L1:
                     With objSession
                         .lblServerName.Text = varServers
                         dlgResult = .ShowDialog()
+                        .Dispose()
                         If dlgResult = DialogResult.Cancel Then
                             Exit Function
                         End If
