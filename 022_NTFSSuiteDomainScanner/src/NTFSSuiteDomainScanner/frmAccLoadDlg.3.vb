@@ -78,7 +78,7 @@ Partial Public Class frmAccLoadDlg
         End If
         ' A server whose first child is the share placeholder has not loaded its accounts yet;
         ' removing the placeholder means later clicks skip this load.
-        If objNodeClicked.Tag = "server" And objNodeClicked.FirstNode.Tag = SHARE_TAG Then
+        If objNodeClicked.Tag = "server" AndAlso objNodeClicked.FirstNode IsNot Nothing AndAlso objNodeClicked.FirstNode.Tag = SHARE_TAG Then
             If objNodeClicked.Nodes.ContainsKey(SHARE_TAG) Then objNodeClicked.Nodes(SHARE_TAG).Remove()
             If objNodeClicked.Tag = "server" Then
 
