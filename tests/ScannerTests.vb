@@ -76,6 +76,27 @@ Public Class ScannerTests
     End Sub
 
     <Fact>
+    Public Sub AccountPickerFilledAgainListsEachDomainOnce()
+        ' The account picker's network tree lists the domains of NTFSSAMain.lst under "Domains";
+        ' filling it again, as Add domain's OK does, adds no second node for a domain.
+        TestData.NewSuiteDataFolder("ScannerTests")
+        mGlob.CheckandCreateDatabaseSettings(Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), "MDB", True, "", "", 0, False, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, "ShowAll", False, True, False, False)
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mGlob.CurrentPath("", True)
+        Assert.True(objData.CheckDb("DomainList"))
+        Dim objConn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(objConn, objData.DbName("DomainList")))
+        objConn.Execute("INSERT INTO [tblDomains] ([Domain Name]) VALUES ('CORP')")
+        objConn.Close()
+        Using frm As New frmAccLoadDlg()
+            frm.Show()
+            frm.FillTreeWithDomainsEXWithSeperator(frm.tvwUserListServers, False, False, "unchecked", False)
+            Assert.Equal({"CORP"}, frm.tvwUserListServers.Nodes("Slash").Nodes.Cast(Of TreeNode).Select(Function(objNode) objNode.Text).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BadUncPathIsRefused()
         Using frm As New frmShareProfile(New ShareProfileInfo())
             Assert.False(frm.IsValidUNCPath("\\srv"))
