@@ -98,6 +98,8 @@ Partial Public Class frmConfigurationSettings
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CopyComputerSavedProfileDetails")
+            ReportHelpers.CloseRecordset(objRs, True)
+            ReportHelpers.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRs = Nothing
@@ -183,6 +185,8 @@ Partial Public Class frmConfigurationSettings
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CopyComputerSavedProfiles")
+            ReportHelpers.CloseRecordset(objRs, True)
+            ReportHelpers.CloseConnection(objConn)
         Finally
             objConn = Nothing
             objRs = Nothing
@@ -236,6 +240,7 @@ Partial Public Class frmConfigurationSettings
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CopyToSQlDB")
+            ReportHelpers.CloseSQLConnection(sqlConn, False)
         Finally
             sqlConn = Nothing
             boolFlg_Isconnected = False
