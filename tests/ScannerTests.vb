@@ -97,6 +97,46 @@ Public Class ScannerTests
     End Sub
 
     <Fact>
+    Public Sub ShareProfileRefusedUnderSqlBackEndKeepsItsAccessCopy()
+        Dim strData As String = Path.Combine(Path.GetTempPath(), "scanner-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strData)
+        Dim objData As New DataHandler()
+        objData.GStr_Path = strData
+        Assert.True(objData.CheckDb("SavedShareProfile"))
+        Dim strShare As String = "/localhost/scanner-" & Guid.NewGuid().ToString("N")
+        Directory.CreateDirectory(strShare)
+        Dim strUnc As String = "\" & strShare.Replace("/", "\")
+        Try
+            Using frm As New frmShareProfile(New ShareProfileInfo With {.DatabasePath = objData.DbName("SavedShareProfile"), .MDBDatabasePath = objData.DbName("SavedShareProfile"), .OperationMode = ShareProfileInfo.Modes.Create})
+                frm.Show()
+                Find(Of TextBox)(frm, "txtProfileName").Text = "Finance"
+                Find(Of TextBox)(frm, "txtFolderPath").Text = strUnc
+                Find(Of Button)(frm, "cmdAddFolder").PerformClick()
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+                Assert.Equal(DialogResult.OK, frm.DialogResult)
+            End Using
+
+            ' With SQL Server as the back end, OK on the same name with no share is refused: the
+            ' Access copy of "Finance" must stay as it was.
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
+            Using frm As New frmShareProfile(New ShareProfileInfo With {.DatabasePath = "NTFSSecurity", .MDBDatabasePath = objData.DbName("SavedShareProfile"), .OperationMode = ShareProfileInfo.Modes.Create})
+                frm.Show()
+                Find(Of TextBox)(frm, "txtProfileName").Text = "Finance"
+                Find(Of Button)(frm, "cmdOK").PerformClick()
+                Assert.NotEqual(DialogResult.OK, frm.DialogResult)
+            End Using
+        Finally
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+            Directory.Delete(strShare, True)
+        End Try
+
+        Dim lstShares As New List(Of ShareDomainWrapper)
+        Dim objProfile As New ShareProfile With {.AppPath = strData}
+        Assert.True(objProfile.GetProfileDetails("Finance", lstShares))
+        Assert.Equal({strUnc}, lstShares.Select(Function(s) s.SharePath).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub BadUncPathIsRefused()
         Using frm As New frmShareProfile(New ShareProfileInfo())
             Assert.False(frm.IsValidUNCPath("\\srv"))
