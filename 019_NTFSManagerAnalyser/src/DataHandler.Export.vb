@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 Imports System
 
 Partial Public Class DataHandler
-    Private q As Boolean
+    Private gridHasRows As Boolean
     Private r As String
 
     ''' <summary>
@@ -36,7 +36,7 @@ Partial Public Class DataHandler
 
     ''' <summary>
     ''' Reopens the file in Append mode so the footer follows the rows. MDB needs no footer. On an
-    ''' error the function returns False and q keeps its value.
+    ''' error the function returns False and gridHasRows keeps its value.
     ''' </summary>
     Public Function CloseExport() As Boolean
         On Error GoTo ErrHandler
@@ -47,7 +47,7 @@ Partial Public Class DataHandler
             Case "HTML"
                 lshtfileid = FreeFile()
                 FileOpen(lshtfileid, lstrFilePath, OpenMode.Append, OpenAccess.Default)
-                If q Then
+                If gridHasRows Then
                     PrintLine(lshtfileid, "   <br><br><font style='width:98%;background-color:#ffeee0;text-align:center'>End of report</font>")
                 Else
                     PrintLine(lshtfileid, "   <br/><br/><Font Color='Red'>Error in collecting data for all selected items.</Font>")
@@ -58,7 +58,7 @@ Partial Public Class DataHandler
             Case "XML"
                 lshtfileid = FreeFile()
                 FileOpen(lshtfileid, lstrFilePath, OpenMode.Append, OpenAccess.Default)
-                If Not q Then
+                If Not gridHasRows Then
                     PrintLine(lshtfileid, "Error in collecting data for all selected items.")
                 End If
                 ' Closes the ARKWE root element opened by OpenXML.
@@ -67,7 +67,7 @@ Partial Public Class DataHandler
             Case "CSV"
                 lshtfileid = FreeFile()
                 FileOpen(lshtfileid, lstrFilePath, OpenMode.Append, OpenAccess.Default)
-                If Not q Then
+                If Not gridHasRows Then
                     PrintLine(lshtfileid, "Error in collecting data for all selected items.")
                 End If
                 FileClose(lshtfileid)
@@ -77,7 +77,7 @@ Partial Public Class DataHandler
 
         CloseExport = True
         ' Cleared so that the next export starts as failed until Export finds rows.
-        q = False
+        gridHasRows = False
         Exit Function
 
 
@@ -297,10 +297,10 @@ ErrHandler:
     Public Function Export(ByVal ABlnFullVersion As Boolean) As Boolean
         Dim lblnExportStatus As Boolean
 
-        ' q marks that the grid has at least one data row below the header. CloseExport reads it
+        ' gridHasRows marks that the grid has at least one data row below the header. CloseExport reads it
         ' to choose between the end-of-report line and the error note, then clears it.
         If GFrm.grd1.Rows > 1 Then
-            q = True
+            gridHasRows = True
         End If
         Select Case Gstr_ExportFormat
             Case "CSV"
