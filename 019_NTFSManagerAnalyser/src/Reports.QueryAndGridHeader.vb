@@ -6,7 +6,7 @@ Imports NTFSSecurityManagementSuiteCommon
 
 Partial Public Class Reports
 
-   Private ev As String
+   Private queryFilter As String
 
 
    Public ReadOnly Property OrderBy() As String
@@ -71,11 +71,8 @@ Partial Public Class Reports
    Public ReadOnly Property Query() As String
       Get
 
-         Dim sTable As String
-
-         sTable = ev
          ' GroupBy must stay ahead of OrderBy, since SQL accepts GROUP BY only before ORDER BY.
-         Query = "Select  " & Fields & SelectClause(sTable) & GroupBy & OrderBy
+         Query = "Select  " & Fields & SelectClause(queryFilter) & GroupBy & OrderBy
       End Get
    End Property
 
@@ -83,11 +80,8 @@ Partial Public Class Reports
    Public ReadOnly Property QueryWithoutOrder() As String
       Get
 
-         Dim sTable As String
-
-         sTable = ev
          ' This is the same text as Query without the GroupBy and OrderBy clauses.
-         QueryWithoutOrder = "Select  " & Fields & SelectClause(sTable)
+         QueryWithoutOrder = "Select  " & Fields & SelectClause(queryFilter)
       End Get
    End Property
 
@@ -337,11 +331,9 @@ Partial Public Class Reports
    End Function
 
    Public Function IsCriteria2Required(ByVal strReportID As String) As Boolean
-      Dim bResult As Boolean
       ' This returns True for every ID not listed here, including unknown IDs and the domain-only
       ' Reports 4 to 7. A new report needs a decision on whether it belongs in this list.
-      bResult = Not (strReportID = "Report1" Or strReportID = "Report2" Or strReportID = "Report3" Or strReportID = "Report8" Or strReportID = "Report9" Or strReportID = "Report10" Or strReportID = "Report16" Or strReportID = "Report17" Or strReportID = "Report301" Or strReportID = "Report302" Or strReportID = "Report303" Or strReportID = "Report304" Or strReportID = "Report305" Or strReportID = "Report318" Or strReportID = "Report222" Or strReportID = "Report211" Or strReportID = "Report223" Or strReportID = "Report212" Or strReportID = "Report214" Or strReportID = "Report215" Or strReportID = "Report224" Or strReportID = "Report225")
-      IsCriteria2Required = bResult
+      IsCriteria2Required = Not (strReportID = "Report1" Or strReportID = "Report2" Or strReportID = "Report3" Or strReportID = "Report8" Or strReportID = "Report9" Or strReportID = "Report10" Or strReportID = "Report16" Or strReportID = "Report17" Or strReportID = "Report301" Or strReportID = "Report302" Or strReportID = "Report303" Or strReportID = "Report304" Or strReportID = "Report305" Or strReportID = "Report318" Or strReportID = "Report222" Or strReportID = "Report211" Or strReportID = "Report223" Or strReportID = "Report212" Or strReportID = "Report214" Or strReportID = "Report215" Or strReportID = "Report224" Or strReportID = "Report225")
    End Function
 
    Public Function IsOnlyDomainReport(ByRef strReportID As String) As Boolean
