@@ -353,10 +353,10 @@ Partial Public Class PermissionManager
             End If
 ErrorHandler:
             IsErrorFreeStatus = False
-            If Not ErrorDescription.Contains(CStr(CurrentPathDir & " not found")) Then
-                ErrorDescription.Add(CStr(CurrentPathDir & " not found"))
+            If Not ErrorDescription.Contains(CurrentPathDir & " not found") Then
+                ErrorDescription.Add(CurrentPathDir & " not found")
             End If
-            WriteToLog(Err.Number, CStr(CurrentPathDir & " not found"), "DataCom-Permission Manager", "CheckandAllowInheritance")
+            WriteToLog(Err.Number, CurrentPathDir & " not found", "DataCom-Permission Manager", "CheckandAllowInheritance")
         Catch ex As Exception
             IsErrorFreeStatus = False
             If Not ErrorDescription.Contains(Err.Description) Then
@@ -378,10 +378,10 @@ ErrorHandler:
                 RemoveAdvancedEmptyRightsAccountfromFile(SharedFolder)
             Else
                 IsErrorFreeStatus = False
-                If Not ErrorDescription.Contains(CStr(SharedFolder & " not found")) Then
-                    ErrorDescription.Add(CStr(SharedFolder & " not found"))
+                If Not ErrorDescription.Contains(SharedFolder & " not found") Then
+                    ErrorDescription.Add(SharedFolder & " not found")
                 End If
-                WriteToLog(Err.Number, CStr(SharedFolder & " not found"), "DataCom-Permission Manager", "RemoveAdvancedEmptyRightsAccount")
+                WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "RemoveAdvancedEmptyRightsAccount")
                 Exit Sub
             End If
         Catch ex As Exception
@@ -495,10 +495,10 @@ ErrorHandler:
             RemoveSelectedModifierAccountstoRemoveforFile()
         Else
             IsErrorFreeStatus = False
-            If Not ErrorDescription.Contains(CStr(SharedFolder & " not found")) Then
-                ErrorDescription.Add(CStr(SharedFolder & " not found"))
+            If Not ErrorDescription.Contains(SharedFolder & " not found") Then
+                ErrorDescription.Add(SharedFolder & " not found")
             End If
-            WriteToLog(Err.Number, CStr(SharedFolder & " not found"), "DataCom-Permission Manager", "RemoveSelectedModifierAccountstoRemove")
+            WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "RemoveSelectedModifierAccountstoRemove")
         End If
     End Sub
 
@@ -517,10 +517,10 @@ ErrorHandler:
             AddSelectedModifierAccountsforFile() ' checking whether the selected path is a file
         Else
             IsErrorFreeStatus = False
-            If Not ErrorDescription.Contains(CStr(SharedFolder & " not found")) Then
-                ErrorDescription.Add(CStr(SharedFolder & " not found"))
+            If Not ErrorDescription.Contains(SharedFolder & " not found") Then
+                ErrorDescription.Add(SharedFolder & " not found")
             End If
-            WriteToLog(Err.Number, CStr(SharedFolder & " not found"), "DataCom-Permission Manager", "AddSelectedModifierAccounts")
+            WriteToLog(Err.Number, SharedFolder & " not found", "DataCom-Permission Manager", "AddSelectedModifierAccounts")
             Exit Sub
         End If
 
@@ -559,10 +559,10 @@ ErrorHandler:
                     currentFolderAcl.AddAccessRule(Accessrule)
                 Else
                     IsErrorFreeStatus = False
-                    If Not ErrorDescription.Contains(CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list.")) Then
-                        ErrorDescription.Add(CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list."))
+                    If Not ErrorDescription.Contains("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list.") Then
+                        ErrorDescription.Add("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list.")
                     End If
-                    WriteToLog(Err.Number, CStr("Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list."), "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
+                    WriteToLog(Err.Number, "Unable to add the account " & """" & modifierAccountName & """" & " to the directory " & """" & SharedFolder & """" & " permission list.", "DataCom-Permission Manager", "AddSelectedModifierAccountsforDir")
                 End If
             Next
             setDirectoryController(currentFolderAcl, targetFolderInfo) 'Calling setDirectoryController() to set the permission
