@@ -68,7 +68,6 @@ Partial Public Class PermissionManager
     Function RunScript(foldername As String, policyname As String) As String
         Dim pscmdtoset As String = String.Empty
         Dim sb As New System.Text.StringBuilder
-        Dim cmd As String
         Dim scriptText As String = String.Empty
         Dim _rs1 As Runspace = Nothing
         Try
@@ -130,8 +129,7 @@ Partial Public Class PermissionManager
         End Try
         ' Returns the pipeline's text output, or an empty string when the script failed before
         ' producing any.
-        cmd = sb.ToString()
-        Return cmd
+        Return sb.ToString()
     End Function
     ''' <summary>
     ''' Same steps as the clearing branch of RunScript, with revoke wording in the error list and
@@ -140,7 +138,6 @@ Partial Public Class PermissionManager
     Function RunScriptToRevokeCAP(foldername As String) As String
         Dim pscmdtoset As String = String.Empty
         Dim sb As New System.Text.StringBuilder
-        Dim cmd As String
         Dim scriptText As String = String.Empty
         Dim _rs1 As Runspace = Nothing
         Try
@@ -182,8 +179,7 @@ Partial Public Class PermissionManager
                 _rs1.Dispose()
             End If
         End Try
-        cmd = sb.ToString()
-        Return cmd
+        Return sb.ToString()
     End Function
     ''' <summary>
     ''' Matches on the last path segment only, ignoring case. Start and end lists are checked
