@@ -18,7 +18,7 @@ Partial Public Class DataHandler
 		
 		' Starts as True, so a blank name on back end 0 returns True without opening anything.
 		IsMDBExists = True
-		If ADConnectionManager.BackEndDatabase = 0 And Len(sDBName) = 0 Then Exit Function
+		If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess And Len(sDBName) = 0 Then Exit Function
 		
 		conn = CreateObject("ADODB.Connection")
 		rs = CreateObject("ADODB.Recordset")

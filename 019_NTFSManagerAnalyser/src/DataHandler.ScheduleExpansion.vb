@@ -163,11 +163,11 @@ ErrHandler:
 
     objRegARK.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-    If ADConnectionManager.BackEndDatabase = 0 Then  'ADOX
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then  'ADOX
 
       objRegARK.IsMDB = True
 
-    ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL
+    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL
 
       objRegARK.IsMDB = False
 
@@ -180,7 +180,7 @@ ErrHandler:
 
     End If
 
-    If ADConnectionManager.BackEndDatabase = 1 Then
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       mGlob.CloseRecordsetEx(objSQLRs)
       mGlob.CloseDBConnectionEx(objSQLCon)
     End If

@@ -77,7 +77,7 @@ Partial Public Class DataHandler
         Dim rOption As Object = Nothing
         ' A BackEndDatabase of 0 opens the recordset directly through ADODB. Any other value goes
         ' through mGlob.OpenRecordsetEx.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Create option recordset
             rOption = CreateObject("ADODB.Recordset")
             rOption.Open("Select * from [" & strResourceName & "tblTipSetting]", ObjConnection, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
@@ -92,7 +92,7 @@ Partial Public Class DataHandler
         ' The recordset is closed here so the same object can be reopened on the next table.
         rOption.Close()
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             rOption.Open("Select * from [" & strResourceName & "tblCustomPropertySettings]", ObjConnection, ADODB.CursorTypeEnum.adOpenForwardOnly, ADODB.LockTypeEnum.adLockOptimistic)
         Else
             mGlob.OpenRecordsetEx(ObjConnection, rOption, "Select * from [" & strResourceName & "tblCustomPropertySettings]")

@@ -47,7 +47,7 @@ Partial Public Class DataHandler
                     If Not Serversrec.EOF Then
                         Dim ArchiveQry, ArchiveDB As String
                         ArchiveQry = "Select * from [" & GroupName & "tblDomains]"
-                        ArchiveDB = IIf(ADConnectionManager.BackEndDatabase = 0, DbName("DomainList"), SingleSQLDbName("DomainList"))
+                        ArchiveDB = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, DbName("DomainList"), SingleSQLDbName("DomainList"))
                         ' If the group's domain table has no rows, DeleteDomain(True) runs
                         ' before any All row is expanded.
                         If Not mGlob.HasData(ArchiveQry, ArchiveDB) Then
@@ -107,7 +107,7 @@ Partial Public Class DataHandler
                             Else
                                 Dim strSQL, db As String
                                 strSQL = "Select * from [" & GroupName & "tblServers] where [Domain name]=" & mGlob.Quotes(strRlevel)
-                                db = IIf(ADConnectionManager.BackEndDatabase = 0, DbName("ServerList"), SQLDbName("ServerList"))
+                                db = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, DbName("ServerList"), SQLDbName("ServerList"))
                                 ' If no server is listed for this domain, SavingNoDomain runs
                                 ' before the server lookup.
                                 If Not mGlob.HasData(strSQL, db) Then

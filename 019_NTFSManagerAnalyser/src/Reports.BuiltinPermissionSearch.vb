@@ -83,17 +83,17 @@ Partial Public Class Reports
                 ' A backend value of 0 uses DbName, any other value uses SingleSQLDbName. IIf
                 ' evaluates both arguments, so both names are built each time. This runs once, and
                 ' ReviewFlag as it stands afterwards goes into every status key.
-                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), StrReportName, ReviewFlag, RetVal, False, False, False)
+                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), StrReportName, ReviewFlag, RetVal, False, False, False)
                 For i = 0 To UBound(FolderNames)
                     If Trim(FolderNames(i)) <> "" Then
-                        ReportOptions.Shared_ParseDrivesInformation(FolderNames(i), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), StrReportName, SharedRowFlag, InheritanceValue, FSFolder, False)
-                        ReportOptions.EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), StrReportName, AceApplies, AceInheritedFrom, AceInheritanceFlag, AceStatus, InheritanceValue, strSharePermission, FolderNames(i))
+                        ReportOptions.Shared_ParseDrivesInformation(FolderNames(i), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), StrReportName, SharedRowFlag, InheritanceValue, FSFolder, False)
+                        ReportOptions.EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), StrReportName, AceApplies, AceInheritedFrom, AceInheritanceFlag, AceStatus, InheritanceValue, strSharePermission, FolderNames(i))
                         ' This status key joins the folder, the shared row flag, the inheritance
                         ' value and the review flag with pipes. For example
                         ' "\\srv\data|True|2|False". The final loop rebuilds it the same way, so
                         ' both must keep this field order.
                         strEndDate = FolderNames(i) & "|" & SharedRowFlag & "|" & InheritanceValue & "|" & ReviewFlag
-                        ReportOptions.GetBuiltinReportStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))), strStatus, .GetTableResName("Manager Power Search"))
+                        ReportOptions.GetBuiltinReportStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName("."))), strStatus, .GetTableResName("Manager Power Search"))
                         Select Case strStatus
                             Case "C"
                                 strAnswer = MessageBox.Show("The previous data collection was canceled." + vbCrLf + "Do you want to refresh data ?", GStr_MsgCap, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -175,7 +175,7 @@ Partial Public Class Reports
                 End If
 
                 ' This runs for every report type before any engine call below.
-                ReportOptions.InsertTimeStampTable(StrReportName, SelectedFolders, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))))
+                ReportOptions.InsertTimeStampTable(StrReportName, SelectedFolders, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName("."))))
 
                 If ObjectStatus = ObjectTypeEnum.ObjectTypeFolders Then
                     If Not Me.IsSearchReport And StrReportName <> "Report214" And StrReportName <> "Report224" And StrReportName <> "Report255" Then
@@ -285,11 +285,11 @@ Partial Public Class Reports
                             ' The format uses a 12-hour clock with an AM/PM designator, and the
                             ' month name follows the current culture.
                             strTime = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))), txtReportStatus.Text, CurrentWindowHandle, strTime)
+                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName("."))), txtReportStatus.Text, CurrentWindowHandle, strTime)
                             Exit For
                         Else
                             strEndTime = Date.Now.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName("."))), "D", CurrentWindowHandle, strEndTime)
+                            ReportOptions.UpdateStatus(strEndDate, StrReportName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName("."))), "D", CurrentWindowHandle, strEndTime)
                         End If
                     End If
                 Next i1

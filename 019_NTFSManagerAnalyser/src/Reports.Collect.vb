@@ -44,7 +44,7 @@ Partial Public Class Reports
 
         If strReportID <> "Report114" Then
             If ABForced = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
                         For o = 0 To UBound(varServers)
                             If Trim(varServers(o)) <> "" Then
@@ -64,7 +64,7 @@ Partial Public Class Reports
                             End If
                         Next
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
                         For o = 0 To UBound(varServers)
                             If Trim(varServers(o)) <> "" Then
@@ -348,14 +348,14 @@ Partial Public Class Reports
             If (nSrv > 0) Then
                 If strReportID <> "Report114" Then
                     For o = 0 To nSrv - 1
-                        If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                     Next o
                 End If
             End If
             If (nDomain > 0) Then
                 If strReportID <> "Report114" Then
                     For o = 0 To nDomain - 1
-                        If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                        If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                     Next o
                 End If
             End If
@@ -364,7 +364,7 @@ Partial Public Class Reports
                 If (nSrv > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nSrv - 1
-                            If Trim(strServerNames(o)) <> "" Then Call SetStatus(strServerNames(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(strServerNames(o)) <> "" Then Call SetStatus(strServerNames(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If
@@ -372,14 +372,14 @@ Partial Public Class Reports
                 If (nSrv > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nSrv - 1
-                            If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(status(o)) <> "" Then Call SetStatus(status(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If
                 If (nDomain > 0) Then
                     If strReportID <> "Report114" Then
                         For o = 0 To nDomain - 1
-                            If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                            If Trim(strDomains(o)) <> "" Then Call SetStatus(strDomains(o), strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDBHandler.DbName("."), objDBHandler.SingleSQLDbName(".")), Nothing, Nothing)
                         Next o
                     End If
                 End If

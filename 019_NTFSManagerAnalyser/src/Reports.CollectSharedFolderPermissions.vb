@@ -67,7 +67,7 @@ Partial Public Class Reports
             ' Old rows are cleared only when called from a report. The clearing runs once for each
             ' non-blank section and repeats the tblStatus delete for every table.
             If FromReport = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Not IsNothing(sectionarray) And IsArray(sectionarray) Then
 
                         For i = 0 To UBound(sectionarray)
@@ -106,13 +106,13 @@ Partial Public Class Reports
             If Not IsNothing(sectionarray) And IsArray(sectionarray) Then
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the back end is.
-                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, ReCollectPermissions, False, IncludeMembership, IncludeSID, False)
+                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), ReportId, ReCollectPermissions, False, IncludeMembership, IncludeSID, False)
 
                 For i = 0 To UBound(sectionarray)
                     If Trim(CStr(sectionarray(i))) <> "" Then
-                        ReportOptions.Shared_ParseDrivesInformation(sectionarray(i), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ReportId, Recollect, Membership, CallerClsFlag, False)
+                        ReportOptions.Shared_ParseDrivesInformation(sectionarray(i), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), ReportId, Recollect, Membership, CallerClsFlag, False)
 
-                        ReportOptions.GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), status, m_objDataHandler.Gstr_TableTimeStamp)
+                        ReportOptions.GetBuiltinReportStatus(sectionarray(i) & "|" & Recollect & "|" & Membership & "|" & ReCollectPermissions, ReportId, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), status, m_objDataHandler.Gstr_TableTimeStamp)
 
 
                         ' result is only set when the status is "C". Without a prompt it keeps
@@ -178,7 +178,7 @@ Partial Public Class Reports
 
                 tablename = Compatibility.VB6.Support.CopyArray(Tables)
 
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     objShared.IsMDB = False
                     ' The filter 1=2 matches no rows, so the recordset comes back empty but
                     ' carries the table's columns for the scanner to fill. tablename(0) feeds the
@@ -194,12 +194,12 @@ Partial Public Class Reports
                     End If
                     objShared.rsShareProp = rsShareProp
                     objShared.rsShareSecurity = rsShareSecurity
-                ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objShared.IsMDB = True
                 End If
 
 
-                ReportOptions.InsertTimeStampTable(ReportId, ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                ReportOptions.InsertTimeStampTable(ReportId, ShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
 
                 If objtype = ObjectTypeEnum.ObjectTypeFolders Then
                     ' These four report IDs go to BuiltinReports and all other IDs go to the COM
@@ -273,7 +273,7 @@ Partial Public Class Reports
 
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' For reports 214, 224, 215 and 225 the recordsets and connection are not
                     ' closed here.
                     If Not (ReportId = "Report214" Or ReportId = "Report224" Or ReportId = "Report215" Or ReportId = "Report225") Then
@@ -307,7 +307,7 @@ Partial Public Class Reports
                             ' GetBuiltinReportStatus.
                             ReportOptions.UpdateStatus(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
                                                           ReportId,
-                                                          IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")),
+                                                          IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")),
                                                           txtReportStatus.Text,
                                                           CurrentWindowHandle, CollectionStartDateString)
                             Exit For
@@ -316,7 +316,7 @@ Partial Public Class Reports
                             CollectionEndDateString = CollectionEndDate.ToString("dd MMM, yyyy hh:mm:ss tt")
                             ReportOptions.UpdateStatus(ShareName(i) & "|" & Share(i) & "|" & accessmask(i) & "|" & ReCollectPermissions,
                                                           ReportId,
-                                                          IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")),
+                                                          IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")),
                                                           "D",
                                                           CurrentWindowHandle, CollectionEndDateString)
 

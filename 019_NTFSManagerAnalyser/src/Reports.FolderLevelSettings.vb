@@ -21,7 +21,7 @@ Partial Public Class Reports
         subFolderLevels = 0
         suffixValue = String.Empty
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If mGlob.OpenConnection(Gobj_Connection, databasePath) Then
 
                 ' Both keys use the same table: search reports match on TaskName, other reports on
@@ -51,7 +51,7 @@ Partial Public Class Reports
                 End If
                 mGlob.CloseConnection(Gobj_Connection)
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(Gobj_Connection, databasePath) Then
                 If IsSearchReport Then
                     ' The server table name is the table prefix, task name and timestamp followed
@@ -82,7 +82,7 @@ Partial Public Class Reports
 ' On Jet, State is nonzero only while open, and ADO raises an error on closing an already closed
 ' object.
 ehTrap:
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not Gobj_Recordset Is Nothing Then
                 If Gobj_Recordset.State Then Gobj_Recordset.Close()
             End If
@@ -92,7 +92,7 @@ ehTrap:
 
             Gobj_Connection = Nothing
             Gobj_Recordset = Nothing
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             CloseRecordsetEx(Gobj_Recordset)
             CloseDBConnectionEx(Gobj_Connection)
         End If

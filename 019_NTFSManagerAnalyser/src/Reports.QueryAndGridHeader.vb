@@ -104,21 +104,21 @@ Partial Public Class Reports
                 ' On back end 1 each name carries the Gstr_TableTimeStamp prefix inside the
                 ' brackets. With a prefix P, this reads "[PtblShare]". Other back ends use the
                 ' bare name.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]"
                 Else
                     strTables(0) = "[tblShare]"
                 End If
             Case "Report17"
                 ReDim strTables(0)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity]"
                 Else
                     strTables(0) = "[tblShareSecurity]"
                 End If
             Case "Report222"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Folders]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FolderSecurity]"
                 Else
@@ -127,7 +127,7 @@ Partial Public Class Reports
                 End If
             Case "Report211"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]"
                 Else
@@ -136,7 +136,7 @@ Partial Public Class Reports
                 End If
             Case "Report223"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]"
                 Else
@@ -145,7 +145,7 @@ Partial Public Class Reports
                 End If
             Case "Report212"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]"
                 Else
@@ -154,7 +154,7 @@ Partial Public Class Reports
                 End If
             Case "Report213"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]"
                 Else
@@ -163,7 +163,7 @@ Partial Public Class Reports
                 End If
             Case "Report214"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]"
                 Else
@@ -172,7 +172,7 @@ Partial Public Class Reports
                 End If
             Case "Report224"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]"
                 Else
@@ -181,7 +181,7 @@ Partial Public Class Reports
                 End If
             Case "Report215"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]"
                 Else
@@ -190,7 +190,7 @@ Partial Public Class Reports
                 End If
             Case "Report225"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions]"
                     strTables(1) = "[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]"
                 Else
@@ -199,7 +199,7 @@ Partial Public Class Reports
                 End If
             Case "Report255"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' On back end 1 the power search tables take the fixed ManagerPowerSearch
                     ' prefix, so their names do not change with Gstr_TableTimeStamp.
                     strTables(0) = "[ManagerPowerSearchtblFolders-PowerSearch-Property]"
@@ -210,7 +210,7 @@ Partial Public Class Reports
                 End If
             Case "Report256"
                 ReDim strTables(1)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strTables(0) = "[ManagerPowerSearchtblFolders-AuditPowerSearch-Property]"
                     strTables(1) = "[ManagerPowerSearchtblFolders-AuditPowerSearch-Security]"
                 Else

@@ -199,7 +199,7 @@ Partial Public Class Reports
             Case "Report16"
                 ' Only Report16, Report17, the folder and file reports and the saved searches have
                 ' a SQL Server branch. Every other report always names local tables.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' With BackEndDatabase 1, every table is named in full as
                     ' [NTFS_AUDITOR-computer name].dbo.[timestamp + table name]. This takes the
                     ' query to this machine's database and to the table set for the current
@@ -214,7 +214,7 @@ Partial Public Class Reports
                                " and DomainName = ' ')"
                 End If
             Case "Report17"
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Share rows are joined to their security rows on domain, server and ShareName
                     ' = SecShareName. Only the share filters use tblReportConfig.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShare]," & _
@@ -248,7 +248,7 @@ Partial Public Class Reports
                 ' Folder reports pass [Folder Path] to GetUNCFolderPathNameSQLCondition, and file reports pass
                 ' [Folder/File Path].
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Folder rows are joined to security rows on host, folder name, path and
                     ' share. Only accounts listed in tblAccountsList under this report's ID are
                     ' kept.
@@ -271,7 +271,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This report has no account list, so every account in these tables is
                     ' included.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity]" & _
@@ -292,7 +292,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity]" & _
                                    " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity].[Host Name] " & _
                                    " And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
@@ -308,7 +308,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' File rows are joined to security rows on host, file name, path and share.
                     ' The rows are limited to accounts listed in tblAccountsList for this report.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-Files], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblUserGroups-FileSecurity]" & _
@@ -327,7 +327,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' There is no account list here; only the join and the optional path filter
                     ' restrict the rows.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity]" & _
@@ -344,7 +344,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Effective-permission rows are joined to their security rows on host, folder
                     ' name, path and share.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions]," & _
@@ -364,7 +364,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Same join for the folder-specific effective-permission tables.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions]," & _
                                     "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity]" & _
@@ -382,7 +382,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Same join for file effective permissions, matched on file name and file
                     ' path.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity]" & _
@@ -399,7 +399,7 @@ Partial Public Class Reports
                 rpName = Replace(.GStr_Tab, "Reports-", "")
 
                 FilCrit = GetUNCFolderPathNameSQLCondition(FilterCriteria, "[Folder/File Path]")
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Same join for the file-specific effective-permission tables.
                     SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity]" & _
                                     " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name] " & _
@@ -438,7 +438,7 @@ Partial Public Class Reports
                     ' IsAuditReport picks the AuditPowerSearch table pair instead of the
                     ' PowerSearch pair. Apart from that, the two queries have the same shape.
                     If IsAuditReport = False Then
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             ' Property and security rows are joined on TaskName, host, file or
                             ' folder name, path and share.
                             SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-PowerSearch-Property]," & _
@@ -455,7 +455,7 @@ Partial Public Class Reports
                                     " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName "
                         End If
                     Else
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             SelectClause = " From [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property]," & _
                                             "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]" & _
                                             " Where [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & Quotes(ReportName) & _

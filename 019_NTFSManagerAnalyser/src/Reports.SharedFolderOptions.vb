@@ -49,7 +49,7 @@ ErrorHandler:
             includeSubFolders = False
             folderLevel = 0
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 oADOCon = CreateObject("ADODB.Connection")
                 oADOCon.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbPath)
                 If oADOCon.State Then
@@ -71,7 +71,7 @@ ErrorHandler:
                     End If
                     oADOCon.Close()
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 OpenDBConnectionEx(oADOCon, dbPath)
                 If oADOCon.State Then
                     strSQL = String.Empty
@@ -119,7 +119,7 @@ ErrorHandler:
         oADORst = Nothing
         hideIdentical = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenConnection(oADOCon, dbPath) Then
                 strSQL = String.Empty
                 If IsSearchReport = True Then
@@ -140,7 +140,7 @@ ErrorHandler:
                 End If
                 CloseConnection(oADOCon)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Dim strstuff As String
             If OpenDBConnectionEx(oADOCon, dbPath) Then
                 strstuff = String.Empty
@@ -166,7 +166,7 @@ ErrorHandler:
             End If
         End If
 CleanUp:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'Ensure that all the opened objects are closed
             If Not oADORst Is Nothing Then
                 If oADORst.State Then oADORst.Close()
@@ -176,7 +176,7 @@ CleanUp:
             End If
             oADOCon = Nothing
             oADORst = Nothing
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             CloseRecordsetEx(oADORst)
             CloseDBConnectionEx(oADOCon)
         End If
@@ -191,12 +191,12 @@ CleanUp:
 
         oADOCon = CreateObject("ADODB.Connection")
         strValue = strReportName
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenConnection(oADOCon, dbPath) Then
                 oADOCon.Execute("insert into tblstatus ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
                 CloseConnection(oADOCon)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(oADOCon, dbPath) Then
                 oADOCon.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
                 CloseDBConnectionEx(oADOCon)
@@ -208,7 +208,7 @@ Err_Handle:
             CloseConnection(oADOCon)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             sqlCmd = Nothing
             CloseDBConnectionEx(vbConnection)
         End If

@@ -46,13 +46,13 @@ Partial Public Class Reports
             If Not IsNothing(varSharedFolders) And (IsArray(varSharedFolders)) Then
                 ' IIf evaluates both database name lookups whatever BackEndDatabase holds. A value
                 ' of 0 picks the local name, any other value the SQL one.
-                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, False, IncludeMembership, IncludeSID, False)
+                ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, False, IncludeMembership, IncludeSID, False)
 
                 ' Entries that are blank after trimming are skipped, so the collected lists can be
                 ' shorter than varSharedFolders.
                 For intLoop = 0 To UBound(varSharedFolders)
                     If Trim(varSharedFolders(intLoop)) <> "" Then
-                        ReportOptions.Shared_ParseDrivesInformation(varSharedFolders(intLoop), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner2, intFolderOption, strDomainName, False)
+                        ReportOptions.Shared_ParseDrivesInformation(varSharedFolders(intLoop), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner2, intFolderOption, strDomainName, False)
                         strFolderName = varSharedFolders(intLoop) & "|" & blnIncludeowner2 & "|" & intFolderOption & "|" & blnProcessTypeOption1
                         cnt4 = cnt4 + 1
                         ' ReDim Preserve to cnt4 leaves one spare slot at the end. After two
@@ -205,7 +205,7 @@ ErrorHandler:
             ' database named after NTFS_AUDITOR and this machine, which has its own status table
             ' name.
             If ABForced Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Not IsNothing(AuditReportInfoSelection) Then
                         If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                             For Each SSFolder As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
@@ -239,16 +239,16 @@ ErrorHandler:
 
             If Not IsNothing(AuditReportInfoSelection) Then
                 If AuditReportInfoSelection.ShareWrapper.Count > 0 Then
-                    ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, blnProcessTypeOption2, False, False, False)
+                    ReportOptions.GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strReportID, blnProcessTypeOption1, blnProcessTypeOption2, False, False, False)
                     For Each SSFolder As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                         If Trim(SSFolder.ShareName) <> "" Then
-                            ReportOptions.Shared_ParseDrivesInformation(SSFolder.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner, varSharedFolderStartMonth, SSFolder.DomainName, False)
+                            ReportOptions.Shared_ParseDrivesInformation(SSFolder.ShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strReportID, blnIncludeowner, varSharedFolderStartMonth, SSFolder.DomainName, False)
                             ' The status key has the form
                             ' share|includeOwner|option|processTypeOption1, for example
                             ' "Data|True|2|False". It must match the key rebuilt in the loop below
                             ' when the status is written.
                             strFolderName = SSFolder.ShareName & "|" & blnIncludeowner & "|" & varSharedFolderStartMonth & "|" & blnProcessTypeOption1
-                            Call ReportOptions.GetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strStatus, .GetTableResName("Manager Power Search"))
+                            Call ReportOptions.GetBuiltinReportStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strStatus, .GetTableResName("Manager Power Search"))
                             ' Response is set only here and is never reset. A share whose status
                             ' is not "C" therefore keeps the answer given for an earlier share, or
                             ' None if no question was asked, and either way the share is added.
@@ -290,7 +290,7 @@ ErrorHandler:
                 'nothing selected
             Else
                 varSharedFolder = VB6.CopyArray(Tables)
-                ReportOptions.InsertTimeStampTable(strReportID, varSharedFolderName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                ReportOptions.InsertTimeStampTable(strReportID, varSharedFolderName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
                 ' The search runs only for reports that are both search and audit reports, but the
                 ' statuses below are written in either case.
                 If IsSearchReport And IsAuditReport Then
@@ -345,12 +345,12 @@ ErrorHandler:
                             ' The timestamp uses a two-digit day, an abbreviated month name and a
                             ' 12-hour clock with AM/PM. Month names follow the current culture.
                             PreviousExecutionDateParam = PreviousExecutionDate.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), ExpImpSharedFolderName.Text, CurrentWindowHandle, PreviousExecutionDateParam)
+                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), ExpImpSharedFolderName.Text, CurrentWindowHandle, PreviousExecutionDateParam)
                             Exit For
                         Else
                             CurrentDate = Date.Now
                             CurrentDateParam = CurrentDate.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, CurrentDateParam)
+                            Call ReportOptions.UpdateStatus(strFolderName, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, CurrentDateParam)
                         End If
 
                     End If

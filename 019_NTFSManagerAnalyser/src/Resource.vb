@@ -154,7 +154,7 @@ Public Class Resource
                     ' table names. The SQL Server backend uses three-part names in a database
                     ' built from NTFS_AUDITOR, a hyphen and this computer's name, with
                     ' Gstr_TableTimeStamp placed in front of each table name.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Rows are matched on "\\" plus the host name, so the stored [Host Name]
                         ' values carry the UNC prefix. The security table is joined on host and on
                         ' share name.
@@ -164,7 +164,7 @@ Public Class Resource
                     End If
 
                 Case "Folders"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         ' The Contents listing reads folder names only, so it takes no join with
                         ' the security table.
@@ -185,7 +185,7 @@ Public Class Resource
 
                     End If
                 Case "Files"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' File rows are matched to their security rows on host, file name, file
                         ' path and share name.
                         strTable = " From " & "tblFiles" & ", " & "tblFileSecurity" & " Where " & "tblFiles" & "." & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host) & " And " & "tblFiles" & "." & "[Host Name] = " & "tblFileSecurity" & "." & "[Host Name]" & " And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -196,14 +196,14 @@ Public Class Resource
                 Case "Disks"
                     strTable = " From " & "tblDrive" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                 Case "Printers"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         strTable = " From " & "tblPrinter" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                     Else
                         strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & Collector.Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
 
                 Case "Current Sessions"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         strTable = " From " & "tblCurrent" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                     Else
                         strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblCurrent] Where [Host Name]=" & Collector.Quotes("\\" & mObj_DataHandler.GStr_Host)
@@ -212,7 +212,7 @@ Public Class Resource
                 Case "Replication"
                     strTable = " From " & "tblReplications" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                 Case "Open Files"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         strTable = " From " & "tblOpenFiles" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                     Else
                         strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Collector.Quotes("\\" & mObj_DataHandler.GStr_Host)
@@ -223,7 +223,7 @@ Public Class Resource
                 Case "Scheduled Tasks"
                     strTable = " From " & "tblScheduledTasks" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                 Case "Others"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         strTable = " From " & "tblOther" & " Where " & "[Host Name]" & "=" & Collector.Quotes("\\" + mObj_DataHandler.GStr_Host)
                     Else
                         strTable = " From [" & NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther] Where [Host Name]=" & Collector.Quotes("\\" & mObj_DataHandler.GStr_Host)
@@ -250,7 +250,7 @@ Public Class Resource
             Select Case Replace(mObj_DataHandler.GStr_Tab, "Resources-", "")
                 Case "Shares", "Disks", "Others"
                     ReDim Arr_Table(2)
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         Arr_Table(0) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk]"
                         Arr_Table(1) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity]"
                         Arr_Table(2) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther]"
@@ -263,7 +263,7 @@ Public Class Resource
 
                 Case "Printers"
                     ReDim Arr_Table(0)
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         Arr_Table(0) = "[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter]"
                     Else
                         Arr_Table(0) = "[" & "tblPrinter" & "]"
@@ -486,9 +486,9 @@ Public Class Resource
         End If
 
         Collect = True
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strReportName = ObjDataHandler.DbName(".")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strReportName = ObjDataHandler.SingleSQLDbName(".")
         End If
         ' A forced run skips the status check and any prompt, and always purges before collecting.
@@ -498,7 +498,7 @@ Public Class Resource
 
         ' The Access check reads the table name from GetTableResName, while SQL Server names the
         ' prefixed error and status tables directly.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
         Else
             AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, (mObj_DataHandler.GStr_Interactive = "Y"), ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -517,7 +517,7 @@ Public Class Resource
                     ' read, instead of leaving "Done" for data that has just been deleted.
                     AStr_Status = "Not Collected"
                     For LInt_Index = 0 To UBound(Tables)
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Collector.Zap(Tables(LInt_Index), ObjDataHandler.DbName("."), "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
                         Else
                             Collector.ZapSQLTable(Tables(LInt_Index), ObjDataHandler.SingleSQLDbName("."), "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
@@ -526,7 +526,7 @@ Public Class Resource
 
                     ' Deleting the status row for this host and collection key stops the next
                     ' status check from reporting the old run as Done.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Collector.Zap("tblStatus", ObjDataHandler.DbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
                     Else
                         Collector.ZapSQLTable(ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ObjDataHandler.SingleSQLDbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
@@ -560,13 +560,13 @@ BeginCollection:
         ' Each Tables access builds a new array, so Tables(LInt_Index) reads a fresh copy on every
         ' pass.
         For LInt_Index = 0 To UBound(Tables)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Collector.Zap(Tables(LInt_Index), ObjDataHandler.DbName("."), "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             Else
                 Collector.ZapSQLTable(Tables(LInt_Index), ObjDataHandler.SingleSQLDbName("."), "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             End If
         Next
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Collector.Zap("tblStatus", ObjDataHandler.DbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
         Else
             Collector.ZapSQLTable(ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ObjDataHandler.SingleSQLDbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
@@ -580,7 +580,7 @@ BeginCollection2:
         ' The log name is appended directly to GStr_Path, so that path must end with a separator.
         ' For example, "C:\Logs\" gives a file inside C:\Logs.
         LVar_Resp.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             Select Case Replace(mObj_DataHandler.GStr_Tab, "Resources-", "")
 
@@ -608,7 +608,7 @@ BeginCollection2:
             LVar_Resp.rsStatus = lrsStatus
             LVar_Resp.rsErrorInfo = lrsErrorInfo
         Else
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 LVar_Resp.IsMDB = True
             End If
         End If
@@ -623,7 +623,7 @@ BeginCollection2:
 
         ' The recordsets are closed before the shared connection they were opened on. Access runs
         ' open none, so nothing is closed for them.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(lrsSQLConnct)
             mGlob.CloseRecordsetEx(lrsSQLConSec)
             mGlob.CloseRecordsetEx(lrsShareothers)
@@ -638,7 +638,7 @@ BeginCollection2:
 
         ' Status is read again after the helper returns, so AStr_Status and ReportGeneratedDate
         ' reflect this run.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatus("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.GetTableResName("."), ReportGeneratedDate)
         Else
             AStr_Status = NTFSAuditorManager.ReportStatus.GetReportStatusWithTableName("\\" & ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), strReportName, boolInteractive, ObjDataHandler.Gstr_TableTimeStamp & "tblError", ObjDataHandler.Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -672,9 +672,9 @@ BeginCollection2:
             boolInteractive = False
         End If
         CollectFolders = True
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strReportName = ObjDataHandler.DbName(".")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strReportName = ObjDataHandler.SingleSQLDbName(".")
         End If
         If ABForced = True Then
@@ -708,14 +708,14 @@ BeginCollection:
         ' Purges shares, folders and folder security for this host only, so other hosts' rows in
         ' the same tables stay in place.
         For LInt_Index = 0 To UBound(Categkeytables)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Collector.Zap(Categkeytables(LInt_Index), strReportName, "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             Else
                 Collector.ZapSQLTable(Categkeytables(LInt_Index), strReportName, "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             End If
         Next
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Collector.Zap("tblStatus", ObjDataHandler.DbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
         Else
             Collector.ZapSQLTable("[" & ObjDataHandler.Gstr_TableTimeStamp & "tblStatus]", strReportName, "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
@@ -726,7 +726,7 @@ BeginCollection2:
         LVar_Resp = CreateObject(("NTFSSecSuiteSupport.ARKInfo"))
         LVar_Resp.bstrInteractive = mObj_DataHandler.GStr_Interactive
         LVar_Resp.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If mGlob.GetSQLRecordSet(lrsresources, lrsSQLConnct, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & "[" & ObjDataHandler.Gstr_TableTimeStamp & "tblFolders]" & " where 1=2") = False Then Exit Function
             If mGlob.GetSQLRecordSet(lrsresources, lrsSQLConSec, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & "[" & ObjDataHandler.Gstr_TableTimeStamp & "tblFolderSecurity]" & " where 1=2") = False Then Exit Function
             If mGlob.GetSQLRecordSet(lrsresources, lrsStatus, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & "[" & ObjDataHandler.Gstr_TableTimeStamp & "tblStatus]" & " where 1=2") = False Then Exit Function
@@ -737,7 +737,7 @@ BeginCollection2:
             LVar_Resp.rsSQLConSec = lrsSQLConSec
             LVar_Resp.rsStatus = lrsStatus
             LVar_Resp.rsErrorInfo = lrsErrorInfo
-        ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             LVar_Resp.IsMDB = True
 
         End If
@@ -745,7 +745,7 @@ BeginCollection2:
         ' HideIdenticalPermissions must be set before this call. The helper receives them exactly
         ' as stored.
         LVar_Resp.GetFolderDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(lrsSQLConnct)
             mGlob.CloseRecordsetEx(lrsSQLConSec)
             mGlob.CloseRecordsetEx(lrsStatus)
@@ -782,9 +782,9 @@ BeginCollection2:
         Else
             boolInteractive = False
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strReportName = ObjDataHandler.DbName(".")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strReportName = ObjDataHandler.SingleSQLDbName(".")
         End If
         If ABForced = True Then
@@ -815,13 +815,13 @@ BeginCollection:
         ' Purges shares, files and file security for this host before the helper writes the new
         ' rows.
         For LInt_Index = 0 To UBound(Filekeytables)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Collector.Zap(Filekeytables(LInt_Index), ObjDataHandler.DbName("."), "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             Else
                 Collector.ZapSQLTable(Filekeytables(LInt_Index), strReportName, "[Host Name]=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host))
             End If
         Next
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Collector.Zap("tblStatus", ObjDataHandler.DbName("."), "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
         Else
             Collector.ZapSQLTable("[" & mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus]", strReportName, "Src=" & Collector.Quotes("\\" & ObjDataHandler.GStr_Host) & " And ReportName=" & Collector.Quotes(ObjDataHandler.CollectionKey()))
@@ -832,7 +832,7 @@ BeginCollection2:
         LVar_Resp.bstrInteractive = mObj_DataHandler.GStr_Interactive
         LVar_Resp.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
         '''''Build the Connection to the backend SQL Database
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' Each SQL recordset is opened empty so the helper can append rows. A failed open ends
             ' the run before the helper is created or called.
             If mGlob.GetSQLRecordSet(lrsresources, lrsSQLConnct, NTFS_AUDITOR & "-" & My.Computer.Name, "Select * from " & " [" & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles]" & " where 1=2") = False Then Exit Function
@@ -845,14 +845,14 @@ BeginCollection2:
             LVar_Resp.rsSQLConSec = lrsSQLConSec
             LVar_Resp.rsStatus = lrsStatus
             LVar_Resp.rsErrorInfo = lrsErrorInfo
-        ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             LVar_Resp.IsMDB = True
         End If
 
         ' File collection takes neither ListOption nor ListWhat; only the share list, depth and
         ' permission options are passed on.
         LVar_Resp.GetFileDetails(ObjDataHandler.GStr_Host, ObjDataHandler.CollectionKey(), ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, ObjDataHandler.DbName("."))
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(lrsSQLConnct)
             mGlob.CloseRecordsetEx(lrsSQLConSec)
             mGlob.CloseRecordsetEx(lrsStatus)
