@@ -558,7 +558,7 @@ Partial Public Class BuiltinReports
             ' is accepted and clears the stored manager.
             mobjConnectionMgr = CType(value, NTFSSecurityManagementSuiteCommon.ConnectionManager)
             ' The folder, compare, vulnerability and DAC walks ask it for the domain's connection,
-            ' the DAC collector of BuiltinReports.4 under its own name.
+            ' the DAC collector of BuiltinReports.ShareDacPermissions.vb under its own name.
             mobjDomainConnectionManager = mobjConnectionMgr
             xcmADConnectionmanager = mobjConnectionMgr
         End Set
