@@ -213,7 +213,7 @@ Public Enum NTFSAuditor_BackEnd_Type As Integer
 End Enum
 
 ''' <summary>
-''' The base BuiltinReports.79.vb (a fragment of another version of the collector) gives the class;
+''' The base BuiltinReports.MembershipByDcInfo.vb (a fragment of another version of the collector) gives the class;
 ''' the collector uses nothing of it.
 ''' </summary>
 Public Class Background
