@@ -210,7 +210,7 @@ Namespace Global.NTFSSecAuditorRPT
         Friend Shared Sub AddRow(ByVal DBFileName As String, ByVal ErrorLogFileName As String, ByVal strSource As String, ByVal strTable As String, ByVal arrColumns As String(), ByVal arrValues As Object())
             Dim objConnection As Object = Nothing
             Try
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConnection = CreateObject("ADODB.Connection")
                     objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBFileName)
                 Else

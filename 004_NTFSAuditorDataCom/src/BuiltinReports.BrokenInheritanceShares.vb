@@ -22,9 +22,9 @@ Partial Public Class BuiltinReports
         Dim strQuery As String = System.String.Empty
         Dim strFolderPath As String = System.String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If blnTrimPath = True Then
                         ' Only the SecFolderPath column is shortened. For example, a 300-character
                         ' path goes through CreateTrimmedPath there, while FullFolderPath below
@@ -152,7 +152,7 @@ Partial Public Class BuiltinReports
         Dim strQuery As String
         Dim lstServers As List(Of String)
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strDatabase = CurrentPath("NTFSSASV.ark")
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenConnection(objConnection, strDatabase) Then
                     strQuery = "SELECT * FROM  [tblAccountsList] Where [ReportID]=" & mFunctions.Quotes(strReportID)
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(objRecordset, True)
                 End If
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(objConnection)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strDatabase = ADConnectionManager.GetSQLDBName()
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenDBConnectionEx(objConnection, strDatabase) Then
                     ' The SQL table name is composed of the configured tables name, the task name,
@@ -196,10 +196,10 @@ Partial Public Class BuiltinReports
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "GetAccountsForSecurityVulnerabilities")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If objRecordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordset(objRecordset, True)
                 If objConnection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(objConnection)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If objRecordset IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseRecordsetEx(objRecordset)
                 If objConnection IsNot Nothing Then NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(objConnection)
             End If

@@ -24,7 +24,7 @@ Partial Public Class BuiltinReports
         Dim FSO As String = String.Empty
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If mGlob.OpenConnection(objConn, CurrentPath(DatabaseName)) Then
                     ' 1=2 is never true, so the recordset opens empty but carries the table's
                     ' columns, ready for one new row.
@@ -141,7 +141,7 @@ Partial Public Class BuiltinReports
         Dim Query As String = String.Empty
         Dim FSO As String = String.Empty
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If mGlob.OpenConnection(objConn, CurrentPath(DatabaseName)) Then
                     ' 1=2 returns no rows; the empty recordset only supplies the schema for
                     ' AddNew.
@@ -247,12 +247,12 @@ Partial Public Class BuiltinReports
         Dim NewSibFolderPath As String = String.Empty
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' GetnewPath fills NewSibFolderPath from FolderPath, and the derived value, not
                 ' FolderPath, is what gets stored.
                 GetLocationPath(FolderPath, NewSibFolderPath, IsExtendedPath)
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If IsExtendedPath Then
                         ' Only extended paths on the Access backend are shortened, and only when
                         ' they exceed 240 characters. A 241-character extended path goes through
@@ -381,10 +381,10 @@ Partial Public Class BuiltinReports
         Dim Query As String = String.Empty
         Dim NewSibFolderPath As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 GetLocationPath(SecFolderPath, NewSibFolderPath, IsExtended)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If IsExtended Then
                         ' Only extended paths on the Access backend are shortened, and only beyond
                         ' 240 characters.

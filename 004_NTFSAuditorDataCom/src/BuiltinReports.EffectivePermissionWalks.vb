@@ -220,7 +220,7 @@ Partial Public Class BuiltinReports
                 ' One connection serves the whole member list. BackEndDatabase 0 uses the OLE DB
                 ' database at CurrentPath(DatabaseName); any other value uses SQL Server. If
                 ' neither opens, nothing is written and nothing is logged.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnOleDbOpened = mFunctions.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = mFunctions.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
@@ -292,7 +292,7 @@ Partial Public Class BuiltinReports
 
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mFunctions.CloseOLEDBConnection(oledbConn)
 
                     Else
@@ -1208,7 +1208,7 @@ Partial Public Class BuiltinReports
                 Dim memberRows() As DataRow = Nothing
                 Dim blnCached As Boolean = False
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnOleDbOpened = mFunctions.OpenOLEDBConnection(oledbConn, CurrentPath(DatabaseName))
                 Else
                     blnSqlOpened = mFunctions.OpenSQLConnection(sqlConn, ADConnectionManager.GetSQLDBName)
@@ -1265,7 +1265,7 @@ Partial Public Class BuiltinReports
 
 
                 If (blnOleDbOpened = True) Or (blnSqlOpened = True) Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mFunctions.CloseOLEDBConnection(oledbConn)
 
                     Else

@@ -331,7 +331,7 @@ Partial Public Class BuiltinReports
                 ' When BackEndDatabase is 0, share and folder names are cut to 200 characters and
                 ' the path to 170 before the message is appended. For example, a 300-character
                 ' path is stored as its first 170 characters followed by " <message> ".
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If strErrorMessage = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         strErrorMessage = "The specified path, file name, or both are too long."
                     End If

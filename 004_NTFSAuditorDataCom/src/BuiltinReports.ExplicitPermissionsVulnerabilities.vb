@@ -34,10 +34,10 @@ Partial Public Class BuiltinReports
             'the validated path and that path is not accepted 
             'as the primary key length is just 256 characters. So we need to trim the path
             'before using the Add method
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GetLocationPath(strFolderPath, ValidFolderPath, blnTruncateError)
                 'check whether valid path length is greater than 240 and the datasource is Access based
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If blnTruncateError = True Then
                         If ValidFolderPath.Length > 240 Then
                             ValidFolderPath = CreateTrimmedPath(ValidFolderPath)
@@ -279,12 +279,12 @@ Partial Public Class BuiltinReports
         Dim strSQL21 As String
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then 'ACCESS
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 'ACCESS
                 strSQL21 = "INSERT INTO [tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail], [FolderManager]) VALUES (" & Quotes(Filepath) & "," & Quotes(Folder) & "," & Quotes(strGroup) & "," & Quotes(strPath) & "," & Quotes(strmail) & ", " & Quotes(straccountType) & ")"
 
 
                 Me.ExecuteSQL(Me.CurrentPath(DatabaseName), strSQL21, "SaveSOXPermissionsDetail")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQL21 = "Insert into [" & ADConnectionManager.GetSQLTablesName() & mstrReportTableName & TimeStampName & "tblFolders-SOXPermissions] ([Folder Path],[Folder Name],[Group Name],[ManagedBy(Dn)],[E-mail],[FolderManager]) Values(@FolderPath,@FolderName,@GroupName,@ManagedBy,@Email,@FolderManager)"
                 Dim cnSOX As New SqlClient.SqlConnection
                 Try
@@ -558,7 +558,7 @@ Partial Public Class BuiltinReports
             If IncludeErrorDetails = True Then
                 If Not String.IsNullOrEmpty(strErrorDesc) Then
                     'check for the database used
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         'if database is access
                         If strErrorDesc = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             strErrorDesc = "The specified path, file name, or both are too long."

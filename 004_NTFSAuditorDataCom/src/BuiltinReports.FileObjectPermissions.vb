@@ -128,7 +128,7 @@ Partial Public Class BuiltinReports
                 MemberOfQueryStr = ""
                 ' BackEndDatabase 0 selects the OLE DB database at CurrentPath(DatabaseName).
                 ' Any other value selects SQL Server.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bln = OpenOLEDBConnection(myConnection, CurrentPath(DatabaseName))
                 Else
                     bln = OpenSQLConnection(conn, ADConnectionManager.GetSQLDBName()) '\\AD048
@@ -160,7 +160,7 @@ Partial Public Class BuiltinReports
                             End Try
 
                             Try
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     MemberOfQueryStr = "UPDATE" & strTableName & "SET [Member of] = ? WHERE" & " [SecShareName] = ? AND [User Name] = ?"
                                     Using ClsCmd As New OleDbCommand
                                         ClsCmd.CommandText = MemberOfQueryStr
@@ -202,7 +202,7 @@ Partial Public Class BuiltinReports
                     End Try
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseOLEDBConnection(myConnection)
                 Else
                     CloseSQLConnection(conn, False)

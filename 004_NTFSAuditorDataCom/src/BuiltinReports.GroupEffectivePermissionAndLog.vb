@@ -304,7 +304,7 @@ Partial Public Class BuiltinReports
                     ' A value of 0 writes report files row by row, and 1 queues rows in
                     ' subRowquery for a single insert after the loop. Any other value writes
                     ' nothing.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' When this holds, a row with blank permission text is written in addition
                         ' to the row from the check below, so one SID can yield two rows.
                         If IsFullControlPermission(strSplitterNI) Then
@@ -350,7 +350,7 @@ Partial Public Class BuiltinReports
                             End If
 
                         End If
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         If IsFullControlPermission(strSplitterNI) Then
                             If objEffective.Count > 0 Then
                                 For Each suBmember In objEffective
@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
             Next
             ' All queued rows go out in one call, joined with ';'. Nothing is sent when no SID
             ' produced a row.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Dim subData As String = String.Empty
                 If subRowquery.Count > 0 Then
                     subData = String.Join(";", subRowquery.ToArray())

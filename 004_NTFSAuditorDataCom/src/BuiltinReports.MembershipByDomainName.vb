@@ -144,7 +144,7 @@ Partial Public Class BuiltinReports
             GetLocationPath(strFullFolderPath, strFolderPath, blnTrimPath)
             ' BackEndDatabase 0 selects the Access database through OleDb. Any other value writes
             ' through the SQL Server connection, which is then expected to be non-null.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Only the Access branch shortens paths, and only when trimming was requested and
                 ' the path is longer than 240 characters. The SQL branch stores strFolderPath as
                 ' GetSecFolderPath returned it.

@@ -130,7 +130,7 @@ Partial Public Class BuiltinReports
                 ' With back end 0, the names are cut to 200 characters and the path to 170 before
                 ' " <message> " is appended. For example, a 250-character path is stored as its
                 ' first 170 characters followed by the message.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The long-path message is shortened to its first sentence, so the combined
                     ' text is shorter.
                     If ErrorMessage = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then

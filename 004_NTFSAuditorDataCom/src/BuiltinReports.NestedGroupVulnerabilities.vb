@@ -129,7 +129,7 @@ Partial Public Class BuiltinReports
                 ' This trimming applies only to back end 0. It happens before the " <message> "
                 ' suffix is added, so the message itself is never cut. For example, a
                 ' 250-character folder name keeps 170 characters plus the suffix.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If exMessage = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
 

@@ -82,7 +82,7 @@ Partial Public Class BuiltinReports
             End If
             If Me.IncludeErrorDetails = True Then
                 If Not String.IsNullOrEmpty(msg) Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' The long system message is cut to its first sentence before it is
                         ' stored.
                         If msg = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
@@ -723,7 +723,7 @@ Skip_dir:
                 If Not String.IsNullOrEmpty(msg) Then
                     ' These limits apply only when BackEndDatabase is 0. The cut happens before "
                     ' <msg> " is added.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If msg = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                             msg = "The specified path, file name, or both are too long."
                         End If

@@ -141,7 +141,7 @@ nextFolder:
             ' description of 240 or more characters keeps its first 200, and a path of 240 or more
             ' keeps its first 170. A 250-character path becomes its first 170 characters followed
             ' by " <message> ".
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ' This is an exact match on the .NET Framework long-path message, so any other
                 ' wording, such as a localized message, passes through unshortened.
                 If (errorMessageStr = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
@@ -286,7 +286,7 @@ nextFolder:
 
             GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 If (errorMessageStr = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
                     errorMessageStr = "The specified path, file name, or both are too long."
                 End If
@@ -425,7 +425,7 @@ nextFolder:
 
             GetErrorDetailsForSaving(False, RootFolderPath, _currentFolderPath, errDescription, errDescriptionTextFile, errDescriptionWordDoc)
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 If (errorMessageStr = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters.") Then
                     errorMessageStr = "The specified path, file name, or both are too long."
                 End If

@@ -311,7 +311,7 @@ NextFolder:
             ' A field of 240 or more characters is cut to 200, and FolderPath to 170, before the
             ' error text is added. For example, a 250-character folder name becomes 200 characters
             ' followed by " <message> ".
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' This is an exact text match only. Any other wording, including a localized one,
                 ' passes through unchanged.
                 If strErrMsg = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then

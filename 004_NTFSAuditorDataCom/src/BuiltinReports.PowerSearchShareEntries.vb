@@ -103,7 +103,7 @@ NextFolder:
                 ' This shortening applies only when BackEndDatabase is 0. Values of 240 characters
                 ' or more are cut. For example, a 250-character message becomes 200 characters,
                 ' while a 239-character one is kept whole.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The comparison is exact string equality, so only this exact exception text
                     ' is replaced by the shorter form.
                     Const MaxErrorMessage As String = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters."

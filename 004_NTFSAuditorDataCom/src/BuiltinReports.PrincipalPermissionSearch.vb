@@ -383,7 +383,7 @@ Partial Public Class BuiltinReports
         Dim objCommand As Object = Nothing
         Dim strFolderPath As String = String.Empty
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The Folder/File Path column holds the folder derived from strFullPath. The full
                 ' path itself goes to the last column.
                 GetLocationPath(strFullPath, strFolderPath, False)

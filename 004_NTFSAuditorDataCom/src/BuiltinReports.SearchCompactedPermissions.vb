@@ -99,7 +99,7 @@ Partial Public Class BuiltinReports
                 ' BackEndDatabase 0 writes to the local PowerSearch.dat file through an ADO
                 ' recordset, and 1 hands the row to the server routine. Any other value stores
                 ' nothing.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DbOpenSuccess = OpenConnection(objDBConn, CurrentPath("PowerSearch.dat"))
                     ' TaskFolderPath is derived from FolderPath and goes into the
                     ' SecFolder/FilePath column, while FullFolderPath at the end of the row keeps
@@ -173,7 +173,7 @@ Partial Public Class BuiltinReports
                     ' it failed, so CloseConnection must accept a connection that did not open.
                     CloseConnection(objDBConn)
                     DbOpenSuccess = False
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     'Use collections to pass multiple rows of data 
                     Dim StoredBadAcelList As New List(Of String)
                     Dim PresentPermissionStr As String = String.Empty

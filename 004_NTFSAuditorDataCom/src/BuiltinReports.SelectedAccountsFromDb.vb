@@ -26,7 +26,7 @@ Partial Public Class BuiltinReports
         strDatabaseName = DatabaseName
         Try
             If (strReportId = "Report222") Then
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     strSelectedAccounts = "Select  [User Name] " & "From [tblUserGroups-Folders], [tblUserGroups-FolderSecurity] " &
                     "Where [tblUserGroups-Folders].[Host Name] = [tblUserGroups-FolderSecurity].[Host Name]  " &
                     "And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName  And [User Name] in " &
@@ -40,7 +40,7 @@ Partial Public Class BuiltinReports
                         "(Select [Account name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.BRTaskName & Me.TimeStampName & "tblAccountsList] where [ReportID] = " & Quotes(strReportId) & " And [Account Name] <> 'Same as Parent') " & "And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
                 End If
             ElseIf (strReportId = "Report223") Then
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     strSelectedAccounts = "Select  [User Name] " & "From [tblUserGroups-Files], [tblUserGroups-FileSecurity] " &
                     "Where [tblUserGroups-Files].[Host Name] = [tblUserGroups-FileSecurity].[Host Name]  " &
                     "And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path] = [SecFolder/FilePath] And [Share Name]=[SecShareName]  And [User Name] in " &
@@ -54,7 +54,7 @@ Partial Public Class BuiltinReports
                        "(Select [Account name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.BRTaskName & Me.TimeStampName & "tblAccountsList] where [ReportID] = " & Quotes(strReportId) & " And [Account Name] <> 'Same as Parent') " & "And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
                 End If
             ElseIf (strReportId = "Report224") Then
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     strSelectedAccounts = "Select   [User/Group Name] " & "From [tblFolders-Specific-EffectivePermissions], [tblFolders-Specific-EffectivePermissionsSecurity] " &
                     "Where [tblFolders-Specific-EffectivePermissions].[Host Name] = [tblFolders-Specific-EffectivePermissionsSecurity].[Host Name]  " &
                     "And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
@@ -65,7 +65,7 @@ Partial Public Class BuiltinReports
                     "And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName  And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
                 End If
             ElseIf (strReportId = "Report225") Then
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     strSelectedAccounts = "Select   [User/Group Name] " & "From [tblFiles-Specific-EffectivePermissions], [tblFiles-Specific-EffectivePermissionsSecurity] " &
                     "Where [tblFiles-Specific-EffectivePermissions].[Host Name] = [tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  " &
                     "And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName] And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
@@ -76,7 +76,7 @@ Partial Public Class BuiltinReports
                     "And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName] And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
                 End If
             ElseIf (strReportId = "DACL") Then
-                If (ADConnectionManager.BackEndDatabase = 1) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     strSelectedAccounts = "Select [User/Group Name] " & "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Property],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Security] " &
                         "Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Security].[TaskName]=" & Quotes(ReportName) & " And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Property].[TaskName] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Security].[TaskName]" &
                         " And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Property].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & Me.TimeStampName & "tblFolders-PowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=SecShareName And ([Share Path] = " & Quotes(strMainFolderPath) & ")"
@@ -88,7 +88,7 @@ Partial Public Class BuiltinReports
                 End If
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If (mFunctions.OpenOLEDBConnection(oleDbConn, CurrentPath(strDatabaseName))) Then
                     daOleDb = New OleDbDataAdapter(strSelectedAccounts, oleDbConn)
                     dsResult = New DataSet()
@@ -115,7 +115,7 @@ Partial Public Class BuiltinReports
         Catch ex As Exception
             WriteToLog(Err.Number, ex.Message, "Built-in Reports", "GetSelectedAccountsFromDB")
         Finally
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseConnection(oleDbConn)
             Else
                 CloseSQLConnection(sqlConn, False)

@@ -483,7 +483,7 @@ Partial Public Class BuiltinReports
             ' A value of 0 selects the local PowerSearch.dat file. Any other value writes to SQL
             ' Server through the three-part name [db].dbo.[table]. In both statements the column
             ' list and the value list must stay in step.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 SQLQuery = "INSERT INTO [" & Tablename & "]([TaskName],[Host Name],[SecShareName],[SecFolder/FileName],[SecFolder/FilePath],[User/Group Name],[Permissions],[SID],[Access Control Type],[Inherited],[Object Type],[FullFolderPath]) VALUES (" & [Quotes](ReportName) & "," & [Quotes](strHostName) & "," & [Quotes](strShareName) & "," & [Quotes](StrShareLocalFolderName) & "," & [Quotes](strFolderPath) & "," & [Quotes](strAccountName) & "," & [Quotes](strfinalPermission) & "," & [Quotes](strSID) & "," & [Quotes](straceType) & "," & [Quotes](strIsInherited) & "," & [Quotes](strObjectType) & "," & [Quotes](strFolderName) & ")"
                 temp = ExecuteSQL(CurrentPath("PowerSearch.dat"), SQLQuery, "StoreSearchBasicPermission")
             Else

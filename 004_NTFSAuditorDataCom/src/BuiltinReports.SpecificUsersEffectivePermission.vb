@@ -401,7 +401,7 @@ Partial Public Class BuiltinReports
 
             ' BackEndDatabase 0 reads an Access file and 1 a SQL Server database. Any other
             ' value returns an empty dictionary.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Report255 reads its account list from a different file than the other
                 ' reports.
                 If ReportId = "Report255" Then
@@ -433,7 +433,7 @@ Partial Public Class BuiltinReports
                 End If
 
                 mGlob.CloseConnection(ADOcn)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'SQL
                 If ReportId = "Report255" Then
                     strDB = ADConnectionManager.GetSQLDBName()

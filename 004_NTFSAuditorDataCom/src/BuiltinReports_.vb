@@ -111,7 +111,7 @@ NextDirectory:
                 ' Only when BackEndDatabase is 0, the long-path message is cut to its first
                 ' sentence, and RES and ProcName of 240 characters or more are cut to 200. For
                 ' example, a 250-character RES keeps its first 200 characters.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errDescofVista = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         errDescofVista = "The specified path, file name, or both are too long."
                     End If
@@ -234,7 +234,7 @@ NextDirectory:
                 Dim ProcName = String.Empty
                 GetErrorDetailsForSaving(False, mstrRootFolder, path, RES, SID, ProcName)
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errDescofVista = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         errDescofVista = "The specified path, file name, or both are too long."
                     End If
@@ -343,7 +343,7 @@ NextDirectory:
 
                 ' Only when BackEndDatabase is 0, the long-path message is shortened, and RES and
                 ' ProcName of 240 characters or more are cut to 200 characters.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If errDescofVista = "The specified path, file name, or both are too long. The fully qualified file name must be less than 260 characters, and the directory name must be less than 248 characters." Then
                         errDescofVista = "The specified path, file name, or both are too long."
                     End If
