@@ -499,7 +499,7 @@ Partial Public Class BuiltinReports
             objAuthorizationcollection = Nothing
             strAccount = Nothing
         End Try
-1:      Return CBool(ReturnValue)
+1:      Return ReturnValue
     End Function
     Private Sub GetOwnerName(ByVal mfDirectorySecurity As DirectorySecurity, ByVal strPath As String, ByRef strAccountName As String)
         Dim ownerSid As SecurityIdentifier

@@ -220,7 +220,7 @@ Partial Public Class BuiltinReports
                 Dim objworksheet As Worksheet = worksheetPart.Worksheet
                 Dim SheetData As Row() = objworksheet.Descendants(Of Row)().ToArray()
                 For Each r As Row In objworksheet.Descendants(Of Row)()
-                    Dim r1 As Row = DirectCast(r, Row)
+                    Dim r1 As Row = r
                     For Each c As Cell In r1.Elements(Of Cell)()
                         Dim text As String = GetCellValue(document, c)
                         ' The first matching cell decides what a row is. Title, report-name and

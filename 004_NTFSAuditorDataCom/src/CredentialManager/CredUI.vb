@@ -60,8 +60,7 @@ Public Class CredUI
     End Function
 
     Public Shared Function ConfirmCredentials(target As String, confirm As Boolean) As CredUIReturnCodes
-        Dim result As CredUIReturnCodes = CredUIConfirmCredentials(target, confirm)
-        Return result
+        Return CredUIConfirmCredentials(target, confirm)
     End Function
 
 #Region " Credential UI "

@@ -385,7 +385,7 @@ ErrHandle:
                 rs1("Src") = strHostName
                 ' strReportID is stored in the ReportName column.
                 rs1("ReportName") = strReportID
-                rs1("ErrorNumber") = CType(lngErrorNumber, Integer)
+                rs1("ErrorNumber") = lngErrorNumber
                 rs1("ErrorItemName") = strErrorItemDesc
                 rs1("ErrorMessage") = strErrorMessage
 
