@@ -4,7 +4,7 @@ Partial Public Class Reports
     ''' The report windows' single entry (the manager's twin Reports.Collect takes the same
     ''' arguments): the security-vulnerability reports (231-240) go to
     ''' VulnerabilitiesSharedFolderPermissions, the compare reports (257 two folders, 258 against an
-    ''' exported report file, varReserved) to Reports.8's compare-ACL collectors, the other folder permission and search reports (2xx)
+    ''' exported report file, varReserved) to the compare-ACL collectors of Reports.CompareAcls, the other folder permission and search reports (2xx)
     ''' to CollectAsync, whose end is waited for while the window keeps painting, and the rest
     ''' (domains, users and groups, shares and resources) to CollectBuiltinReports.
     ''' </summary>

@@ -654,7 +654,7 @@ Err_Handler:
     WriteOnly Property ConnectionMGRObject() As Object
         Set(ByVal Value As Object)
             ' As with GObj_DataHandler, the Object is converted to ConnectionManager here, so
-            ' a wrong type fails on assignment. The compare collectors (Reports.8) hand it on.
+            ' a wrong type fails on assignment. The compare collectors (Reports.CompareAcls) hand it on.
             objConnectionManager = Value
             mObjConnection = objConnectionManager
         End Set
