@@ -32,7 +32,7 @@ Partial Public Class Reports
                                         ' DomainName. Stored GroupName has no prefix, and
                                         ' ServerName has no backslashes, while Src in tblStatus
                                         ' keeps the raw server string.
-                                        criteria = "DomainName = ' ' And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & mGlob.Quotes(Replace(servers(itemIndex), "\", "")) & dr(reportId)
+                                        criteria = "DomainName = ' ' And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & " And ServerName = " & mGlob.Quotes(Replace(servers(itemIndex), "\", "")) & ReportIdCondition(reportId)
                                         mGlob.Zap(Tables(tableIndex), .DbName("."), criteria)
                                         mGlob.Zap("tblStatus", .DbName("."), "Src=" & mGlob.Quotes(servers(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next tableIndex
@@ -47,7 +47,7 @@ Partial Public Class Reports
                             For itemIndex = 0 To UBound(domains)
                                 If Trim(domains(itemIndex)) <> "" Then
                                     For tableIndex = 0 To UBound(Tables)
-                                        criteria = "DomainName = " & mGlob.Quotes(domains(itemIndex)) & " And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & dr(reportId)
+                                        criteria = "DomainName = " & mGlob.Quotes(domains(itemIndex)) & " And GroupName = " & mGlob.Quotes(Mid(groups(groupIndex), 3)) & ReportIdCondition(reportId)
                                         mGlob.Zap(Tables(tableIndex), .DbName("."), criteria)
                                         mGlob.Zap("tblStatus", .DbName("."), "Src=" & mGlob.Quotes(domains(itemIndex)) & " And ReportName = " & mGlob.Quotes(reportId & "-" & groups(groupIndex)))
                                     Next tableIndex

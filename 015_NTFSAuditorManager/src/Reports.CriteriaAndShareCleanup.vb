@@ -323,7 +323,7 @@ Partial Public Class Reports
                                 ' domain. Backslashes are stripped only for ServerName, so
                                 ' "\\SRV01" matches "SRV01", while the status delete below uses
                                 ' the value as passed.
-                                strCriteria = ("DomainName = ' ' And ServerName = " & Quotes(Replace$(varServers(lngCount), "\", "")) & dr(strReportID))
+                                strCriteria = ("DomainName = ' ' And ServerName = " & Quotes(Replace$(varServers(lngCount), "\", "")) & ReportIdCondition(strReportID))
                                 ZapSQLTable(Tables(lngShareCount), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strCriteria)
                                 ' ReportName is matched by prefix. "Report1" therefore also
                                 ' removes status rows for Report16, Report17 and Report114.
@@ -362,7 +362,7 @@ Partial Public Class Reports
                             For lngShareCount = 0 To UBound(Tables)
                                 ' The domain is matched with backslashes removed, but Src in the
                                 ' status delete uses the raw entry.
-                                strCriteria = ("DomainName = " & Quotes(Replace$(varServers(lngCount), "\", "")) & dr(strReportID))
+                                strCriteria = ("DomainName = " & Quotes(Replace$(varServers(lngCount), "\", "")) & ReportIdCondition(strReportID))
                                 ZapSQLTable(Tables(lngShareCount), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), strCriteria)
                                 ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(varServers(lngCount)) & " And ReportName Like " & Quotes(strReportID & "%"))
                             Next

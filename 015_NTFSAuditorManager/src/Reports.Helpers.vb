@@ -36,7 +36,7 @@ Partial Public Class Reports
     ''' group reports write tbluser and are told apart by ReportID (as GetSQL reads them). Other
     ''' reports own their tables and get no condition.
     ''' </summary>
-    Private Function dr(ByVal strReportID As String) As String
+    Private Function ReportIdCondition(ByVal strReportID As String) As String
         Select Case strReportID
             Case "Report8", "Report9", "Report10", "Report11", "Report12", "Report13", "Report114", "Report15"
                 Return " And ReportID = " & mGlob.Quotes(strReportID)
