@@ -170,7 +170,7 @@ Partial Public Class Reports
 				End If
 
 				' The upper bound is inclusive, so a count of 1 reads elements 0 and 1.
-				For intCount = 0 To CType(intFirstCount, Short)
+				For intCount = 0 To intFirstCount
 					varCriteriaValue = varCriteriaValue & " " & sCrt1 & " = " & Quotes(varCriteria1(intCount)) & sConjunction
 				Next intCount
 				' Removes the last conjunction, 3 characters for " OR" or 4 for " AND". With two
@@ -191,11 +191,11 @@ Partial Public Class Reports
 					' before use.
 					If strReportID <> "Report114" Then
 
-						For intCount = 0 To CType(intSecondCount, Short)
+						For intCount = 0 To intSecondCount
 							varCriteriaValue = varCriteriaValue & " " & sCrt2 & " = " & Quotes(varCriteria2(intCount)) & " OR"
 						Next intCount
 					Else
-						For intCount = 0 To CType(intSecondCount, Short)
+						For intCount = 0 To intSecondCount
 							' For Report114, the first two characters of each second-criterion
 							' value are dropped before quoting.
 							varCriteriaValue = varCriteriaValue & " " & sCrt2 & " = " & Quotes(Mid(varCriteria2(intCount), 3)) & " OR"
