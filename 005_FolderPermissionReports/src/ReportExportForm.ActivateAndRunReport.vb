@@ -250,7 +250,7 @@ Partial Friend Class ReportExportForm
         With _dataHandler
             ' This is a late-bound call on GFrm, which is this form. It throws at run time if GFrm
             ' has no ReportGrid member, and it clears the grid's columns before a new report.
-            CObj(.GFrm).ReportGrid.ColumnCount = 0
+            .GFrm.ReportGrid.ColumnCount = 0
             .GStr_Resource = "Reports"
             DataAccessHelper.ReportExportPath = .Gstr_ExportPath
 

@@ -269,7 +269,7 @@ Partial Friend Class ReportExportForm
                 ' The task log is opened in append mode, so every report in the task adds to the
                 ' same TaskInfo.txt.
                 ValidatorInfo.OpenStream = New StreamWriter(.GStr_Path & "TaskInfo.txt", True)
-                mGlob.InitTaskLog(CType(.GStr_Path & "TaskInfo.txt", String), ValidatorInfo.OpenStream)
+                mGlob.InitTaskLog(.GStr_Path & "TaskInfo.txt", ValidatorInfo.OpenStream)
                 ValidatorInfo.OpenStream.WriteLine("Task Name: " & _taskName)
                 ValidatorInfo.TaskStartTime = DateTime.Now.ToLocalTime.ToString
                 ValidatorInfo.OpenStream.WriteLine("Started at: " & ValidatorInfo.TaskStartTime)
