@@ -318,12 +318,11 @@ Partial Friend Class ReportExportForm
     '           Arguments
     '           o                  ->  Holds DataGridView for export 
     '           blnWithoutBrackets ->  If false every column name is enclosed in '[' and ']', otherwise the plain names are used
-    ' Returns            :         RelationshipReportResult -> Returns the Header (ie; the Column names of the DataGridView o separated by ',')
+    ' Returns            :         ResultString -> Returns the Header (ie; the Column names of the DataGridView o separated by ',')
     '=====================================================================================
     Private Function BuildColumnHeaderList(ByRef o As DataGridView, Optional ByVal blnWithoutBrackets As Boolean = False) As String
         ' i is Short, so a grid with more than 32767 columns overflows.
         Dim i As Short
-        Dim RelationshipReportResult As String = Nothing
         Dim ResultString As String = Nothing
         ' With zero columns the result is Nothing, not an empty string.
         If o.ColumnCount > 0 Then
@@ -344,8 +343,7 @@ Partial Friend Class ReportExportForm
                 Next
             End If
         End If
-        RelationshipReportResult = ResultString
-        Return RelationshipReportResult
+        Return ResultString
     End Function
 
 
