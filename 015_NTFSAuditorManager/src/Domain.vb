@@ -448,12 +448,12 @@ Imports NTFSSecurityManagementSuiteCommon
                 ' The two style flags add up to 1 + 2 = 3, which is the Yes/No/Cancel button set,
                 ' so the dialog returns 6 (Yes), 7 (No) or 2 (Cancel), as the checks below expect.
                 lintMsg = MsgBox("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
-                If lintMsg = 2 Then
+                If lintMsg = MsgBoxResult.Cancel Then
                     CollectCustomizedShares = False
                     Exit Function
                 End If
-                If lintMsg = 7 Then Exit Function
-                If lintMsg = 6 Then GoTo ContinueCollector
+                If lintMsg = MsgBoxResult.No Then Exit Function
+                If lintMsg = MsgBoxResult.Yes Then GoTo ContinueCollector
             End If
             ' Any other status goes straight to collection without deleting earlier rows. Clearing
             ' happens only when forced or when the user answers Yes.
@@ -629,12 +629,12 @@ CloseCollector:
                 ' and recollect, 7 means keep the old data and return True, and 2 means return
                 ' False.
                 lintMsg = MsgBox("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
-                If lintMsg = 2 Then
+                If lintMsg = MsgBoxResult.Cancel Then
                     Collect = False
                     Exit Function
                 End If
-                If lintMsg = 7 Then Exit Function
-                If lintMsg = 6 Then GoTo ContinueCollector
+                If lintMsg = MsgBoxResult.No Then Exit Function
+                If lintMsg = MsgBoxResult.Yes Then GoTo ContinueCollector
             End If
             ' Any other status goes straight to collection without deleting earlier rows. Clearing
             ' happens only when forced or when the user answers Yes.
@@ -930,14 +930,14 @@ CloseCollector:
                 ' The two style flags add up to 1 + 2 = 3, the Yes/No/Cancel set. 6 means clear
                 ' and recollect, 7 means keep the data and return True, and 2 means return False.
                 lintMsg = MsgBox("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
-                If lintMsg = 2 Then
+                If lintMsg = MsgBoxResult.Cancel Then
                     CollectFolders = False
                     Exit Function
                 End If
-                If lintMsg = 7 Then
+                If lintMsg = MsgBoxResult.No Then
                     Exit Function
                 End If
-                If lintMsg = 6 Then GoTo ContinueCollector1
+                If lintMsg = MsgBoxResult.Yes Then GoTo ContinueCollector1
             End If
             GoTo StartCollector1
 
@@ -1059,12 +1059,12 @@ StartCollector1:
                 ' The two style flags add up to 1 + 2 = 3, the Yes/No/Cancel set. 6 means clear
                 ' and recollect, 7 means keep the data and return True, and 2 means return False.
                 lintMsg = MsgBox("The previous data collection was canceled." & vbNewLine & "Do you want to refresh data ?", MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Question, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
-                If lintMsg = 2 Then
+                If lintMsg = MsgBoxResult.Cancel Then
                     CollectFiles = False
                     Exit Function
                 End If
-                If lintMsg = 7 Then Exit Function
-                If lintMsg = 6 Then GoTo ContinueCollector
+                If lintMsg = MsgBoxResult.No Then Exit Function
+                If lintMsg = MsgBoxResult.Yes Then GoTo ContinueCollector
             End If
             GoTo StartCollector
 
