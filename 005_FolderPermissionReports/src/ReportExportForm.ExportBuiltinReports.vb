@@ -94,9 +94,9 @@ Partial Friend Class ReportExportForm
             End If
             intPrint = DataAccessHelper.GetReportHostInputOption(IIf((DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), _reportSource("Report Name").value, _taskName, strEmailTO, log)
             ' A value other than 0 or 1 skips the report, but its .ark cleanup and log still run.
-            If intPrint = 0 Then
+            If intPrint = mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
                 Call ExportReport(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value)
-            ElseIf intPrint = 1 Then
+            ElseIf intPrint = mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
                 Call ExecuteReportTask(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value, strEmailTO, log, mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile)
             End If
 

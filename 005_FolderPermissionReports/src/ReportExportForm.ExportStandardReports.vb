@@ -128,7 +128,7 @@ Partial Friend Class ReportExportForm
 
             ' A result of 0 collects the report directly and 1 processes it per computer. Any
             ' other value runs neither, but the log is still written.
-            If intReadHidden = 0 Then
+            If intReadHidden = mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork Then
 
                 CollectResource(_taskName,
                                 _reportSource("Report Name").value,
@@ -148,7 +148,7 @@ Partial Friend Class ReportExportForm
                                 _reportSource("SMTP Server").value,
                                 _reportSource("Is Zip").value)
 
-            ElseIf intReadHidden = 1 Then
+            ElseIf intReadHidden = mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
                 ProcessDomainComputers(IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
                                        ReportName,
