@@ -211,7 +211,7 @@ L0:
         LockWindowUpdate(ATTreeView.FindForm.Handle.ToInt32)
         Processing = True
         If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
-            PopulateDomainNodes(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            GetComputersInDomainEx(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
         ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             strItem = String.Empty
             ' The domain comes from the node only when a root is shown and a node is given;

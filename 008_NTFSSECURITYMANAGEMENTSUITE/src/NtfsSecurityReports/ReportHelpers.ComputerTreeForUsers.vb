@@ -16,7 +16,7 @@ Partial Module ReportHelpers
         ' Stays True while the tree is being filled and is reset before the form is released.
         Processing = True
         If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
-            PopulateDomainNodes2(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
+            GetComputersInDomainExForUsers(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
 
         ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim ls_DomainName As String = String.Empty

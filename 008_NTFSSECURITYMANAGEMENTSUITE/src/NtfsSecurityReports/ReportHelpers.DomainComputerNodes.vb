@@ -1,6 +1,6 @@
 Namespace NtfsSecurityReports
 Partial Module ReportHelpers
-    Private Function PopulateDomainNodes(ByRef tree As TreeView, ByRef domainNode As TreeNode, ByRef markSelected As Boolean, ByRef imageKey As String, Optional ByRef domainText As String = "", Optional ByRef useNode As Boolean = True) As Boolean
+    Private Function GetComputersInDomainEx(ByRef tree As TreeView, ByRef domainNode As TreeNode, ByRef markSelected As Boolean, ByRef imageKey As String, Optional ByRef domainText As String = "", Optional ByRef useNode As Boolean = True) As Boolean
  ' Any runtime error jumps to L1, which logs it and resumes at L0, so the recordset and connection
  ' are closed on both the success and error paths.
  On Error GoTo L1
@@ -32,7 +32,7 @@ Partial Module ReportHelpers
 
  ' Set before any early exit, so every path after this line returns True, including the Exit
  ' Function below and errors routed through L1.
- PopulateDomainNodes = True
+ GetComputersInDomainEx = True
 
  ' Doubling single quotes keeps a domain name inside the SQL literal, e.g. O'Neil becomes
  ' 'O''Neil'.

@@ -9,7 +9,7 @@ Partial Module ReportHelpers
     ''' if the list has no rows for it. The result is set to True before any data work, so later
     ''' failures, including a logged error, still return True.
     ''' </summary>
-    Private Function PopulateDomainNodes2(ByRef etvwItem As TreeView, ByRef enodTreeNode As TreeNode, ByRef bexpanded As Boolean, ByRef soptimised_sstate As String, Optional ByRef ssdomain_name As String = "", Optional ByRef IsGetShare As Boolean = True) As Boolean
+    Private Function GetComputersInDomainExForUsers(ByRef etvwItem As TreeView, ByRef enodTreeNode As TreeNode, ByRef bexpanded As Boolean, ByRef soptimised_sstate As String, Optional ByRef ssdomain_name As String = "", Optional ByRef IsGetShare As Boolean = True) As Boolean
 
         ' Any error is logged, and then the cleanup under Exit_Sub runs.
         On Error GoTo ErrHnd
@@ -52,7 +52,7 @@ Partial Module ReportHelpers
 
         End If
 
-        PopulateDomainNodes2 = True
+        GetComputersInDomainExForUsers = True
         Dim lvwItems1, lvwItems2, mssSearchString As String
 
         ' Doubling single quotes keeps the name a literal, so a'b becomes 'a''b'.
