@@ -9,7 +9,7 @@ Partial Module ReportHelpers
     ''' if the list has no rows for it. The result is set to True before any data work, so later
     ''' failures, including a logged error, still return True.
     ''' </summary>
-    Private Function GetComputersInDomainExForUsers(ByRef etvwItem As TreeView, ByRef enodTreeNode As TreeNode, ByRef bexpanded As Boolean, ByRef soptimised_sstate As String, Optional ByRef ssdomain_name As String = "", Optional ByRef IsGetShare As Boolean = True) As Boolean
+    Private Function GetComputersInDomainExForUsers(ByRef etvwItem As TreeView, ByRef enodTreeNode As TreeNode, ByRef markSelected As Boolean, ByRef imageKey As String, Optional ByRef domainText As String = "", Optional ByRef useNode As Boolean = True) As Boolean
 
         ' Any error is logged, and then the cleanup under Exit_Sub runs.
         On Error GoTo ErrHnd
@@ -23,10 +23,10 @@ Partial Module ReportHelpers
 
         ' When filling under a domain node, that node's text is the domain name, and it is also
         ' used in every child key below.
-        If IsGetShare And enodTreeNode IsNot Nothing Then
+        If useNode And enodTreeNode IsNot Nothing Then
             strDomainName = enodTreeNode.Text
         Else
-            strDomainName = ssdomain_name
+            strDomainName = domainText
         End If
 
         Dim ssSQLSource As String = String.Empty
@@ -117,7 +117,7 @@ Partial Module ReportHelpers
 
         ' Two modes. In the first, groups are added under the given domain node. In the second,
         ' the whole tree is cleared and rebuilt.
-        If IsGetShare And enodTreeNode IsNot Nothing Then
+        If useNode And enodTreeNode IsNot Nothing Then
 
             ' On an empty result, the domain node's existing first child is reused as the message.
             ' This assumes the node already has a child.
@@ -150,10 +150,10 @@ Partial Module ReportHelpers
                         ' The key is "D" & domain & "\" & host, for example "DCORP\FS01". A
                         ' repeated host in the same group is skipped.
                         If Not enodTreeNode.Nodes(DC_KEY).Nodes.ContainsKey("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value) Then
-                            ' soptimised_sstate is used as both the image key and the selected
+                            ' imageKey is used as both the image key and the selected
                             ' image key. The node is checked only when it equals "checked".
-                            snodKey = enodTreeNode.Nodes(DC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate))
-                            snodKey.Checked = soptimised_sstate = "checked"
+                            snodKey = enodTreeNode.Nodes(DC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey)
+                            snodKey.Checked = imageKey = "checked"
                             snodKey.Tag = "server"
 
 
@@ -163,8 +163,8 @@ Partial Module ReportHelpers
                             snodKey.Nodes.Item(USER_TAG).ImageKey = USER_TAG
 
 
-                            ' bexpanded changes only the selected image.
-                            If bexpanded Then
+                            ' markSelected changes only the selected image.
+                            If markSelected Then
                                 snodKey.SelectedImageKey = "greencomputersel"
                             End If
                         End If
@@ -172,7 +172,7 @@ Partial Module ReportHelpers
                     Else
                         ' With no domain node, each host is added at the tree root with no
                         ' duplicate check.
-                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate)).Tag = "server"
+                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey).Tag = "server"
                     End If
 
                 Else
@@ -186,21 +186,21 @@ Partial Module ReportHelpers
                             End If
 
                             If enodTreeNode.Nodes(SC_KEY).Nodes.ContainsKey("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value) = False Then
-                                snodKey = enodTreeNode.Nodes(SC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate))
+                                snodKey = enodTreeNode.Nodes(SC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey)
 
-                                snodKey.Checked = soptimised_sstate = "checked"
+                                snodKey.Checked = imageKey = "checked"
                                 snodKey.Tag = "server"
 
                                 snodKey.Nodes.Add(USER_TAG, "Searching for shares").Tag = USER_TAG
                                 snodKey.Nodes.Item(USER_TAG).ImageKey = USER_TAG
 
-                                If bexpanded Then
+                                If markSelected Then
                                     snodKey.SelectedImageKey = "greencomputersel"
                                 End If
                             End If
 
                         Else
-                            etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate)).Tag = "server"
+                            etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey).Tag = "server"
 
                         End If
 
@@ -214,21 +214,21 @@ Partial Module ReportHelpers
                             End If
 
                             If enodTreeNode.Nodes(WK_KEY).Nodes.ContainsKey("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value) = False Then
-                                snodKey = enodTreeNode.Nodes(WK_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate))
-                                snodKey.Checked = soptimised_sstate = "checked"
+                                snodKey = enodTreeNode.Nodes(WK_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey)
+                                snodKey.Checked = imageKey = "checked"
                                 snodKey.Tag = "server"
 
 
                                 snodKey.Nodes.Add(USER_TAG, "Searching for shares").Tag = USER_TAG
                                 snodKey.Nodes.Item(USER_TAG).ImageKey = USER_TAG
 
-                                If bexpanded Then
+                                If markSelected Then
                                     snodKey.SelectedImageKey = "greencomputersel"
                                 End If
                             End If
 
                         Else
-                            etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate)).Tag = "server"
+                            etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey).Tag = "server"
 
                         End If
                     End If
@@ -265,21 +265,21 @@ Partial Module ReportHelpers
 
 
                         If Not enodTreeNode.Nodes(DC_KEY).Nodes.ContainsKey("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value) Then
-                            snodKey = enodTreeNode.Nodes(DC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate))
+                            snodKey = enodTreeNode.Nodes(DC_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey)
                             snodKey.Tag = "server"
-                            snodKey.Checked = soptimised_sstate = "checked"
+                            snodKey.Checked = imageKey = "checked"
 
 
                             snodKey.Nodes.Add(USER_TAG, "Searching for shares").Tag = USER_TAG
                             snodKey.Nodes.Item(USER_TAG).ImageKey = USER_TAG
 
-                            If bexpanded Then
+                            If markSelected Then
                                 snodKey.SelectedImageKey = "greencomputersel"
                             End If
                         End If
 
                     Else
-                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate)).Tag = "server"
+                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey).Tag = "server"
                     End If
                 Else
 
@@ -292,22 +292,22 @@ Partial Module ReportHelpers
                         End If
 
                         If enodTreeNode.Nodes(WK_KEY).Nodes.ContainsKey("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value) = False Then
-                            snodKey = enodTreeNode.Nodes(WK_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate))
+                            snodKey = enodTreeNode.Nodes(WK_KEY).Nodes.Add("D" & enodTreeNode.Text & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey)
 
                             snodKey.Tag = "server"
-                            snodKey.Checked = soptimised_sstate = "checked"
+                            snodKey.Checked = imageKey = "checked"
 
                             snodKey.Nodes.Add(USER_TAG, "Searching for shares").Tag = USER_TAG
                             snodKey.Nodes.Item(USER_TAG).ImageKey = USER_TAG
 
-                            If bexpanded Then
+                            If markSelected Then
                                 snodKey.SelectedImageKey = "greencomputersel"
                             End If
 
                         End If
 
                     Else
-                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, CStr(soptimised_sstate), CStr(soptimised_sstate)).Tag = "server"
+                        etvwItem.Nodes.Add("D" & strDomainName & "\" & adoRs("Host Name").value, adoRs("Host Name").value, imageKey, imageKey).Tag = "server"
                     End If
 
                 End If
