@@ -79,9 +79,9 @@ Partial Friend Class EnterpriseSelectionForm
                 ' temporary report name) for searches. No transaction is opened, so an error while
                 ' adding rows leaves only the rows written up to that point. Option 128 is ADO's
                 ' adExecuteNoRecords, so the statement returns no recordset.
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportNameForObj) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S)
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportNameForObj) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , adExecuteNoRecords)
             Else
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , 128S)
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjType), , adExecuteNoRecords)
             End If
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 '********************************************************************************************************
@@ -185,7 +185,7 @@ Partial Friend Class EnterpriseSelectionForm
             For intCnt = 0 To objTagData.Nodes.Count - 1
                 strResultNode = objTagData.Nodes(intCnt).Name
 
-                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strResultNode), , 128S)
+                objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strResultNode), , adExecuteNoRecords)
 
                 ' strSTabName and enmHostInput are handed to this call before being written. Src
                 ' Name and Host Input Option below therefore take the values they hold after it

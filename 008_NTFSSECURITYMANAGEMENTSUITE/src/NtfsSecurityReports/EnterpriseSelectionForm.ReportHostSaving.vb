@@ -46,7 +46,7 @@ Partial Friend Class EnterpriseSelectionForm
                     ' 128 is ADODB's adExecuteNoRecords, so the delete returns no recordset.
                     ' Clearing this report's rows for the object type first turns the save into a
                     ' replace: saving twice leaves one row per host, not two.
-                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
+                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rsHostsList = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter opens an empty recordset that carries only the table's
@@ -126,7 +126,7 @@ Partial Friend Class EnterpriseSelectionForm
                 For iCount = 0 To CShort(.Nodes.Count - 1)
                     strReportName = .Nodes(iCount).Name
 
-                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
+                    cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
 
                     If ADConnectionManager.BackEndDatabase = 0 Then
                         rsHostsList = CreateObject("ADODB.Recordset")
@@ -261,12 +261,12 @@ L1:
             strReportName = strObjName
             If gobjReportInfo.IsSearchReport = False Then
 
-                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
+                cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
             Else
                 ' Search rows are matched on the task name instead of the report name, so rows of
                 ' other tasks that share this report name are kept.
                 cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) _
-                                               & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , 128S)
+                                               & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
             End If
 
             If ADConnectionManager.BackEndDatabase = 0 Then

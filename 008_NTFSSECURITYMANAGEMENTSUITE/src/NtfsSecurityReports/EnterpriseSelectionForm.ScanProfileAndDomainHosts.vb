@@ -41,7 +41,7 @@ Namespace NtfsSecurityReports
 
                     ' The old row goes first so each report keeps a single schedule row; 128 is
                     ' adExecuteNoRecords, since the delete returns no rows.
-                    bCn3.Execute("Delete from tblSchedules where [STab] = " & Quotes(mSTab), , 128)
+                    bCn3.Execute("Delete from tblSchedules where [STab] = " & Quotes(mSTab), , adExecuteNoRecords)
 
                     SetReportHostInputOption(mSTab, Nothing, True, hostInput, profileName, computerList)
                     ' "WHERE 1=2" opens an empty recordset that is only used for AddNew.
@@ -349,7 +349,7 @@ L1:
 
             If mConnectionOpen = True Then
                 ' The delete runs whenever the connection opened, even if the recordset did not.
-                bConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & resName & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(domainName), , 128)
+                bConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & resName & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(domainName), , adExecuteNoRecords)
                 If bRs3 = True Then
                     ' Collection indexes start at 1. Removing item 1 each pass empties the
                     ' caller's collection, so it cannot be reused afterwards.
@@ -403,7 +403,7 @@ L1:
             End If
 
             If mConnectionOpen = True Then
-                bConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & resName & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(domainName), , 128)
+                bConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & resName & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(domainName), , adExecuteNoRecords)
                 If bRs3 = True Then
                     ' hostNames is emptied from the front as rows are added.
                     While hostNames.Count <> 0

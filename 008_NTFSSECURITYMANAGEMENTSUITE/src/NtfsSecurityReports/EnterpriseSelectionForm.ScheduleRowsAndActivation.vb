@@ -39,7 +39,7 @@ Partial Friend Class EnterpriseSelectionForm
                     ' 128 is ADO's adExecuteNoRecords. Old rows for this tab are deleted before
                     ' the new ones are added, so saving twice does not duplicate hosts. A
                     ' Domains-Trust tab that fails ValidateTrustNodes keeps its existing rows.
-                    connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
+                    connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , adExecuteNoRecords)
                 End If
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -118,7 +118,7 @@ Partial Friend Class EnterpriseSelectionForm
         If isConnected Then
             For reportIndex = 0 To reportsTree.Nodes.Count - 1
                 tabName = reportsTree.Nodes(reportIndex).Name
-                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , 128S)
+                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & Quotes(tabName), , adExecuteNoRecords)
                 Call SaveReportHostInputOption(tabName, vbNullString, True, hostInputOption, profileName, listType)
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")

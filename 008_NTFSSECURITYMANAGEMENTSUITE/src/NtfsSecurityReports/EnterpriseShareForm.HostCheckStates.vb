@@ -313,7 +313,7 @@ Partial Friend Class frmEnterpriseWithShares
 
                 ' Rows for this report and object type are deleted before the hosts are added
                 ' again, so saving twice leaves no duplicates. Option 128 is adExecuteNoRecords.
-                cnObject.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(sFolderName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , 128S)
+                cnObject.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(sFolderName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , adExecuteNoRecords)
 
                 If ADConnectionManager.BackEndDatabase = 0 Then
                     ' "where 1=2" returns no rows but still gives the table's columns, so the

@@ -36,7 +36,7 @@ Partial Friend Class frmEnterpriseWithShares
                 ' Option 128 is ADO's adExecuteNoRecords, because the delete returns no rows.
                 ' Deleting first makes the insert below replace this report's host list instead of
                 ' adding duplicates.
-                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName + "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
+                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName + "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , adExecuteNoRecords)
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rstNew = CreateObject("ADODB.Recordset")
@@ -161,12 +161,12 @@ l1:
             If bConOpend = True Then
                 strReportName = strReport
                 If Not gobjReportInfo.IsSearchReport Then
-                    conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
+                    conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , adExecuteNoRecords)
                 Else
                     ' Search tasks are keyed by TaskName (gobjReportInfo.TempReportName) and not
                     ' by report name. The insert below sets TaskName for search reports, so this
                     ' delete matches the rows written last time.
-                    conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
+                    conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , adExecuteNoRecords)
                 End If
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -261,11 +261,11 @@ l1:
         If bConOpend = True Then
             strReportName = strReport
             If Not gobjReportInfo.IsSearchReport Then
-                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
+                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(strReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , adExecuteNoRecords)
             Else
                 ' The search-task rows are matched on TaskName, the same key used in
                 ' SaveTreeHostsToReport.
-                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , CShort(128))
+                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblHostsListForObjectEnum] where [TaskName] = " & Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & Quotes(strEnumObjectType), , adExecuteNoRecords)
             End If
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -325,7 +325,7 @@ l1:
                 strReportName = trvTree.Nodes(intCount).Name
                 ' Clears this report's earlier schedule rows before the single new row is added,
                 ' so applying a profile again replaces the entry instead of adding a second one.
-                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblSchedules] where [STab] = " & Quotes(strReportName), , CShort(128))
+                conNew.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblSchedules] where [STab] = " & Quotes(strReportName), , adExecuteNoRecords)
                 SetReportHostInputOption(strReportName, Nothing, True, enmHostInputOption, strProfileName, enmComputerListType)
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(conNew, rstNew, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strTempReportName & "tblSchedules] WHERE 1=2") Then
                     rstNew.AddNew()

@@ -55,7 +55,7 @@ Partial Friend Class frmEnterpriseWithShares
                     ' Old rows for this tab are deleted only when the tab is processed. A skipped
                     ' trust tab keeps its earlier schedule, and no new rows are added for it
                     ' below. 128 is ADO's adExecuteNoRecords, so the delete returns no recordset.
-                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
+                    retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , adExecuteNoRecords)
                 End If
                 ' The host input option is saved for every tab, including a trust tab that was
                 ' skipped above.
@@ -141,7 +141,7 @@ Partial Friend Class frmEnterpriseWithShares
         If bConnOpen Then
             For i = 0 To CShort(reportNodes.Nodes.Count - 1)
                 sTab = CStr(reportNodes.Nodes(i).Name)
-                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , CShort(128))
+                retRS.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & sCurTName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(sTab), , adExecuteNoRecords)
                 Call ReportHelpers.SaveReportHostInputOption(sTab, Nothing, True, hostSource, hostInputValue, listType)
 
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then

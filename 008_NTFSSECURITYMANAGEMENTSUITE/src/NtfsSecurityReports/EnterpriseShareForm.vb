@@ -45,7 +45,7 @@ Partial Friend Class frmEnterpriseWithShares
 
                 ' Deleting before inserting leaves at most one schedule row per tab. 128 is ADO's
                 ' adExecuteNoRecords, so no recordset is built for the delete.
-                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(tabName), , 128S)
+                ODBCcnnTemp.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(tabName), , adExecuteNoRecords)
 
                 ReportHelpers.SetReportHostInputOption(tabName, Nothing, True, hostInputOption, sourceName, listType)
 
@@ -324,7 +324,7 @@ L1:
         End If
         If isConnected Then
             ' This delete runs whenever the connection opened, whether or not the recordset did.
-            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(domainName), , 128S)
+            connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblDomainSummaryHostsList] where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(domainName), , adExecuteNoRecords)
             If isRecordsetOpen Then
                 ' Consumes hostNames from index 1, since Collection is 1-based. The caller's
                 ' collection is empty afterwards.

@@ -283,11 +283,11 @@ Partial Friend Class GrantPermissionWizard
                     ' Only rows for this task and this object type are removed, so hosts saved for
                     ' the task's other object types stay. 128 is ADO's adExecuteNoRecords, which
                     ' tells the provider that no result set is needed.
-                    objConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , 128S)
+                    objConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , adExecuteNoRecords)
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpen = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblGrantHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    objConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , 128S)
+                    objConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject), , adExecuteNoRecords)
                     bOpen = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
                 If bOpen Then

@@ -391,7 +391,7 @@ Namespace NtfsSecurityReports
                 objCommand.Parameters.Append(objCommand.CreateParameter("TaskName", 202, 1, Math.Max(1, Len(strTaskname)), strTaskname))
                 objCommand.Parameters.Append(objCommand.CreateParameter("ReportResult", 202, 1, Len(strReportResult), strReportResult))
                 ' 128 is adExecuteNoRecords, so no recordset is built for the insert.
-                Call objCommand.Execute(, , 128S)
+                Call objCommand.Execute(, , adExecuteNoRecords)
 
 
                 If ADConnectionManager.BackEndDatabase = 0 Then

@@ -13,7 +13,7 @@ Partial Module ReportHelpers
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
                     ' Only an existing row is changed; if no ActionPaneAlertMSG row exists the
                     ' update affects nothing and no error is raised.
-                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , 128S) 'ADCmdExecuteNoRecords
+                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseConnection(objConnection)
                 End If
             Else
@@ -21,7 +21,7 @@ Partial Module ReportHelpers
                     objSQLCmd = objConnection
                     ' Prefix, resource name and table name are joined inside one pair of brackets,
                     ' forming a single identifier.
-                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , 128S) 'ADCmdExecuteNoRecords
+                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ActionPaneAlertMSG'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseDBConnectionEx(objConnection)
                 End If
             End If
@@ -47,13 +47,13 @@ Partial Module ReportHelpers
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
-                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , 128S) 'ADCmdExecuteNoRecords
+                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseConnection(objConnection)
                 End If
             Else
                 If OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Filter")) Then
                     objSQLCmd = objConnection
-                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & "Info" & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , 128S) 'ADCmdExecuteNoRecords
+                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & "Info" & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseDBConnectionEx(objConnection)
                 End If
             End If
@@ -74,7 +74,7 @@ Partial Module ReportHelpers
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
-                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , 128S) 'ADCmdExecuteNoRecords
+                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseConnection(objConnection)
                 End If
             Else
@@ -82,7 +82,7 @@ Partial Module ReportHelpers
                 strFixedTableName = GObj_DataHandler.GetTableResName("Filter")
                 If OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Filter")) Then
                     objSQLCmd = objConnection
-                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & strFixedTableName & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , 128S) 'ADCmdExecuteNoRecords
+                    objSQLCmd.Execute("Update [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName & strFixedTableName & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
                     CloseDBConnectionEx(objConnection)
                 End If
             End If

@@ -36,7 +36,7 @@ Partial Module ReportHelpers
                     ' 128 is the ADO adExecuteNoRecords option, so no recordset is built for the
                     ' update. The setting is stored as "Y" or "N", matching the check in
                     ' InitializeEnumSettings.
-                    objTempConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , CShort(128))
+                    objTempConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , adExecuteNoRecords)
                     CloseConnection(objTempConnection)
                 End If
 
@@ -45,7 +45,7 @@ Partial Module ReportHelpers
                 If OpenDBConnectionEx(objTempConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Filter")) Then
                     ' The prefix, the Filter resource name and the table name are joined inside
                     ' one pair of brackets, so together they must form a single identifier.
-                    objTempConnection.Execute("Update [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , CShort(128))
+                    objTempConnection.Execute("Update [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'ShowConfigPane'", , adExecuteNoRecords)
 
                     CloseDBConnectionEx(objTempConnection)
                 End If
@@ -471,7 +471,7 @@ Partial Module ReportHelpers
                 ' prefixed, as GetTables returns it. The condition is passed without the Where
                 ' keyword, and an empty condition deletes every row. For example, "[t]" with "Id =
                 ' 5" runs "Delete from [t] Where Id = 5".
-                objSQLConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+                objSQLConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
                 ' The result stays False when the connection does not open or the delete throws.
                 ZapSQLTable = True
 

@@ -270,13 +270,13 @@ Partial Module ReportHelpers
                     strSelectSQL = "Select * from " & strTableName & " Where [TaskName] = " & Quotes(strScheduleTaskName)
 
                     ' 128 is ADO's adExecuteNoRecords, so no recordset is built for the DELETE.
-                    oCon_Modified.Execute("Delete from " & strTableName_Modified, , 128S)
+                    oCon_Modified.Execute("Delete from " & strTableName_Modified, , adExecuteNoRecords)
                 Else
 
                     strTableName = "tblManagerScheduledReports"
                     strTableName_Modified = strTableName
                     strSelectSQL = "Select * from " & strTableName
-                    oCon_Modified.Execute("Delete from " & strTableName_Modified & " Where [TaskName] =" & Quotes(strScheduleTaskName), , 128S)
+                    oCon_Modified.Execute("Delete from " & strTableName_Modified & " Where [TaskName] =" & Quotes(strScheduleTaskName), , adExecuteNoRecords)
 
                 End If
                 If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then

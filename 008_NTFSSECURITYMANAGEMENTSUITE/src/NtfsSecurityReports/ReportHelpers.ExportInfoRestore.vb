@@ -51,13 +51,13 @@ Partial Module ReportHelpers
                     ' The delete runs before the source is read, so if the read fails or returns
                     ' no rows, the target is left emptied. 128 is ADO's adExecuteNoRecords,
                     ' meaning no recordset is built for the delete.
-                    DomainCN.Execute("Delete from " & PreRestoreDBTName, , CShort(128))
+                    DomainCN.Execute("Delete from " & PreRestoreDBTName, , adExecuteNoRecords)
 
                 Else
                     Addd = "[" & ADConnectionManager.GetSQLTablesName() & "InfotblScheduledReports]"
                     PreRestoreDBTName = Addd
                     ADQuery = "Select * from " & Addd
-                    DomainCN.Execute("Delete from " & PreRestoreDBTName & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
+                    DomainCN.Execute("Delete from " & PreRestoreDBTName & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                 End If
 
                 ' Both names give the same SQL database and table, so the rows are read through the

@@ -105,7 +105,7 @@ Partial Module ReportHelpers
         End If
         If blnFound = True Then
             ' ** Execute SQL
-            ConnObject.Execute(strSQLStatement, , 128)
+            ConnObject.Execute(strSQLStatement, , adExecuteNoRecords)
             ' ** Add new report record
             If blnRecOpen = True Then
                 ReportHostInputRSTObject.AddNew()

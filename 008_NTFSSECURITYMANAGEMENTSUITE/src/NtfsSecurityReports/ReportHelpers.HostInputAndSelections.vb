@@ -65,7 +65,7 @@ Partial Module ReportHelpers
             ' 128 is the ADO adExecuteNoRecords option, so the DELETE returns no recordset.
             ' Deleting first keeps at most one settings row per report name or task name before
             ' the new row is added.
-            cn.Execute(strSQLCmd, , 128S)
+            cn.Execute(strSQLCmd, , adExecuteNoRecords)
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 ' WHERE 1=2 matches no rows, so this opens an empty recordset that carries only

@@ -59,13 +59,13 @@ Partial Module ReportHelpers
                     ' recordset. All deletes run before any source row is read, and nothing here
                     ' rolls them back. If a later copy fails, the destination keeps only the rows
                     ' inserted up to that point.
-                    cn_Temp.Execute("Delete from " & strSQLTable, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableOne, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableTwo, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableThree, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableFive, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableFour, , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableSix, , CShort(128))
+                    cn_Temp.Execute("Delete from " & strSQLTable, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableOne, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableTwo, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableThree, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableFive, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableFour, , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableSix, , adExecuteNoRecords)
                 Else
                     strexist = "Select * from " & strSQLTable
                     strexist2 = "Select * from " & strSQLTableOne
@@ -75,13 +75,13 @@ Partial Module ReportHelpers
                     strexist6 = "Select * from " & strSQLTableFour
                     strexist7 = "Select * from " & strSQLTableSix
 
-                    cn_Temp.Execute("Delete from " & strSQLTable & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableOne & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableTwo & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableThree & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableFive & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableFour & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
-                    cn_Temp.Execute("Delete from " & strSQLTableSix & " Where [TaskName] =" & Quotes(TaskName), , CShort(128))
+                    cn_Temp.Execute("Delete from " & strSQLTable & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableOne & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableTwo & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableThree & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableFive & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableFour & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cn_Temp.Execute("Delete from " & strSQLTableSix & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                 End If
 
                 If mGlob.OpenRecordsetEx(cn, rs, strexist) Then

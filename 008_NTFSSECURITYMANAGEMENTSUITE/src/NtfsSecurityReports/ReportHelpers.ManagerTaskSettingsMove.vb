@@ -61,13 +61,13 @@ Partial Module ReportHelpers
                     ' 128 is adExecuteNoRecords, so ADO builds no recordset for these statements.
                     ' All seven deletes finish before any insert. There is no transaction, so a
                     ' later failure does not bring back the deleted rows.
-                    ConnTask.Execute("Delete from " & myTempManagerFilterAppliedAccounts, , 128S)
-                    ConnTask.Execute("Delete from " & myRecManagerSharedFolderList, , 128S)
-                    ConnTask.Execute("Delete from " & myRecManagerPermissionsList, , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerAceTypes, , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerApplyonto, , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerApplyRules, , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerEnumHosts, , 128S)
+                    ConnTask.Execute("Delete from " & myTempManagerFilterAppliedAccounts, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myRecManagerSharedFolderList, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myRecManagerPermissionsList, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerAceTypes, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerApplyonto, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerApplyRules, , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerEnumHosts, , adExecuteNoRecords)
                 Else
                     strsql = "Select * from " & myTempManagerFilterAppliedAccounts
                     strsql2 = "Select * from " & myRecManagerSharedFolderList
@@ -78,13 +78,13 @@ Partial Module ReportHelpers
                     strsql7 = "Select * from " & myTempManagerEnumHosts
 
                     ' Rows that belong to other tasks stay in the target table.
-                    ConnTask.Execute("Delete from " & myTempManagerFilterAppliedAccounts & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myRecManagerSharedFolderList & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myRecManagerPermissionsList & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerAceTypes & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerApplyonto & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerApplyRules & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
-                    ConnTask.Execute("Delete from " & myTempManagerEnumHosts & " Where [TaskName] =" & Quotes(iTaskName), , 128S)
+                    ConnTask.Execute("Delete from " & myTempManagerFilterAppliedAccounts & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myRecManagerSharedFolderList & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myRecManagerPermissionsList & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerAceTypes & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerApplyonto & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerApplyRules & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
+                    ConnTask.Execute("Delete from " & myTempManagerEnumHosts & " Where [TaskName] =" & Quotes(iTaskName), , adExecuteNoRecords)
                 End If
 
                 ' The tables are copied in this order: accounts, permissions, entry types,

@@ -63,22 +63,22 @@ Partial Module ReportHelpers
                     ' The deletes all run before any insert and nothing here wraps them in a
                     ' transaction. An error after this point leaves the backup tables holding only
                     ' the rows copied so far.
-                    cnBackup.Execute("Delete from " & strParentTable, , 128S)
-                    cnBackup.Execute("Delete from " & strChildTable, , 128S)
-                    cnBackup.Execute("Delete from " & strTable_Hosts, , 128S)
-                    cnBackup.Execute("DELETE FROM " & strReportoptionsTable, , 128S)
-                    cnBackup.Execute("DELETE FROM " & strSpecificLevels, , 128S)
+                    cnBackup.Execute("Delete from " & strParentTable, , adExecuteNoRecords)
+                    cnBackup.Execute("Delete from " & strChildTable, , adExecuteNoRecords)
+                    cnBackup.Execute("Delete from " & strTable_Hosts, , adExecuteNoRecords)
+                    cnBackup.Execute("DELETE FROM " & strReportoptionsTable, , adExecuteNoRecords)
+                    cnBackup.Execute("DELETE FROM " & strSpecificLevels, , adExecuteNoRecords)
                 Else
                     strQuery = "Select * from " & strParentTable
                     strSFQuery = "Select * from " & strChildTable
                     strHostsQuery = "Select * from " & strTable_Hosts
                     strWSettingsQuery = "SELECT * FROM " & strReportoptionsTable
                     strWLogonHistorySettings = "SELECT * FROM " & strSpecificLevels
-                    cnBackup.Execute("Delete from " & strParentTable & " Where [TaskName] =" & Quotes(TaskName), , 128S)
-                    cnBackup.Execute("Delete from " & strChildTable & " Where [TaskName] =" & Quotes(TaskName), , 128S)
-                    cnBackup.Execute("Delete from " & strTable_Hosts & " Where [TaskName] =" & Quotes(TaskName), , 128S)
-                    cnBackup.Execute("DELETE FROM " & strReportoptionsTable & " WHERE [TaskName] = " & Quotes(TaskName), , 128S)
-                    cnBackup.Execute("DELETE FROM " & strSpecificLevels & " WHERE [TaskName] = " & Quotes(TaskName), , 128S)
+                    cnBackup.Execute("Delete from " & strParentTable & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cnBackup.Execute("Delete from " & strChildTable & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cnBackup.Execute("Delete from " & strTable_Hosts & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    cnBackup.Execute("DELETE FROM " & strReportoptionsTable & " WHERE [TaskName] = " & Quotes(TaskName), , adExecuteNoRecords)
+                    cnBackup.Execute("DELETE FROM " & strSpecificLevels & " WHERE [TaskName] = " & Quotes(TaskName), , adExecuteNoRecords)
                 End If
 
                 ' The report-option rows are copied first and are not gated by any flag.

@@ -159,12 +159,12 @@ Partial Module ReportHelpers
                     ' 128 is ADO's adExecuteNoRecords option, so no recordset is built for the
                     ' update. Only an existing Startup row is changed; if that row is missing,
                     ' nothing is inserted.
-                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'Startup'", , 128)
+                    objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'Startup'", , adExecuteNoRecords)
                     CloseConnection(objConnection)
                 End If
             Else
                 If OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Filter")) Then
-                    objConnection.Execute("Update [" & ADConnectionManager.GetSQLTablesName() & GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'Startup'", , 128)
+                    objConnection.Execute("Update [" & ADConnectionManager.GetSQLTablesName() & GObj_DataHandler.GetTableResName("Filter") & "tblCustomPropertySettings] set [Property Value] = '" & IIf(blnActionPaneAlertSetting, "Y", "N") & "' WHERE [Property Name] = 'Startup'", , adExecuteNoRecords)
                     CloseDBConnectionEx(objConnection)
                 End If
             End If

@@ -51,12 +51,12 @@ Partial Module ReportHelpers
                     ' 128 is ADO's adExecuteNoRecords option, which tells the provider the command
                     ' returns no rows. The delete runs before any insert so the copied rows do not
                     ' pile up on top of the old ones.
-                    oDbConnection_New.Execute("Delete from " & strTable_New, , 128S)
+                    oDbConnection_New.Execute("Delete from " & strTable_New, , adExecuteNoRecords)
                 Else
                     strTable = "tblScheduledReports"
                     strTable_New = strTable
                     strSQL = "Select * from " & strTable
-                    oDbConnection_New.Execute("Delete from " & strTable_New & " Where [TaskName] =" & Quotes(ReportName), , 128S)
+                    oDbConnection_New.Execute("Delete from " & strTable_New & " Where [TaskName] =" & Quotes(ReportName), , adExecuteNoRecords)
                 End If
 
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then

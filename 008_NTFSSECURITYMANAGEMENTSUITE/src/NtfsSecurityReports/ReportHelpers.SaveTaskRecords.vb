@@ -23,14 +23,14 @@ Partial Module ReportHelpers
                     sourceselect = "Select * from " & DestTable & " Where [TaskName] = " & Quotes(TaskName)
                     ' 128 is adExecuteNoRecords, so the delete returns no recordset. The whole
                     ' table is cleared so no rows of other tasks remain in the temporary copy.
-                    Src_Conn.Execute("Delete from " & sourceTable, , 128S)
+                    Src_Conn.Execute("Delete from " & sourceTable, , adExecuteNoRecords)
                 Else
                     DestTable = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblSchedules]"
                     sourceTable = DestTable
                     sourceselect = "Select * from " & DestTable
                     ' Only this task's rows are cleared, so other tasks' schedules stay. This runs
                     ' before the copy loop, so the rows inserted below are kept.
-                    Src_Conn.Execute("Delete from " & sourceTable & " Where [TaskName] =" & Quotes(TaskName), , 128S)
+                    Src_Conn.Execute("Delete from " & sourceTable & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                 End If
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(Dest_Conn, Dest_RS, sourceselect) Then
                     Do While Not Dest_RS.EOF
@@ -70,8 +70,8 @@ Partial Module ReportHelpers
                         sourceTable1 = destTable2
                         sourceselect = "Select * from " & destTable1 & " Where [TaskName] = " & Quotes(TaskName)
                         sourceselect1 = "Select * from " & destTable2 & " Where [TaskName] = " & Quotes(TaskName)
-                        Src_Conn.Execute("Delete from " & sourceTable, , 128S)
-                        Src_Conn.Execute("Delete from " & sourceTable1, , 128S)
+                        Src_Conn.Execute("Delete from " & sourceTable, , adExecuteNoRecords)
+                        Src_Conn.Execute("Delete from " & sourceTable1, , adExecuteNoRecords)
                     Else
                         destTable1 = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblDomainScanOption]"
                         sourceTable = destTable1
@@ -79,8 +79,8 @@ Partial Module ReportHelpers
                         sourceTable1 = destTable2
                         sourceselect = "Select * from " & destTable1
                         sourceselect1 = "Select * from " & destTable2
-                        Src_Conn.Execute("Delete from " & sourceTable & " Where [TaskName] =" & Quotes(TaskName), , 128S)
-                        Src_Conn.Execute("Delete from " & sourceTable1 & " Where [TaskName] =" & Quotes(TaskName), , 128S)
+                        Src_Conn.Execute("Delete from " & sourceTable & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                        Src_Conn.Execute("Delete from " & sourceTable1 & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                     End If
                     ' This recordset is closed before Dest_RS is reused for the summary host list
                     ' query.
@@ -110,12 +110,12 @@ Partial Module ReportHelpers
                         HostSetting = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblReportHostInputSettings]"
                         sourceHostSetting = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblReportHostInputSettings]"
                         sourceHostSelect = "SELECT * FROM " & HostSetting & " WHERE [TaskName] = " & Quotes(TaskName)
-                        Src_Conn.Execute("DELETE FROM " & sourceHostSetting, , 128S)
+                        Src_Conn.Execute("DELETE FROM " & sourceHostSetting, , adExecuteNoRecords)
                     Else
                         HostSetting = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblReportHostInputSettings]"
                         sourceHostSetting = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblReportHostInputSettings]"
                         sourceHostSelect = "SELECT * FROM " & HostSetting
-                        Src_Conn.Execute("DELETE FROM " & sourceHostSetting & " WHERE [TaskName] =" & Quotes(TaskName), , 128S)
+                        Src_Conn.Execute("DELETE FROM " & sourceHostSetting & " WHERE [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                     End If
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(Dest_Conn, Dest_RS, sourceHostSelect) Then
                         Do While Not Dest_RS.EOF

@@ -72,7 +72,7 @@ Partial Module ReportHelpers
 
                     strSQL2 = "Select * from " & strTblSchedules & " Where [TaskName] = " & Quotes(strTaskName)
                     ' 128 is adExecuteNoRecords, so no recordset is built for the delete.
-                    objCnnToDb.Execute("Delete from " & strTableToDlt, , 128S)
+                    objCnnToDb.Execute("Delete from " & strTableToDlt, , adExecuteNoRecords)
 
                 Else
 
@@ -82,7 +82,7 @@ Partial Module ReportHelpers
                     strSQL2 = "Select * from " & strTblSchedules
                     ' Deleting before inserting stops a rerun for the same task from duplicating
                     ' rows.
-                    objCnnToDb.Execute("Delete from " & strTableToDlt & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
+                    objCnnToDb.Execute("Delete from " & strTableToDlt & " Where [TaskName] =" & Quotes(strTaskName), , adExecuteNoRecords)
 
                 End If
 
@@ -154,9 +154,9 @@ Partial Module ReportHelpers
                         strSQL2 = "Select * from " & strTblDomainSummaryHostsList & " Where [TaskName] = " & Quotes(strTaskName)
                         ' Both domain tables are cleared before either is read, so the copy below
                         ' replaces their rows rather than adding to them.
-                        objCnnToDb.Execute("Delete from " & strTableToDlt, , 128S)
+                        objCnnToDb.Execute("Delete from " & strTableToDlt, , adExecuteNoRecords)
 
-                        objCnnToDb.Execute("Delete from " & strTableToShow, , 128S)
+                        objCnnToDb.Execute("Delete from " & strTableToShow, , adExecuteNoRecords)
 
                     Else
 
@@ -169,9 +169,9 @@ Partial Module ReportHelpers
                         ' strSQL2 now holds the host list query, replacing the schedules query
                         ' used above.
                         strSQL2 = "Select * from " & strTblDomainSummaryHostsList
-                        objCnnToDb.Execute("Delete from " & strTableToDlt & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
+                        objCnnToDb.Execute("Delete from " & strTableToDlt & " Where [TaskName] =" & Quotes(strTaskName), , adExecuteNoRecords)
 
-                        objCnnToDb.Execute("Delete from " & strTableToShow & " Where [TaskName] =" & Quotes(strTaskName), , 128S)
+                        objCnnToDb.Execute("Delete from " & strTableToShow & " Where [TaskName] =" & Quotes(strTaskName), , adExecuteNoRecords)
 
                     End If
 
@@ -228,7 +228,7 @@ Partial Module ReportHelpers
 
                         strTableToInsert = strTblReportsStruct
                         strSQL = "SELECT * FROM " & strTblReportHostInputSettings & " WHERE [TaskName] = " & Quotes(strTaskName)
-                        objCnnToDb.Execute("DELETE FROM " & strTableToInsert, , 128S)
+                        objCnnToDb.Execute("DELETE FROM " & strTableToInsert, , adExecuteNoRecords)
 
                     Else
 
@@ -237,7 +237,7 @@ Partial Module ReportHelpers
 
                         strTableToInsert = strTblReportsStruct
                         strSQL = "SELECT * FROM " & strTblReportHostInputSettings
-                        objCnnToDb.Execute("DELETE FROM " & strTableToInsert & " WHERE [TaskName] =" & Quotes(strTaskName), , 128S)
+                        objCnnToDb.Execute("DELETE FROM " & strTableToInsert & " WHERE [TaskName] =" & Quotes(strTaskName), , adExecuteNoRecords)
 
                     End If
 

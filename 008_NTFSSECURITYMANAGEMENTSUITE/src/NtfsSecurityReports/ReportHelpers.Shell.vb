@@ -99,10 +99,10 @@ Partial Module ReportHelpers
             blnInTrans = True
             If En = "Temp" Then
                 SrcSQL = "Select * from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName)
-                DCon.Execute("Delete from [" & strTable & "]", , 128S)
+                DCon.Execute("Delete from [" & strTable & "]", , adExecuteNoRecords)
             Else
                 SrcSQL = "Select * from [" & strTable & "]"
-                DCon.Execute("Delete from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName), , 128S)
+                DCon.Execute("Delete from [" & strTable & "] Where [TaskName] = " & Quotes(TaskName), , adExecuteNoRecords)
             End If
             If OpenRecordSet(SrcRS, SrcSQL, SrcCon, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly) Then InsertTaskRows(SrcRS, DCon, "[" & strTable & "]", TaskName)
             DCon.CommitTrans()
@@ -173,10 +173,10 @@ Partial Module ReportHelpers
             For Each strName As String In lstTables
                 strTable = "[" & ADConnectionManager.GetSQLTablesName() & "Info" & strName & "]"
                 If Type = "Temp" Then
-                    DCon.Execute("Delete from " & strTable, , 128S)
+                    DCon.Execute("Delete from " & strTable, , adExecuteNoRecords)
                     If Not mGlob.OpenRecordsetEx(DCon, SrcRS, "Select * from " & strTable & " Where [TaskName] = " & Quotes(TaskName)) Then Continue For
                 Else
-                    DCon.Execute("Delete from " & strTable & " Where [TaskName] = " & Quotes(TaskName), , 128S)
+                    DCon.Execute("Delete from " & strTable & " Where [TaskName] = " & Quotes(TaskName), , adExecuteNoRecords)
                     If Not mGlob.OpenRecordsetEx(DCon, SrcRS, "Select * from " & strTable) Then Continue For
                 End If
                 InsertTaskRows(SrcRS, DCon, strTable, TaskName)

@@ -51,8 +51,8 @@ Partial Module ReportHelpers
                     SrcSQL2 = "Select * from " & InfotblCriteria2 & " Where [TaskName] = " & Quotes(TaskName)
                     ' 128 is ADO's adExecuteNoRecords. The deletes run before any row is copied,
                     ' inside the transaction that is rolled back if the copy does not complete.
-                    DCon.Execute("Delete from " & DSQL1, , 128S)
-                    DCon.Execute("Delete from " & DSQL2, , 128S)
+                    DCon.Execute("Delete from " & DSQL1, , adExecuteNoRecords)
+                    DCon.Execute("Delete from " & DSQL2, , adExecuteNoRecords)
                 Else
                     InfotblCriteria1 = "[" & ADConnectionManager.GetSQLTablesName() & "InfotblCriteria1]"
                     DSQL1 = InfotblCriteria1
@@ -62,8 +62,8 @@ Partial Module ReportHelpers
                     ' dropped, because inserts take the name from the parameter instead.
                     SrcSQL1 = "Select * from " & InfotblCriteria1
                     SrcSQL2 = "Select * from " & InfotblCriteria2
-                    DCon.Execute("Delete from " & DSQL1 & " Where [TaskName] =" & Quotes(TaskName), , 128S)
-                    DCon.Execute("Delete from " & DSQL2 & " Where [TaskName] =" & Quotes(TaskName), , 128S)
+                    DCon.Execute("Delete from " & DSQL1 & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
+                    DCon.Execute("Delete from " & DSQL2 & " Where [TaskName] =" & Quotes(TaskName), , adExecuteNoRecords)
                 End If
                 ' Sm and Dm name the same SQL database and the tables are the same, so the rows are
                 ' read through DCon: a read on SrcCon would wait on the locks of the open transaction.
@@ -154,12 +154,12 @@ ErrHandle:
                     InfotbltCustomList = "[" & ADConnectionManager.GetSQLTablesName() & "InfotbltCustomList]"
                     DSQL = InfotbltCustomList
                     SrcSQL = "Select * from " & InfotbltCustomList & " Where [TaskName] = " & Quotes("Task")
-                    DCon.Execute("Delete from " & DSQL, , 128S)
+                    DCon.Execute("Delete from " & DSQL, , adExecuteNoRecords)
                 Else
                     InfotbltCustomList = "[" & ADConnectionManager.GetSQLTablesName() & "InfotbltCustomList]"
                     DSQL = InfotbltCustomList
                     SrcSQL = "Select * from " & InfotbltCustomList
-                    DCon.Execute("Delete from " & DSQL & " Where [TaskName] =" & Quotes("Task"), , 128S)
+                    DCon.Execute("Delete from " & DSQL & " Where [TaskName] =" & Quotes("Task"), , adExecuteNoRecords)
                 End If
                 If OpenRecordsetEx(DCon, SrcRS, SrcSQL) Then
                     Do While Not SrcRS.EOF

@@ -40,13 +40,13 @@ Partial Module ReportHelpers
                     strSQL = "Select * from " & TableName & " Where [TaskName] = ?"
                     ' In the "Temp" case the whole target table is emptied, not only this task's
                     ' rows; the other case deletes just the rows for strTaskName.
-                    dataConn2.Execute("Delete from " & BackupPath, , CShort(128))
+                    dataConn2.Execute("Delete from " & BackupPath, , adExecuteNoRecords)
                 Else
                     TableName = "[" & ADConnectionManager.GetSQLTablesName() & "InfotblManagerScheduledReports]"
                     BackupPath = TableName
 
                     strSQL = "Select * from " & TableName
-                    ExecuteParameterizedCommand(dataConn2, "Delete from " & BackupPath & " Where [TaskName] = ?", 128, strTaskName)
+                    ExecuteParameterizedCommand(dataConn2, "Delete from " & BackupPath & " Where [TaskName] = ?", adExecuteNoRecords, strTaskName)
                 End If
 
                 If strWhichTable = "Temp" Then
@@ -67,9 +67,9 @@ Partial Module ReportHelpers
 
                             strInsertInto = "Insert into " & BackupPath & "([TaskName],[Report Name],[Export],[Export Path],[Export Format],[File Name],[Report Title]) values(?,?,?,?,?,?,?)"
 
-                            ExecuteParameterizedCommand(dataConn2, strInsertInto, 128, strTaskName, rst("Report Name").value, rst("Export").value, rst("Export Path").value, rst("Export Format").value, rst("File Name").value, rst("Report Title").value)
+                            ExecuteParameterizedCommand(dataConn2, strInsertInto, adExecuteNoRecords, strTaskName, rst("Report Name").value, rst("Export").value, rst("Export Path").value, rst("Export Format").value, rst("File Name").value, rst("Report Title").value)
                         Else
-                            ExecuteParameterizedCommand(dataConn2, "Insert into " & BackupPath & "([Report Name],[Export],[Export Path],[Export Format],[File Name],[Report Title]) values(?,?,?,?,?,?)", 128, rst("Report Name").value, rst("Export").value, rst("Export Path").value, rst("Export Format").value, rst("File Name").value, rst("Report Title").value.ToString)
+                            ExecuteParameterizedCommand(dataConn2, "Insert into " & BackupPath & "([Report Name],[Export],[Export Path],[Export Format],[File Name],[Report Title]) values(?,?,?,?,?,?)", adExecuteNoRecords, rst("Report Name").value, rst("Export").value, rst("Export Path").value, rst("Export Format").value, rst("File Name").value, rst("Report Title").value.ToString)
 
                         End If
                         rst.MoveNext()

@@ -184,7 +184,7 @@ EH1:
             If OpenConnection(conFilter, GObj_DataHandler.DbName("Filter")) Then
 
                 ' No WHERE clause, so every row in the table gets the same value.
-                conFilter.Execute("Update [tblTipSetting] set ShowTips = '" & IIf(blnTipSetting, "Y", "N") & "'", , 128S)
+                conFilter.Execute("Update [tblTipSetting] set ShowTips = '" & IIf(blnTipSetting, "Y", "N") & "'", , adExecuteNoRecords)
                 CloseConnection(conFilter)
             End If
 
@@ -194,7 +194,7 @@ EH1:
 
             If OpenDBConnectionEx(conFilter, GObj_DataHandler.SingleSQLDbName("Filter")) Then
 
-                conFilter.Execute("Update [" & ADConnectionManager.GetSQLTablesName & GObj_DataHandler.GetTableResName("Filter") & "tblTipSetting] set ShowTips = '" & IIf(blnTipSetting, "Y", "N") & "'", , 128S)
+                conFilter.Execute("Update [" & ADConnectionManager.GetSQLTablesName & GObj_DataHandler.GetTableResName("Filter") & "tblTipSetting] set ShowTips = '" & IIf(blnTipSetting, "Y", "N") & "'", , adExecuteNoRecords)
                 CloseDBConnectionEx(conFilter)
             End If
         End If
@@ -311,7 +311,7 @@ EH1:
         If blnOpenConn Then
             ' The delete must come before AddNew, or the new row would match the delete filter and
             ' be removed. It runs whenever the connection opened, even if the recordset did not.
-            conLoad.Execute(strSQL, , 128S)
+            conLoad.Execute(strSQL, , adExecuteNoRecords)
 
             If blnOpenRecord Then
                 records.AddNew()

@@ -153,10 +153,10 @@ Friend Class ReportSearchControl
                             sSelectQuery = String.Format("INSERT INTO [{0}] SELECT * FROM [{1}] WHERE {2}", mDestDBObj, mSourceDBObj, whereQuery)
                             ' 128 is adExecuteNoRecords, which tells ADO not to build a recordset
                             ' for a statement that returns no rows.
-                            oConnection.execute(sSelectQuery, , 128S)
+                            oConnection.execute(sSelectQuery, , adExecuteNoRecords)
 
                             sDeleteQuery = String.Format("DELETE FROM [{0}] WHERE {1}", mSourceDBObj, whereQuery)
-                            oConnection.execute(sDeleteQuery, , 128S)
+                            oConnection.execute(sDeleteQuery, , adExecuteNoRecords)
                             whereQuery = ""
                             sSelectQuery = ""
                             sDeleteQuery = ""
@@ -178,10 +178,10 @@ Friend Class ReportSearchControl
 
                             Me.Invoke(New StatusCallback(Sub() Me.ProcessStatus.OnProcessStatusUpdate(String.Format("Migrate data from '{0}' to '{1}' table. Please wait...", mSourceDBObj, mDestDBObj))))
                             sSelectQuery = String.Format("INSERT INTO [{0}] SELECT * FROM [{1}] WHERE {2}", mDestDBObj, mSourceDBObj, whereQuery)
-                            oConnection.execute(sSelectQuery, , 128S)
+                            oConnection.execute(sSelectQuery, , adExecuteNoRecords)
 
                             sDeleteQuery = String.Format("DELETE FROM [{0}] WHERE {1}", mSourceDBObj, whereQuery)
-                            oConnection.execute(sDeleteQuery, , 128S)
+                            oConnection.execute(sDeleteQuery, , adExecuteNoRecords)
                             whereQuery = ""
                             sSelectQuery = ""
                             sDeleteQuery = ""
@@ -201,10 +201,10 @@ Friend Class ReportSearchControl
 
                             Me.Invoke(New StatusCallback(Sub() Me.ProcessStatus.OnProcessStatusUpdate(String.Format("Migrate data from '{0}' to '{1}' table. Please wait...", mSourceDBObj, mDestDBObj))))
                             sSelectQuery = String.Format("INSERT INTO [{0}] SELECT * FROM [{1}] WHERE {2}", mDestDBObj, mSourceDBObj, whereQuery)
-                            oConnection.execute(sSelectQuery, , 128S)
+                            oConnection.execute(sSelectQuery, , adExecuteNoRecords)
 
                             sDeleteQuery = String.Format("DELETE FROM [{0}] WHERE {1}", mSourceDBObj, whereQuery)
-                            oConnection.execute(sDeleteQuery, , 128S)
+                            oConnection.execute(sDeleteQuery, , adExecuteNoRecords)
                             whereQuery = ""
                             sSelectQuery = ""
                             sDeleteQuery = ""
@@ -714,18 +714,18 @@ Friend Class ReportSearchControl
                         ' rows are copied into this table with SELECT *. [Event ID] is text, which
                         ' is why event IDs are compared as quoted strings.
                         s_Query_1 = "CREATE TABLE " & "[" & sShareDumps & "]" & "([Host Name] TEXT(255), [Domain Name] TEXT(25), [ReportGenerated Date] DateTime, [Change made by] TEXT(255), [Change made on] DateTime, [Share Name] MEMO, [Local Path] MEMO, [Object Type] TEXT(50), [Change Type] TEXT(30), [Client Address] TEXT(40), [Property Name] TEXT(50), [Old Value] MEMO, [New Value] MEMO, [Source] TEXT(255), [Category]  TEXT(100), [Event ID]  TEXT(10), [Computer]  TEXT(255), [Description]  MEMO)"
-                        ObjConnection.execute(s_Query_1, , 128S)
+                        ObjConnection.execute(s_Query_1, , adExecuteNoRecords)
                     End If
                     If (Not NTFSChangeAuditorAnalyser.DataHandler.TableExists(Me.MDBFullPath, sFileDumps)) Then
 
                         s_Query_2 = "CREATE TABLE " & "[" & sFileDumps & "]" & "([Host Name] TEXT(255), [Domain Name] TEXT(25), [ReportGenerated Date] DateTime, [Change made by] TEXT(255), [Change made on] DateTime, [Object Name] MEMO, [Local Path] MEMO, [Object Type] TEXT(50), [Process Name] MEMO, [Accesses] TEXT(150), [Accesses Description] TEXT(255), [Change Type] TEXT(30), [Source] TEXT(255), [Category]  TEXT(100), [Event ID]  TEXT(10), [Computer]  TEXT(255), [Description]  MEMO)"
-                        ObjConnection.execute(s_Query_2, , 128S)
+                        ObjConnection.execute(s_Query_2, , adExecuteNoRecords)
                     End If
 
                     If (Not NTFSChangeAuditorAnalyser.DataHandler.TableExists(Me.MDBFullPath, sChangeDumps)) Then
 
                         s_Query_3 = "CREATE TABLE " & "[" & sChangeDumps & "]" & "([Host Name] TEXT(255), [Domain Name] TEXT(25), [ReportGenerated Date] DateTime, [Change made by] TEXT(255), [Change made on] DateTime, [Object Name] MEMO, [Local Path] MEMO, [Object Type] TEXT(50), [Property Name] TEXT(50), [Old Value] MEMO, [New Value] MEMO, [Change Type] TEXT(30), [Source] TEXT(255), [Category]  TEXT(100), [Event ID]  TEXT(10), [Computer]  TEXT(255), [Description]  MEMO)"
-                        ObjConnection.execute(s_Query_3, , 128S)
+                        ObjConnection.execute(s_Query_3, , adExecuteNoRecords)
                     End If
                 End If
             ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then

@@ -30,13 +30,13 @@ Namespace NtfsSecurityReports
                         ' Existing rows for this task and object type are deleted first, so saving
                         ' again replaces the entry instead of adding a duplicate. 128 is ADO's
                         ' adExecuteNoRecords, so the delete returns no recordset.
-                        connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
+                        connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                         recordset = CreateObject("ADODB.Recordset")
                         ' "where 1=2" matches no rows, so the recordset opens empty and serves
                         ' only to give the table's columns for AddNew.
                         isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                        connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
+                        connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                         isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                     End If
                     If isRecordsetOpen Then
@@ -201,11 +201,11 @@ Namespace NtfsSecurityReports
                 Dim hostValue As String
                 Dim serverName As String
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
-                    connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
+                    connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
-                    connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , 128S)
+                    connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                     isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                 End If
                 If isRecordsetOpen Then

@@ -296,7 +296,7 @@ Friend Class SavedFilter2
                     strSQLQuery = String.Format("Create Table [" & strTable & "]([Filter Name] TEXT(255), " &
                                                 "[Report ID] TEXT(50), [Field] MEMO, [Condition] MEMO)")
 
-                    objADOMDBConnection.Execute(strSQLQuery, , CShort(128)) 'create the table
+                    objADOMDBConnection.Execute(strSQLQuery, , adExecuteNoRecords) 'create the table
                 End If
                 CreateMDBSaveFilterTables = True
             End If
@@ -481,7 +481,7 @@ Friend Class SavedFilter2
                     If Len(Trim(strFilterName)) > 0 Then
                         'Delete existing conditions
                         strDeleteQuery = String.Format("DELETE FROM [{0}] WHERE [Filter Name] = {1} AND [Report ID] = {2}", strFilterTable, Quotes(strFilterName), Quotes(ReportID.ToString()))
-                        objADOReturn.Execute(strDeleteQuery, , CShort(128))
+                        objADOReturn.Execute(strDeleteQuery, , adExecuteNoRecords)
                     End If
 
                     strFieldsList = strFieldList.Trim().ToString()
@@ -506,7 +506,7 @@ Friend Class SavedFilter2
                         Next i
 
                         strSQLQuery = "INSERT INTO [" & strFilterTable & "] Values(" & Quotes(strFilterName) & "," & Quotes(strReportID.ToString()) & "," & Quotes(strFieldsList) & "," & Quotes(strFilterConditionList) & ")"
-                        objADOReturn.Execute(strSQLQuery, , CShort(128))
+                        objADOReturn.Execute(strSQLQuery, , adExecuteNoRecords)
 
                         MessageBox.Show("Filter settings saved successfully.", "NTFS Change Auditor", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         mGlob.WriteToLog(Err.Number, "Filter Settings saved successfully", MODULE_NAME, "SaveFilterDetailsinDB")
@@ -601,7 +601,7 @@ Friend Class SavedFilter2
                     strSQLQuery = "Delete from [" & strFilterTable & "] where [Filter Name] = " & Quotes(strFilterName)
 
                     strSQLQuery = strSQLQuery & strWhereClause
-                    objADOConnection.Execute(strSQLQuery, , CShort(128))
+                    objADOConnection.Execute(strSQLQuery, , adExecuteNoRecords)
                     blnSuccess = True
                 End If
             Else
