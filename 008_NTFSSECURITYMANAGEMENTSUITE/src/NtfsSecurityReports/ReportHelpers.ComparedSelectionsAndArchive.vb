@@ -378,7 +378,7 @@ Partial Module ReportHelpers
     ''' </summary>
     Public Sub MakeBold(ByVal inputtext As String, ByVal item As RichTextBox)
         Dim rText As RichTextBox
-        rText = CType(item, RichTextBox)
+        rText = item
         rText.SelectionStart = Len(rText.Text)
         rText.SelectionFont = New System.Drawing.Font("Tahoma", 10, FontStyle.Bold)
         rText.SelectionColor = System.Drawing.Color.Black
@@ -393,7 +393,7 @@ Partial Module ReportHelpers
     ''' </summary>
     Public Sub MakeNormal(ByVal inputtext As String, ByVal item As RichTextBox)
         Dim rText As RichTextBox
-        rText = CType(item, RichTextBox)
+        rText = item
         rText.SelectionStart = Len(rText.Text)
         rText.SelectionFont = New System.Drawing.Font("Tahoma", 10, FontStyle.Regular)
         rText.SelectionColor = System.Drawing.Color.Black
@@ -406,7 +406,7 @@ Partial Module ReportHelpers
     ''' </summary>
     Public Sub MakeUnderline(ByVal inputtext As String, ByVal item As RichTextBox)
         Dim rText As RichTextBox
-        rText = CType(item, RichTextBox)
+        rText = item
         rText.SelectionStart = Len(rText.Text)
         rText.SelectionFont = New System.Drawing.Font("Tahoma", 10, FontStyle.Underline Or FontStyle.Bold)
         rText.SelectionColor = System.Drawing.Color.Black

@@ -208,7 +208,7 @@ Partial Friend Module StartupModule
             ' The ReadOnly, Hidden and System flags let files carrying those attributes match as
             ' well; files without special attributes always match. Each file that is not found is
             ' added on its own line.
-            If Len(Dir$(CType(strWinDir, String) & FilesToCheck(lIndex), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then
+            If Len(Dir$(strWinDir & FilesToCheck(lIndex), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System)) = 0 Then
                 OtherOCX = OtherOCX & strWinDir & FilesToCheck(lIndex) & vbCrLf
             End If
         Next
