@@ -464,8 +464,7 @@ Module ComparisonModule
     ''' <returns>Quoted string</returns>
     ''' <remarks></remarks>
     Private Function MakeSafeForCsv(ByVal inputString As Object) As String
-        Dim strResult As String = """" & inputString.ToString() & """"
-        Return strResult
+        Return """" & inputString.ToString() & """"
     End Function
 
     ''' <summary>

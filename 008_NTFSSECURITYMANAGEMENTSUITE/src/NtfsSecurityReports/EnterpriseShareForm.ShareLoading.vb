@@ -513,8 +513,7 @@ Partial Friend Class frmEnterpriseWithShares
         Dim proScanProfileProperties As NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogResultEnum
         Try
 
-            Dim intScanProfileMode As Integer = 2
-            result = ReportHelpers.InvokeScanProfileMgr(CType(intScanProfileMode, NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum), proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
+            result = ReportHelpers.InvokeScanProfileMgr(NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleClose, proScanProfileProperties, Nothing, "IsMissing", "IsMissing")
             ' Nodes under "SCANROOTSlash" are cleared whatever the profile manager returns. If
             ' that root is missing, this throws and the Catch logs it.
             ReportTreeView.Nodes("SCANROOTSlash").Nodes.Clear()

@@ -615,8 +615,7 @@ ErrorHandler:
                 Dim arrActualQuery() As String
                 If sCollection.Contains("UNION ALL") Then
 
-                    Dim strrpitlem As String = "UNION ALL"
-                    arrActualQuery = sCollection.Split(New String() {strrpitlem}, StringSplitOptions.None)
+                    arrActualQuery = sCollection.Split(New String() {"UNION ALL"}, StringSplitOptions.None)
 
                     For I = arrActualQuery.GetLowerBound(0) To arrActualQuery.GetUpperBound(0)
 

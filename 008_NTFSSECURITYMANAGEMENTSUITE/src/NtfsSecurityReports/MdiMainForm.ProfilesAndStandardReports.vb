@@ -12,7 +12,7 @@ Partial Friend Class MainForm
 		Try
 			Dim intProfileType As Integer
 			Dim cboProfiles As System.Windows.Forms.ComboBox = Nothing
-			intProfileType = 2
+			intProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileDialogStyleEnum.spDialogStyleClose
 			
 			Call InvokeScanProfileMgr(intProfileType, objNTFSProfile_Renamed, cboProfiles, "IsMissing", "IsMissing")
 			

@@ -251,8 +251,7 @@ L1:
             Dim mBIsLocalBinding As Boolean
             ' When binding options cannot be obtained, the stored DC rows for the domain are
             ' deleted before the list is filled. The combo then reflects only what remains.
-            Dim mRetValue As Boolean = ADConnectionManager.GetBindingOptions(ldomain, mStrProp, Nothing, True)
-            If mRetValue Then
+            If ADConnectionManager.GetBindingOptions(ldomain, mStrProp, Nothing, True) Then
                 ' Cleared first so the credential lookup starts from empty values rather than
                 ' those left by an earlier enumeration.
                 ADConnectionManager.ServerEnumUserName = String.Empty

@@ -1400,13 +1400,12 @@ ErrHandler:
                     End If
 
 
-                    Dim trs As String = Nothing
-                    My.Forms.frmReportHosts.gstrReportID = trs
+                    My.Forms.frmReportHosts.gstrReportID = Nothing
                     My.Forms.frmReportHosts.gblnIsForSchdule = False
                     ' A Tag of "S" selects the revoke task type; any other value selects grant.
                     My.Forms.frmReportHosts.gTaskType = CInt(IIf(tvwEnterprise.SelectedNode.Tag = "S", ReportHelpers.PermissionType.PermissionTypeRevoke, ReportHelpers.PermissionType.PermissionTypeGrant))
                     My.Forms.frmReportHosts.gstrReportTitle = flxSchDetails.CurrentRow.Cells(0).Value
-                    My.Forms.frmReportHosts.gstrTaskName = CStr(tvwEnterprise.SelectedNode.Text)
+                    My.Forms.frmReportHosts.gstrTaskName = tvwEnterprise.SelectedNode.Text
                     My.Forms.frmReportHosts.ShowDialog(Me)
                     ' Disposes the default instance so the next open starts with fresh values.
                     My.Forms.frmReportHosts = Nothing
