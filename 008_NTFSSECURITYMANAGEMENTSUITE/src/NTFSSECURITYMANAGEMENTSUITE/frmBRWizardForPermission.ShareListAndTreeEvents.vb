@@ -462,7 +462,7 @@ Partial Public Class frmBRWizardForPermission
         End If
     End Sub
 
-    Private Sub OnUserTreeKeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tvwUserListServers.KeyDown
+    Private Sub OnUserTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tvwUserListServers.KeyDown
         Dim KeyCode As Short = CShort(e.KeyCode)
         Dim Shift As Short = CShort(e.KeyData \ &H10000)
         _isRefreshing = False

@@ -480,7 +480,7 @@ Partial Public Class frmCompareShares
     Private Sub CheckServersOption(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RecurseCheck.Click
         ValidateServersSelection()
     End Sub
-    Private Sub ShowNetworkApiTipOnEnter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ExitButton.Click
+    Private Sub ShowNetworkApiTipOnClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ExitButton.Click
 
         With ToolTip1
             .Active = True
@@ -495,7 +495,7 @@ Partial Public Class frmCompareShares
 
     End Sub
 
-    Private Sub ShowDirectoryServerTipOnEnter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles HelpButton.Click
+    Private Sub ShowDirectoryServerTipOnClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles HelpButton.Click
         With ToolTip1
             .Active = True
             .OwnerDraw = False
@@ -514,13 +514,13 @@ Partial Public Class frmCompareShares
         ReportHelpers.FillTreeWithDomainsEXWithSeperator(Me.tvwEnterprise, gobjReportInfo.LoadOnlyDomain, False, "computers", False)
         Me.tvwEnterprise.Nodes.Item(0).Expand()
     End Sub
-    Private Sub OnTreeViewBeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterCollapse
+    Private Sub OnEnterpriseTreeAfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterCollapse
         ' Marks the tree busy after a collapse so the next click on a share node is ignored once
         ' instead of being treated as a selection.
         _isBusy = True
         _isCheckChangePending = False
     End Sub
-    Private Sub OnTreeViewAfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterExpand
+    Private Sub OnEnterpriseTreeAfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterExpand
         Dim eventArgs As System.Windows.Forms.TreeViewEventArgs = e
         Dim nodeThis As TreeNode = eventArgs.Node
 

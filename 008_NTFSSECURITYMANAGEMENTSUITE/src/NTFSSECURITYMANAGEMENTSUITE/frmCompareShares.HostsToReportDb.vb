@@ -262,10 +262,10 @@ ErrHandler:
     Private Sub HandleLoadEvent(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub HandleTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub HandleFormKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
     End Sub
 
-    Private Sub HandleTreeMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub HandleFormMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
     End Sub
 
     Private Sub OnAddForestClick(ByVal sender As Object, ByVal e As System.EventArgs)

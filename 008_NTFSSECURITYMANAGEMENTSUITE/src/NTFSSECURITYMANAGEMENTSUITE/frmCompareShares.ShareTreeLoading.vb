@@ -26,7 +26,7 @@ Partial Public Class frmCompareShares
     ''' <summary>
     ''' Collapsing marks the form busy and clears the pending check change.
     ''' </summary>
-    Private Sub OnTreeViewBeforeSelect2(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles ReportTree.AfterCollapse
+    Private Sub OnReportTreeAfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles ReportTree.AfterCollapse
         _isBusy = True
         _isCheckChangePending = False
     End Sub
@@ -95,7 +95,7 @@ Partial Public Class frmCompareShares
         Return False
     End Function
 
-    Private Sub OnTreeViewAfterSelect2(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles ReportTree.AfterExpand
+    Private Sub OnReportTreeAfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles ReportTree.AfterExpand
         _currentNode = e.Node
         Dim strSelectedComputerName As String = String.Empty
         _lastPath = String.Empty

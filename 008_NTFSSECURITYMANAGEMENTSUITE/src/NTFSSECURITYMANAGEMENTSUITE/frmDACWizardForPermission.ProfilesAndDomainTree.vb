@@ -202,7 +202,7 @@ Partial Public Class frmDACWizardForPermission
         MyBase.OnLoad(e)
     End Sub
 
-    Private Sub OnServerTreeAfterSelect(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwDomServers.AfterCheck
+    Private Sub OnServerTreeAfterCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles tvwDomServers.AfterCheck
         ' The button is enabled only while some node in the tree is checked.
         cmdCancel.Enabled = HasCheckedNode(tvwDomServers)
     End Sub

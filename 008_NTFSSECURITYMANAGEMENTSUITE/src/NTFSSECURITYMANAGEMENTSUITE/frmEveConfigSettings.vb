@@ -343,7 +343,7 @@ Public Class frmEveConfigSettings
     ''' shows the description panel; any other node shows the grid, with Remove enabled for all but
     ''' the "warn" placeholder.
     ''' </summary>
-    Private Sub tvwHosts_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles HostsTreeView.AfterSelect
+    Private Sub HostsTreeView_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles HostsTreeView.AfterSelect
 
         If e.Node.ImageKey = "Net" Then
 
@@ -376,7 +376,7 @@ Public Class frmEveConfigSettings
     End Sub
 
     'Catch the treeview Expand event, If client is select no need to do anything
-    Private Sub tvwHosts_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles HostsTreeView.AfterExpand
+    Private Sub HostsTreeView_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles HostsTreeView.AfterExpand
 
         If e.Node.ImageKey = "Net" Then
 

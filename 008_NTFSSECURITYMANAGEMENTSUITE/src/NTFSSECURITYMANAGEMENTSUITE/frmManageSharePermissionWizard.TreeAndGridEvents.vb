@@ -73,7 +73,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' parent, and a node with children pushes its state down. A node with children does not update
     ''' its own parent.
     ''' </summary>
-    Private Sub OnRemoveUsersTreeAfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles _accountTree.NodeMouseClick
+    Private Sub OnAccountTreeNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles _accountTree.NodeMouseClick
         Dim tvw_nd As TreeNode
 
         tvw_nd = e.Node
@@ -100,7 +100,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' <summary>
     ''' Same carry-down and carry-up rules as the account tree, applied to the folder tree.
     ''' </summary>
-    Private Sub OnRemoveUsersTreeNodeClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles _folderTree.NodeMouseClick
+    Private Sub OnFolderTreeNodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles _folderTree.NodeMouseClick
         Dim tvw_nd As TreeNode
 
         tvw_nd = e.Node
@@ -279,7 +279,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' Runs on CellMouseLeave. It restores the cursor so a hand set over a link cell does not stay
     ''' after the pointer leaves.
     ''' </summary>
-    Private Sub OnSharePathCellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles _shareFoldersGrid.CellMouseLeave
+    Private Sub OnSharePathCellMouseLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles _shareFoldersGrid.CellMouseLeave
         _shareFoldersGrid.Cursor = Cursors.Default
     End Sub
 
@@ -398,7 +398,7 @@ Partial Public Class frmManageSharePermissionWizard
         End Try
     End Sub
 
-    Private Sub OnAccountCellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles _selectedFoldersGrid.CellMouseLeave
+    Private Sub OnAccountCellMouseLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles _selectedFoldersGrid.CellMouseLeave
         _selectedFoldersGrid.Cursor = Cursors.Default
     End Sub
 
