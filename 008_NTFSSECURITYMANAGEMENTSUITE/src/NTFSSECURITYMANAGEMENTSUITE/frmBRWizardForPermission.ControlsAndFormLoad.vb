@@ -327,7 +327,7 @@ ErrHandler:
 
         '// check whether the entered folder is server or not
         strErrMsg = ""
-        strFullName = Trim(CType(txtFolderPath.Text, String))
+        strFullName = Trim(txtFolderPath.Text)
 
         ' Only one trailing backslash is removed, so "\\srv\share\" and "\\srv\share" match in the
         ' duplicate check below.

@@ -521,8 +521,7 @@ Partial Public Class frmCompareShares
         _isCheckChangePending = False
     End Sub
     Private Sub OnEnterpriseTreeAfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwEnterprise.AfterExpand
-        Dim eventArgs As System.Windows.Forms.TreeViewEventArgs = e
-        Dim nodeThis As TreeNode = eventArgs.Node
+        Dim nodeThis As TreeNode = e.Node
 
         ' Nodes drawn with a checkbox image arm the one-shot skip in the click handler.
         If nodeThis.ImageKey = "unchecked1" Or nodeThis.ImageKey = "checked1" Then
