@@ -23,7 +23,7 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 				string strComputerName = string.Empty;
 				string domainName;
 				string hostKey;
-				string strPassword = string.Empty;
+				string strErrMsg = string.Empty;
 				hostKey = string.Empty;
 				string strPath;
 				object response = null;
@@ -74,20 +74,20 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 					else
 					{
-						// strPassword holds the error text shown to the user. This default is kept
+						// strErrMsg holds the error text shown to the user. This default is kept
 						// when no response object came back.
-						strPassword = "An unknown error occurred.";
+						strErrMsg = "An unknown error occurred.";
 						if (!Microsoft.VisualBasic.Information.IsNothing(RuntimeHelpers.GetObjectValue(response)))
 						{
 							var _with1 = response;
 							// The error text is read late-bound from element 1 of the response
 							// object.
-							strPassword = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with1, new object[] {
-								Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(1)
+							strErrMsg = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with1, new object[] {
+								1
 							}, null));
 							response = null;
 						}
-						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strPassword, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strErrMsg, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 
 						return;
 					}
@@ -104,14 +104,14 @@ namespace NTFSSECURITYMANAGEMENTSUITE
 					}
 					else
 					{
-						strPassword = "An unknown error occurred.";
+						strErrMsg = "An unknown error occurred.";
 						if (!Microsoft.VisualBasic.Information.IsNothing(RuntimeHelpers.GetObjectValue(response)))
 						{
 							var _with2 = response;
-							strPassword = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with2, new object[] { Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(1) }, null));
+							strErrMsg = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.CompilerServices.NewLateBinding.LateIndexGet(_with2, new object[] { 1 }, null));
 							response = null;
 						}
-						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strPassword, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
+						Microsoft.VisualBasic.Interaction.MsgBox("Unable to determine domain name to which the computer belongs." + Environment.NewLine + Environment.NewLine + "The following error occurred while connecting to " + Microsoft.VisualBasic.Strings.Trim(strComputerName) + ":" + Environment.NewLine + strErrMsg, Microsoft.VisualBasic.MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap);
 						return;
 					}
 				}
