@@ -88,15 +88,15 @@ Partial Public Class frmReplacePermissionsWizard
         ' Back end 0 uses tblAccountsList and creates its own ADODB objects. Any other value uses
         ' the PowerSearch-prefixed table through the Ex helpers.
         If ADConnectionManager.BackEndDatabase = 0 Then
-            Call ReportHelpers.DeleteTableRows("tblAccountsList", CStr(strDBName), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
+            Call ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             objConnection = CreateObject("ADODB.Connection")
 
             bOpenConnection = ReportHelpers.OpenConnection(objConnection, strDBName)
         Else
-            Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", CStr(strDBName), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
+            Call ReportHelpers.ZapSQLTable("[PowerSearchtblAccountsList]", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
-            bOpenConnection = ReportHelpers.OpenDBConnectionEx(objConnection, CStr(strDBName))
+            bOpenConnection = ReportHelpers.OpenDBConnectionEx(objConnection, strDBName)
         End If
 
         If (bOpenConnection = True) Then

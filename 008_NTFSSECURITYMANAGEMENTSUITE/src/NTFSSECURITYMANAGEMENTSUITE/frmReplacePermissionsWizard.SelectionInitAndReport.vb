@@ -39,7 +39,7 @@ Partial Public Class frmReplacePermissionsWizard
         For Each varcboApplyto In PrincipalComboBox.Items
             ' The match ignores case, and the item's own text is assigned. If no item matches, the
             ' combo keeps its current text.
-            If String.Equals(CStr(varcboApplyto), varApplyto, StringComparison.InvariantCultureIgnoreCase) Then
+            If String.Equals(varcboApplyto, varApplyto, StringComparison.InvariantCultureIgnoreCase) Then
                 PrincipalComboBox.Text = varcboApplyto
             End If
         Next

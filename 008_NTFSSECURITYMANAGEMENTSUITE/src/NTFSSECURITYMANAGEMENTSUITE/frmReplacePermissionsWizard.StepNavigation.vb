@@ -385,7 +385,7 @@ ErrorHandler:
                     strFieldValue = CStr(trvTopNode.Tag)
                     If blnCollect Then
                         If Not String.IsNullOrEmpty(strFieldValue) Then
-                            If CStr(strFieldValue) = "#SHARE#" Then
+                            If strFieldValue = "#SHARE#" Then
                                 Dim objSharedFolderInfo As New SharedFolderInfo
                                 objSharedFolderInfo.SharedFolderName = trvTopNode.Text
                                 blnIncludeSubFolders = objSharedFolderInfo.IncludeSubFolders
@@ -496,7 +496,7 @@ ErrorHandler:
                     strFieldValue = CStr(trvTopNode.Tag)
                     If blnCollect Then
                         If Not String.IsNullOrEmpty(strFieldValue) Then
-                            If CStr(strFieldValue) = "#SHARE#" Then
+                            If strFieldValue = "#SHARE#" Then
                                 Dim objSharedFolderInfo As New SharedFolderInfo
                                 objSharedFolderInfo.SharedFolderName = trvTopNode.Text
                                 blnIncludeSubFolders = objSharedFolderInfo.IncludeSubFolders
@@ -552,7 +552,7 @@ ErrorHandler:
                     strFieldValue = CStr(trvTopNode.Tag)
                     If blnCollect Then
                         If Not String.IsNullOrEmpty(strFieldValue) Then
-                            If CStr(strFieldValue) = "#SHARE#" Then
+                            If strFieldValue = "#SHARE#" Then
                                 Dim objSharedFolderInfo As New SharedFolderInfo
                                 objSharedFolderInfo.SharedFolderName = trvTopNode.Text
                                 blnIncludeSubFolders = objSharedFolderInfo.IncludeSubFolders
