@@ -270,7 +270,7 @@ ExceptionHandler:
                     ' A bad UNC path ends the whole load and leaves later entries unread. Domain
                     ' failures below only skip the one entry.
                     If (ReportHelpers.IsValidUNCPath(strShareName) = False) Then
-                        MsgBox("The shared folder/file UNC path is incorrect.", 48, mVariables.GStr_MsgCap)
+                        MsgBox("The shared folder/file UNC path is incorrect.", MsgBoxStyle.Exclamation, mVariables.GStr_MsgCap)
                         SourceComboBox.Text = "--Select a Profile--"
                         Exit Sub
                     End If
