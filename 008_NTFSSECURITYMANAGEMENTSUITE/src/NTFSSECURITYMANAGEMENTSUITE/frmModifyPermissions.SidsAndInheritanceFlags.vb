@@ -11,7 +11,6 @@ Partial Public Class frmModifyPermissions
     ''' rather than an empty string.
     ''' </summary>
     Private Function GetDirectPermissionsForAccount(sSearchusername As String) As String
-        Dim Finalpermission As String = String.Empty
         Try
             ' _shortKeyNames is shared with GetPermissionsFromShareIndexes, so it is emptied
             ' before each build.
@@ -35,15 +34,13 @@ Partial Public Class frmModifyPermissions
                     End If
                 End If
             Next
-            Finalpermission = BuildAllowDenyText(_shortKeyNames)
-            Return Finalpermission
+            Return BuildAllowDenyText(_shortKeyNames)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "permissionsBeforeUpdate")
         End Try
     End Function
 
     Private Function GetPermissionsFromShareIndexes(lstpermissiontobeDisplayed As List(Of Integer)) As String
-        Dim Finalpermission As String = String.Empty
         Try
             _shortKeyNames.Clear()
             Dim nIndex As Integer
@@ -58,8 +55,7 @@ Partial Public Class frmModifyPermissions
                     End If
                 End If
             Next
-            Finalpermission = BuildAllowDenyText(_shortKeyNames)
-            Return Finalpermission
+            Return BuildAllowDenyText(_shortKeyNames)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "permissionsBeforeUpdateforAdvance")
         End Try
@@ -67,7 +63,6 @@ Partial Public Class frmModifyPermissions
 
     Private Function BuildAllowDenyText(ByVal lstpermissions As Dictionary(Of Short, String)) As String
         Dim sbPermissions As New System.Text.StringBuilder
-        Dim FinalPermission As String = String.Empty
         Dim sAllowPermission As String = String.Empty
         Dim sDenyPermission As String = String.Empty
         Try
@@ -84,8 +79,7 @@ Partial Public Class frmModifyPermissions
                 sbPermissions.Append("Deny permissions:").Append(sDenyPermission).Append("   ")
             End If
 
-            FinalPermission = sbPermissions.ToString
-            Return FinalPermission
+            Return sbPermissions.ToString
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SeperateAllowandDenypermission")
         End Try

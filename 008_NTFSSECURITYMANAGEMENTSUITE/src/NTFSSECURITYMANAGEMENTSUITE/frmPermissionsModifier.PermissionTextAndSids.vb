@@ -278,7 +278,6 @@ Partial Public Class frmPermissionsModifier
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetPermissionsBeforeUpdate(ByVal accname As String) As String
-        Dim specialperm As String = String.Empty
         Try
 
             'load shares
@@ -307,8 +306,7 @@ Partial Public Class frmPermissionsModifier
 
                 End If
             Next
-            specialperm = SeparateAllowAndDenyPermissions(_aceTypeNames)
-            Return specialperm
+            Return SeparateAllowAndDenyPermissions(_aceTypeNames)
 
         Catch ex As Exception
             ' After logging, the function ends without a Return, so the caller receives Nothing
@@ -324,7 +322,6 @@ Partial Public Class frmPermissionsModifier
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetPermissionsBeforeUpdateForAdvance(ByVal arraylist As List(Of Integer)) As String
-        Dim specialperm As String = String.Empty
         Try
 
             _aceTypeNames.Clear()
@@ -348,8 +345,7 @@ Partial Public Class frmPermissionsModifier
                 End If
             Next
 
-            specialperm = SeparateAllowAndDenyPermissions(_aceTypeNames)
-            Return specialperm
+            Return SeparateAllowAndDenyPermissions(_aceTypeNames)
 
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "permissionsBeforeUpdateforAdvance")
@@ -364,10 +360,8 @@ Partial Public Class frmPermissionsModifier
     ''' <remarks></remarks>
     Private Function SeparateAllowAndDenyPermissions(ByVal Specialpermission As Dictionary(Of Short, String)) As String
         Dim bulder As New System.Text.StringBuilder
-        Dim accesspermissions As String
         Dim allowpermission As String = String.Empty
         Dim denypermission As String = String.Empty
-        Dim overallpermission As String = String.Empty
 
         Try
 
@@ -378,9 +372,7 @@ Partial Public Class frmPermissionsModifier
             If allowpermission <> String.Empty Then bulder.Append("Allow Permissions:").Append(allowpermission).Append("   ")
             Specialpermission.TryGetValue(AccessControlType.Deny, denypermission)
             If denypermission <> String.Empty Then bulder.Append("Deny permissions:").Append(denypermission).Append("   ")
-            overallpermission = bulder.ToString
-            accesspermissions = overallpermission
-            Return accesspermissions
+            Return bulder.ToString
         Catch ex As Exception
             ' On an exception the function returns Nothing.
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SeperateAllowandDenypermission")

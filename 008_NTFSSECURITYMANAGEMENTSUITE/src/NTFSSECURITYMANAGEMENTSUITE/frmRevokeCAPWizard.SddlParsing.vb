@@ -314,11 +314,9 @@ WRITELOGERROR:
         End Sub
         '-----------------------------------------------------------------------------------------------------------
         Public Function CurrentPath(ByRef strFileName As String) As String
-            Dim strReturnPath As String
             ' Adds a backslash only when _basePath lacks a trailing one, so "C:\Logs" and
             ' "C:\Logs\" both give "C:\Logs\" followed by the file name.
-            strReturnPath = _basePath & IIf(Not Microsoft.VisualBasic.Right(_basePath, 1) = "\", "\", "") & strFileName
-            Return strReturnPath
+            Return _basePath & IIf(Not Microsoft.VisualBasic.Right(_basePath, 1) = "\", "\", "") & strFileName
         End Function
         ''---------------------------------------------------------
         Public Function docustomparse(ByVal subSDDL As String) As String
