@@ -580,10 +580,10 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Despite the name, the result is True as soon as one host has no tblStatus row for the report
+    ''' The result is True as soon as one host has no tblStatus row for the report
     ''' title. It is False when every host has such a row, or when the list is empty.
     ''' </summary>
-    Private Function AnyHostHasStatus(ByRef lstHosts As List(Of String), ByRef strReportName As String, ByRef strDatabase As String, ByVal strTablePrefix As String) As Boolean
+    Private Function AnyHostLacksStatus(ByRef lstHosts As List(Of String), ByRef strReportName As String, ByRef strDatabase As String, ByVal strTablePrefix As String) As Boolean
         Dim blnFound As Boolean
         Dim strHost As String
         Dim strSql As String = String.Empty
@@ -613,7 +613,7 @@ ErrorHandler:
                 End If
             Next
         End If
-        AnyHostHasStatus = blnFound
+        AnyHostLacksStatus = blnFound
     End Function
 
 #End Region

@@ -193,7 +193,7 @@ Partial Public Class frmManagerPowerSearchWizard
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the back end is. Only the result for the active back end is passed on.
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostLacksStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
@@ -222,7 +222,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            If AnyHostHasStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
+            If AnyHostLacksStatus(objParamValueList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.Gobj_Manager_DataHandler.GetTableResName("Enumerator")) = True Then
                 CollectSharesForHosts(objParamValueList)
             End If
             UpdateControlStates()
