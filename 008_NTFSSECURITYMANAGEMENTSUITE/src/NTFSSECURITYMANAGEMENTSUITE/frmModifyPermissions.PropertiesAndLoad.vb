@@ -314,10 +314,10 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handler runs after a node collapses, not when one is selected. It
+    ''' Runs after a node collapses. It
     ''' marks the expansion state as not complete.
     ''' </summary>
-    Private Sub OnTreeNodeSelected(ByVal sender As Object, _
+    Private Sub OnTreeNodeCollapsed(ByVal sender As Object, _
         ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles FolderTree.AfterCollapse
         Dim node As TreeNode = e.Node
         _expandedFlag = True
