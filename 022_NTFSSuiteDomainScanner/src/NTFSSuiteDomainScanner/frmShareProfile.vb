@@ -1709,13 +1709,13 @@ L1:
     ''' </summary>
     Public Function GetSavedShareFolders(ByVal ProfileName As String, ByRef dctShareAccount As List(Of ShareDomainWrapper)) As Boolean
         Dim eResult As Boolean = False
-        Dim objShareMJCVProfile As New ShareProfile
+        Dim objShareProfile As New ShareProfile
         Try
-            With objShareMJCVProfile
+            With objShareProfile
                 .AppPath = CurrentPath("", False)
                 .ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             End With
-            If objShareMJCVProfile.GetProfileDetails(ProfileName, dctShareAccount) = True Then
+            If objShareProfile.GetProfileDetails(ProfileName, dctShareAccount) = True Then
                 eResult = True
             End If
 
