@@ -4,7 +4,7 @@ Namespace NTFSSuiteDomainScanner
 Partial Public Class frmAccLoadDlg
     Inherits System.Windows.Forms.Form
 
-    Private Function PopulateDomainTree(ByRef TreevList As TreeView, ByRef boolCheck As Boolean, ByRef cats As Boolean, ByRef dts As String, ByRef AnyBuilder As Boolean) As Boolean
+    Private Function PopulateDomainTree(ByRef TreevList As TreeView, ByRef onlyDomains As Boolean, ByRef withRoot As Boolean, ByRef imageKey As String, ByRef forceReload As Boolean) As Boolean
 
         ' Any runtime error jumps to EH, which logs it and resumes at Err_Handler, so the
         ' recordset and connection are closed on both the normal and the error path.
@@ -19,7 +19,7 @@ Partial Public Class frmAccLoadDlg
 
         ' Emptying the domain and server tables makes HasData below find no rows, so the support
         ' component fetches the domain list again.
-        If AnyBuilder = True Then
+        If forceReload = True Then
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblServers", CurrentPath("NTFSSAMain.lst", True), "")
@@ -45,7 +45,7 @@ Partial Public Class frmAccLoadDlg
 
         If HasData(Strsl, dbnameinuse) = False Then
             ' Only a "greencomputer" image key records the refresh time.
-            If dts = "greencomputer" Then TreeLastRefreshed = Now
+            If imageKey = "greencomputer" Then TreeLastRefreshed = Now
             objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
@@ -87,12 +87,12 @@ Partial Public Class frmAccLoadDlg
         If bConnectStatus = True Then
             If bRecordSetStatus = True Then
                 Do While Not Rcset.EOF
-                    If cats = True Then
-                        If cats = True Then
+                    If withRoot = True Then
+                        If withRoot = True Then
                             ' Here everything hangs under the tree's first root node, which must
                             ' already exist.
                             If TreevList.Nodes.Item(0).Nodes.ContainsKey("Slash") = False Then
-                                newnode = TreevList.Nodes.Item(0).Nodes.Add("Slash", "Domains", dts, dts)
+                                newnode = TreevList.Nodes.Item(0).Nodes.Add("Slash", "Domains", imageKey, imageKey)
                                 newnode.ImageKey = "dots"
                                 newnode.SelectedImageKey = "dots"
                                 newnode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
@@ -100,30 +100,30 @@ Partial Public Class frmAccLoadDlg
                             End If
                             ' Each domain node is keyed by its name, so a domain already in the
                             ' tree is not added twice.
-                            If TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
+                            If TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item(0).Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, imageKey, imageKey)
                         Else
                             If TreevList.Nodes.ContainsKey("Slash") = False Then
-                                newnode = TreevList.Nodes.Add("Slash", "Domains", dts, dts)
+                                newnode = TreevList.Nodes.Add("Slash", "Domains", imageKey, imageKey)
                                 newnode.ImageKey = "dots"
                                 newnode.SelectedImageKey = "dots"
                                 newnode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                                 newnode.Text &= ""
                             End If
-                            If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
+                            If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, imageKey, imageKey)
                         End If
                     Else
                         If TreevList.Nodes.ContainsKey("Slash") = False Then
-                            newnode = TreevList.Nodes.Add("Slash", "Domains", dts, dts)
+                            newnode = TreevList.Nodes.Add("Slash", "Domains", imageKey, imageKey)
                             newnode.ImageKey = "dots"
                             newnode.SelectedImageKey = "dots"
                             newnode.NodeFont = New Font("Tahoma", 8, FontStyle.Bold)
                             newnode.Text &= ""
                         End If
-                        If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, dts, dts)
+                        If TreevList.Nodes.Item("Slash").Nodes.ContainsKey(Rcset("Domain Name").Value) = False AndAlso TreevList.Nodes.Item("Slash").Nodes.ContainsKey("D" & Rcset("Domain Name").Value) = False Then newnodedm = TreevList.Nodes.Item("Slash").Nodes.Add(Rcset("Domain Name").Value, Rcset("Domain Name").Value, imageKey, imageKey)
                     End If
 
 
-                    If boolCheck = False Then
+                    If onlyDomains = False Then
                         ' The ContainsKey check keeps a domain node from getting a second
                         ' placeholder.
                         If newnodedm.Nodes.ContainsKey("Searching computers...") = False Then newnodedm.Nodes.Add("Searching computers...", "Searching computers...", "torch", "torch")
