@@ -64,14 +64,14 @@ Namespace ComputerBrowser
                                                     naProfNode = ATTreeView.Nodes.Item("SCANROOT").Nodes.Add(var_Profs(intN), var_Profs(intN), AStr_SelPict, AStr_SelPict)
                                                 End If
                                                 If Not ATTreeView.Nodes.Item("SCANROOT").Nodes.Item(var_Profs(intN)).Nodes.ContainsKey(var_Comps(intC)) Then
-                                                    Dim nanodec As New TreeNode()
-                                                    nanodec = ATTreeView.Nodes.Item("SCANROOT").Nodes.Item(var_Profs(intN)).Nodes.Add(var_Comps(intC), var_Comps(intC))
+                                                    Dim naComputerNode As New TreeNode()
+                                                    naComputerNode = ATTreeView.Nodes.Item("SCANROOT").Nodes.Item(var_Profs(intN)).Nodes.Add(var_Comps(intC), var_Comps(intC))
                                                     ' The Tag marks the node as a computer that came
                                                     ' from a scan profile.
-                                                    nanodec.Tag = "scanserver"
+                                                    naComputerNode.Tag = "scanserver"
                                                     ' Placeholder child so the computer node shows an
                                                     ' expand marker before any shares are listed.
-                                                    nanodec.Nodes.Add("#SHARE#", "Searching for shares.....")
+                                                    naComputerNode.Nodes.Add("#SHARE#", "Searching for shares.....")
                                                 End If
                                             End If
                                         Next
