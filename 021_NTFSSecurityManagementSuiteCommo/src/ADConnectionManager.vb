@@ -647,8 +647,8 @@ Partial Public Class ADConnectionManager
         Dim ADOConnection As Object = Nothing
         Dim ADORecordSet As Object = Nothing
         Dim RootNode As TreeNode
-        Dim blbool As Boolean
-        Dim blboolRESET As Boolean
+        Dim blnConnectionOpen As Boolean
+        Dim blnRecordsetOpen As Boolean
         Dim vttabName As Object
 
         vttabName = String.Empty
@@ -661,8 +661,8 @@ Partial Public Class ADConnectionManager
         ' on Nothing, even when the first domain is skipped as a duplicate.
         RootNode = New TreeNode
 
-        blbool = False
-        blboolRESET = False
+        blnConnectionOpen = False
+        blnRecordsetOpen = False
 
         ' A forced load empties the stored domain and server lists first, so the tree is built
         ' only from what LoadADDomainList writes afterwards.
@@ -698,21 +698,21 @@ Partial Public Class ADConnectionManager
         If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ADOConnection = CreateObject("ADODB.Connection")
             ADORecordSet = CreateObject("ADODB.Recordset")
-            blbool = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
+            blnConnectionOpen = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
         ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-            blbool = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
+            blnConnectionOpen = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
         End If
 
-        If blbool = True Then
+        If blnConnectionOpen = True Then
 
             If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                blboolRESET = OpenRecordSet(ADORecordSet, "Select distinct * from tblADDomains", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
+                blnRecordsetOpen = OpenRecordSet(ADORecordSet, "Select distinct * from tblADDomains", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
             ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                blboolRESET = OpenRecordsetEx(ADOConnection, ADORecordSet, "Select distinct * from [" & GetSQLTablesName() & vttabName & "tblADDomains]")
+                blnRecordsetOpen = OpenRecordsetEx(ADOConnection, ADORecordSet, "Select distinct * from [" & GetSQLTablesName() & vttabName & "tblADDomains]")
             End If
 
 
-            If blboolRESET = True Then
+            If blnRecordsetOpen = True Then
                 Do While Not ADORecordSet.EOF
 
                     Dim strNodeKey As String = ADORecordSet("Domain Name").Value
@@ -789,10 +789,10 @@ L1:
         Dim en As DirectoryEntry = New DirectoryEntry()
         Dim ADOConnection As Object = Nothing
         Dim ADORecordSet As Object = Nothing
-        Dim blbool As Boolean
-        Dim blboolRESET As Boolean
-        blbool = False
-        blboolRESET = False
+        Dim blnConnectionOpen As Boolean
+        Dim blnRecordsetOpen As Boolean
+        blnConnectionOpen = False
+        blnRecordsetOpen = False
 
         Dim objEntry As DirectoryEntry
         Try
@@ -800,22 +800,22 @@ L1:
             If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ADOConnection = CreateObject("ADODB.Connection")
                 ADORecordSet = CreateObject("ADODB.Recordset")
-                blbool = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
+                blnConnectionOpen = OpenConnection(ADOConnection, CurrentPath("NTFSSAMain.lst", True))
             ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                blbool = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
+                blnConnectionOpen = OpenDBConnectionEx(ADOConnection, GetSQLDBName())
             End If
 
-            If blbool = True Then
+            If blnConnectionOpen = True Then
 
                 If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The "where 1=2" filter opens an empty recordset, so no existing rows are
                     ' read; it only supplies the columns that AddNew fills.
-                    blboolRESET = OpenRecordSet(ADORecordSet, "select * from [tblADDomains] where 1=2", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
+                    blnRecordsetOpen = OpenRecordSet(ADORecordSet, "select * from [tblADDomains] where 1=2", ADOConnection, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
                 ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    blboolRESET = OpenRecordsetEx(ADOConnection, ADORecordSet, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains]" & " where 1=2")
+                    blnRecordsetOpen = OpenRecordsetEx(ADOConnection, ADORecordSet, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains]" & " where 1=2")
                 End If
 
-                If blboolRESET = True Then
+                If blnRecordsetOpen = True Then
 
                     ' The WinNT provider's root lists the domains and workgroups it can see; only
                     ' Domain entries with a name are stored.
