@@ -405,10 +405,10 @@ L1:
                 ElseIf intRowIndex = -1 Then
                     ' The comparison ignores case, and the loop does not stop early, so the last
                     ' matching row wins.
-                    For Each eatrow As DataRow In ConnectionTable.Rows
-                        If String.Equals(eatrow.Item("Forest Name").ToString, strDomainName, StringComparison.InvariantCultureIgnoreCase) AndAlso _
-                         String.Equals(eatrow.Item("Domain Name").ToString, strHostName, StringComparison.InvariantCultureIgnoreCase) Then
-                            intRowIndex = ConnectionTable.Rows.IndexOf(eatrow)
+                    For Each eachRow As DataRow In ConnectionTable.Rows
+                        If String.Equals(eachRow.Item("Forest Name").ToString, strDomainName, StringComparison.InvariantCultureIgnoreCase) AndAlso _
+                         String.Equals(eachRow.Item("Domain Name").ToString, strHostName, StringComparison.InvariantCultureIgnoreCase) Then
+                            intRowIndex = ConnectionTable.Rows.IndexOf(eachRow)
                             strUsername = ConnectionTable.Rows(intRowIndex).Item("User Name")
                             blnIsLocal = CType(ConnectionTable.Rows(intRowIndex).Item("Is LogonContext"), Boolean)
                         End If
