@@ -190,21 +190,21 @@ Partial Public Module mGlob
     Public Function EnsureApplicationInstanceRunning() As Boolean
         EnsureApplicationInstanceRunning = False
 
-        Dim rr() As Process = Nothing
+        Dim runningProcesses() As Process = Nothing
 
         Try
             ' The name is matched without the ".exe" extension.
-            rr = System.Diagnostics.Process.GetProcessesByName("NTFS Security Management Suite")
-            If rr IsNot Nothing AndAlso rr.Length > 0 Then
+            runningProcesses = System.Diagnostics.Process.GetProcessesByName("NTFS Security Management Suite")
+            If runningProcesses IsNot Nothing AndAlso runningProcesses.Length > 0 Then
                 EnsureApplicationInstanceRunning = True
                 Exit Function
             End If
 
-            rr = Nothing
+            runningProcesses = Nothing
 
-            rr = System.Diagnostics.Process.GetProcessesByName("NTFS Security Management Suite")
+            runningProcesses = System.Diagnostics.Process.GetProcessesByName("NTFS Security Management Suite")
 
-            If rr IsNot Nothing AndAlso rr.Length > 0 Then
+            If runningProcesses IsNot Nothing AndAlso runningProcesses.Length > 0 Then
                 EnsureApplicationInstanceRunning = True
             End If
         Catch ex As InvalidOperationException
