@@ -151,17 +151,17 @@ Partial Public Class ADConnectionManager
         ''loading AD Domain list into Temp table
         LoadADDomainList()
 
-        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Connection = CreateObject("ADODB.Connection")
             Recordset = CreateObject("ADODB.Recordset")
             Ret = OpenConnection(Connection, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then 'mGlob.backendDatabase.SQLServer = 1
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Ret = OpenDBConnectionEx(Connection, GetSQLDBName())
         End If
         If Ret Then
-            If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 LRet = OpenRecordSet(Recordset, "Select distinct * from tblADDomains", Connection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = 1 Then 'mGlob.backendDatabase.SQLServer = 1
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 LRet = OpenRecordsetEx(Connection, Recordset, "Select distinct * from [" & strMultiUserTbllPrfix & "tblADDomains]")
             End If
 
@@ -212,12 +212,12 @@ Partial Public Class ADConnectionManager
             End If
         End If
 L0:
-        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(Recordset, True)
         Else
             CloseRecordsetEx(Recordset)
         End If
-        If BackEndDatabase = 0 Then 'mGlob.backendDatabase.MSAccess = 0
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(Connection)
         Else
             CloseDBConnectionEx(Connection)

@@ -197,7 +197,7 @@ Err_Handle:
                 Else
                     strSQL = "Select * from [tblADDomains]"
                 End If
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 If (ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION) Then
                     strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
                 Else
@@ -507,7 +507,7 @@ Err_Handle:
         CheckSQLdbExistence = False
         Dim strCatlog As String = String.Empty
         Try
-            If (ADConnectionManager.BackEndDatabase = 1) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 TSel = "Select count(*) from sys.databases where name= @name"
                 If Not OpenSQLConnection(CSQ, "Master") Then
                     Exit Function

@@ -32,7 +32,7 @@ Partial Public Class frmAccLoadDlg
         Else
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Strsl = "Select * from [tblDomains]"
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Strsl = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
             End If
         End If
