@@ -497,7 +497,7 @@ Module Common
             Dim SQLFields As Integer = 0
             ' CurrentAuthMode 1 selects a SQL Server login from ADConnectionManager. Any other value uses
             ' Windows integrated security.
-            If ADConnectionManager.CurrentAuthMode = 1 Then
+            If ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
                 strconnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDataBaseName & ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword
             Else
                 strconnectionString = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & strDataBaseName & ";Integrated Security=SSPI"

@@ -595,10 +595,10 @@ Public Class Utilities
             ' IsSQLDatabase receives the Iswindows column. False selects auth mode 1 and loads
             ' the stored password for the SQL user name.
             If Not IsSQLDatabase Then
-                ADConnectionManager.CurrentAuthMode = 1
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication
                 ADConnectionManager.SQLServerUserPassword = ProfileManagment.GetPasswordForProfile(ADConnectionManager.SQLServerUserName)
             Else
-                ADConnectionManager.CurrentAuthMode = 0
+                ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
             End If
 
             If ADConnectionManager.BackEndDatabase = 1 Then

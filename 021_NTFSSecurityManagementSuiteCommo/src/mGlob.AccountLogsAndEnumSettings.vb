@@ -215,9 +215,9 @@ ERR:
                 FindEnumSettingsforAD(Path.Combine(CurrentPath("Settings", True), SQL_SERVER_SETTINGS), IsADDomainControllers, IsADServers, IsADWorkstations)
             End If
             If EnumMode = 0 Then
-                ADConnectionManager.EnumerationMode = 0
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
             Else
-                ADConnectionManager.EnumerationMode = 1
+                ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration
                 ADConnectionManager.IsADDomainControllers = IsADDomainControllers
                 ADConnectionManager.IsADServers = IsADServers
                 ADConnectionManager.IsADWorkstations = IsADWorkstations

@@ -382,7 +382,7 @@ Friend Class BrowseComputersForm
 
         ' A mode of zero selects the browser service, and any other value selects directory
         ' services.
-        If ADConnectionManager.EnumerationMode = 0 Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
 
             optNetBrowser.Checked = True
 

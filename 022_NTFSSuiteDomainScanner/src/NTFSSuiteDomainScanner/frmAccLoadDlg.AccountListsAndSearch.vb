@@ -173,7 +173,7 @@ ErrHandler:
 
 
     Private Sub OnBindingOptionsRequested(sender As Object, e As EventArgs)
-        If ADConnectionManager.EnumerationMode = 1 Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim strLDAPPath As String = ""
             Dim blnDeepSearch As Boolean = False
             ADConnectionManager.GetBindingOptions(strLDAPPath, blnDeepSearch, Nothing, True)
@@ -250,7 +250,7 @@ ErrHandler:
     Private Sub OnHostOptionChanged(sender As Object, e As EventArgs)
         Try
             tvwUserListServers.Nodes.Clear()
-            If ADConnectionManager.EnumerationMode = 1 Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
 
                 tsAdd.Visible = True
             Else
@@ -262,7 +262,7 @@ ErrHandler:
     End Sub
 
     Private Sub OnLoadComputersClicked(sender As Object, e As EventArgs) Handles tsAdd.Click
-        If ADConnectionManager.EnumerationMode = 1 Then
+        If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
             Dim strLDAPPath As String = ""
             Dim blnDeepSearch As Boolean = False
             ADConnectionManager.GetBindingOptions(strLDAPPath, blnDeepSearch, Nothing, True)

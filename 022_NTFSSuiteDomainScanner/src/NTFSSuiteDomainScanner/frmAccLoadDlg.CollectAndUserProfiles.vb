@@ -228,7 +228,7 @@ L1:
             If optNetBrowser.Checked = True Then
                 ' EnumerationMode 0 selects network browsing, and 1 selects directory-service
                 ' listing.
-                EnumerationMode = 0
+                EnumerationMode = ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
                 chkADDomainControllers.Enabled = False
                 chkADServers.Enabled = False
                 chkADWorkstations.Enabled = False
@@ -243,7 +243,7 @@ L1:
                 chkADWorkstations.Checked = IsADWorkstations
                 chkADServers.Checked = IsADServers
                 chkADDomainControllers.Checked = IsADDomainControllers
-                EnumerationMode = 1
+                EnumerationMode = ADEnumerationMode.ADModeEnumeration
             End If
             FillTreeWithDomainsEXWithSeperator(tvwUserListServers, False, False, "computers", False)
             ' TopNode is Nothing if the fill added no nodes. The resulting exception is caught and

@@ -1176,7 +1176,7 @@ L1:
                     If ADConnectionManager.BackEndDatabase = 1 Then
                         .Gstr_TableTimeStamp = "StandardDom"
                     End If
-                    If ADConnectionManager.EnumerationMode = 1 Then
+                    If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
                         ' EnumMode starts at 0 in every call. When EnumerationMode is 1 and the
                         ' data handler's form is not cancelled, the computer list is saved first
                         ' and EnumMode 1 is passed on to CollectCustomizedShares.
