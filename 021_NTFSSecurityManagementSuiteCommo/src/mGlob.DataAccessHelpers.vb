@@ -146,7 +146,7 @@ ErrorHandler:
             lstr_Info = lstr_Info & astrAddCharacter
         Next
 
-        Pad = Left(CStr(lstr_Info), aiResultWidth)
+        Pad = Left(lstr_Info, aiResultWidth)
     End Function
 
     Public Function OpenConnection(ByRef objConnection As Object, ByVal strDatabaseName As String) As Boolean
