@@ -65,15 +65,13 @@ Public Class ActiveDirectoryObjectParser
                     'Different attributes here
                     If String.Compare("Object-Guid", strAttributeLDAPName, True) = 0 Then
                         'Handle GUID attribute
-                        Dim strGuid As String = GetGUIDForByteArray(CType(ActiveDirectoryResultObject, Byte()))
-                        Return strGuid
+                        Return GetGUIDForByteArray(CType(ActiveDirectoryResultObject, Byte()))
                     Else
                         'Currently translating OctetString object to byte array to string 
                         Dim btArray As Byte() = CType(ActiveDirectoryResultObject, Byte())
                         ' Produces dash-separated pairs, e.g. bytes 0A 1B FF give "0A-1B-FF"; an
                         ' empty array gives an empty string.
-                        Dim strHex As String = BitConverter.ToString(btArray)
-                        Return strHex
+                        Return BitConverter.ToString(btArray)
                     End If
                 Case Is = ActiveDirectorySyntax.Int64
                     'Translate value to DateTime

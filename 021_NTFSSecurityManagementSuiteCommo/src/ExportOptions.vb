@@ -373,9 +373,7 @@ Public Class ExportOptions
 	''' Wraps a value in single quotes and doubles any quote inside it. it's becomes 'it''s'.
 	''' </summary>
 	Function Quotes(ByVal data As Object) As String
-		Dim lstr_temp_value As String
-		lstr_temp_value = "'" & data.ToString.Replace("'", "''") & "'"
-		Return lstr_temp_value
+		Return "'" & data.ToString.Replace("'", "''") & "'"
 	End Function
 
 	Sub LoadExportDetails(ByVal FileName As String, ByVal ReportName As String)

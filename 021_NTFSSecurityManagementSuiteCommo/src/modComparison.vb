@@ -628,8 +628,7 @@ Module modComparison
     ''' Wraps each value in double quotes so commas inside a value stay within one field.
     ''' </summary>
     Private Function QuoteValue(ByVal value As Object) As String
-        Dim quotedValue As String = """" & value.ToString & """"
-        Return quotedValue
+        Return """" & value.ToString & """"
     End Function
 
     ''' <summary>

@@ -412,8 +412,7 @@ ErrorHandler:
         cmdDelete.Enabled = enable
         cmdPreview.Enabled = enable
         cmdApply.Enabled = enable
-        Dim result As Object = Nothing
-        Return result
+        Return Nothing
     End Function
 #End Region
 #Region "Visual B 2008 Methods"
