@@ -2,7 +2,7 @@ Namespace Global.NTFSSecAuditorRPT
 
     ''' <summary>
     ''' The auditor's resources report component (ProgID NTFSSecAuditorRPT.Resources), created by the
-    ''' permission report collectors (015 Reports.19, 019 Reports.7/.13) with the report's settings.
+    ''' permission report collectors (015 Reports.CollectAsync, 019 Reports.CollectSharedFolderPermissions/.ValidationAndAuditSearch) with the report's settings.
     ''' GetFolderPermissions and GetFilePermissions collect the given shares' folder or file
     ''' permissions into the report's two tables through BuiltinReports, which computes those rows
     ''' and writes them to the report's store itself; it waits for the collection as the COM call did.

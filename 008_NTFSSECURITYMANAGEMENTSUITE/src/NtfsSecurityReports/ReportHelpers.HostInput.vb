@@ -4,7 +4,7 @@ Namespace NtfsSecurityReports
 Partial Module ReportHelpers
 
     ' The report host-input routines (tblReportHostInputSettings of the schedule databases), as the
-    ' copies in 022's ComputerBrowser\ComputerTreeForm.4/.5.vb hold them; there they sit in a form
+    ' copies in 022's ComputerBrowser\ComputerTreeForm.ScanProfileAndDomainTree/.ReportHostInputOptions.vb hold them; there they sit in a form
     ' class that nothing calls them on.
 
     ''' <summary>
