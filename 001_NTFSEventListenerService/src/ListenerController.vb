@@ -52,13 +52,13 @@ Public Class ListenerController
             ' AndAlso skips the alert check once the database check fails, so strErrorDetails
             ' keeps the first failure's message.
             If CheckForDBSettings(strErrorDetails) = True AndAlso CheckForEmailAlertSettings(strErrorDetails) = True Then
-                If Common.ADConnectionManager.BackEndDatabase = 0 Then
+                If Common.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' A failed file check sets no error text, so no startup error is published for
                     ' it.
                     If m_Audit.CheckForMDB("ChangeAuditor.dat") = True Then
                         Return True
                     End If
-                ElseIf Common.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf Common.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(Common.ADConnectionManager.SQLDatabaseCreation)
                     If m_Audit.CheckDB(Database.SQLDBName) = True Then
                         Return True
@@ -88,9 +88,9 @@ Public Class ListenerController
         Dim sqlConnection As SqlClient.SqlConnection = Nothing
         Try
             If Common.Utilities.IsDataBaseSettingsAvailable() = True Then
-                If Common.ADConnectionManager.BackEndDatabase = 0 Then
+                If Common.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Return True
-                ElseIf Common.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf Common.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If Common.Utilities.IsSQLServerSettingsAvailable = True Then
                         mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(Common.ADConnectionManager.SQLDatabaseCreation)
                         Return Database.OpenSQLConnectionEx(Database.SQLDBName, sqlConnection, "IsSQLServerSettingsAvailable", "")

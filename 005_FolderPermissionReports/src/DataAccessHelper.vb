@@ -166,7 +166,7 @@ Public Module DataAccessHelper
         Dim strQuery As String
         GetReportHostInputOption = mVariables.ReportHostInputOptionEnum.HostInputOptionFromNetwork
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strQuery = "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM [tblReportHostInputSettings]"
                 objCn = CreateObject("ADODB.Connection")
                 If Not mGlob.OpenConnection(objCn, strDatabase) Then Exit Function
@@ -230,7 +230,7 @@ Public Module DataAccessHelper
         Try
             If Not mGlob.OpenConnection(objSrcCn, New NTFSAuditorManager.DataHandler().DbName(mGlob.ScanComputerProfile)) Then Return False
             objSrcRs = ExecuteQuery(objSrcCn, "SELECT [Host Name] FROM [tblSavedProfileDetails] WHERE [Profile Name] = ? AND [Domain Name] = ?", strProfileName, strDomainName)
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCn = CreateObject("ADODB.Connection")
                 If Not mGlob.OpenConnection(objCn, strDatabase) Then Return False
             Else
@@ -271,7 +271,7 @@ Public Module DataAccessHelper
         Try
             objMailer = New Pelvera.DirectoryServices.Mailer("NTFS Security Auditor", "NTFSSecurityAuditor", "4.1.3", strReportName, strExportPath, mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), Not mGlob.GB_FullVersion, 10, strSMTPServer, strFromAddress)
             If Not String.IsNullOrEmpty(strHostName) Then objMailer.AddReportHeader("Domain/Computer", strHostName)
-            If BackEndDatabase = 0 Or blnFromMDB Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Or blnFromMDB Then
                 Return objMailer.SendMailInScheduleModeUsingMDB(strToAddress, strSubject, strBody, strExportFormat, blnZip, strQuery, strDatabase, strExportPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", Nothing, mGlob.gstrLicenseType, False)
             End If
             Return objMailer.SendMailInScheduleMode(strToAddress, strSubject, strBody, strExportFormat, blnZip, strQuery, CurrentAuthMode, ADConnectionManager.GetSQLDBName(), SQLServerName, SQLServerUserName, SQLServerUserPassword, strExportPath, False, Nothing, "", Nothing, Nothing, Nothing, False, Nothing, "", "", mGlob.gstrLicenseType, False)

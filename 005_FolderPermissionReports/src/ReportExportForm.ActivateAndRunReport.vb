@@ -32,7 +32,7 @@ Partial Friend Class ReportExportForm
             HideCaret(txtStatus.Handle.ToInt32())
             HideCaret(txtFolderName.Handle.ToInt32())
 
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The ADO Open arguments 0 and 1 give a forward-only, read-only recordset. The
                 ' task rows can therefore be walked once, in order, and never written back. The
                 ' Access backend uses lcase; SQL Server uses LOWER and a prefixed table name.
@@ -68,7 +68,7 @@ Partial Friend Class ReportExportForm
 
             ElseIf _folderPath = "Security Vulnerabilities" Then
 
-                If DataAccessHelper.BackEndDatabase = 1 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This stamp is used in the task's SQL table names. It is an 8-digit date
                     ' followed by six time digits, such as a yyyyMMdd value then 020509. The "hh"
                     ' part is the 12-hour hour.
@@ -82,7 +82,7 @@ Partial Friend Class ReportExportForm
             ElseIf _exportCount = 1 Then
                 ' The SQL export stamp is set only on the SQL Server backend, before any export
                 ' routine runs.
-                If DataAccessHelper.BackEndDatabase = 1 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     _dataHandler.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim & Format(TimeOfDay, "hhmmss")
                     DataAccessHelper.SQLExportTimeStamp = Date.Now.ToString()
                 End If
@@ -91,7 +91,7 @@ Partial Friend Class ReportExportForm
 
             ElseIf _exportCount = 2 Then
 
-                If DataAccessHelper.BackEndDatabase = 1 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     _dataHandler.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim & Format(TimeOfDay, "hhmmss")
                     DataAccessHelper.SQLExportTimeStamp = Date.Now.ToString()
                 End If
@@ -178,7 +178,7 @@ Partial Friend Class ReportExportForm
 
                     Await LoadScheduledTaskAsync(_reportSource("Email").value, _reportSource("Email Format").value, _reportSource("To Address").value, _reportSource("From Address").value, _reportSource("Mail Subject").value, _reportSource("Mail Body").value, _reportSource("SMTP Server").value, _reportSource("Is Zip").value)
 
-                    If DataAccessHelper.BackEndDatabase = 0 Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' On the Access backend, the temporary .ark databases are deleted from the
                         ' export folder once the report is done. Kill raises an error when no file
                         ' matches. The catch then logs it, and the end-time lines below are not
@@ -272,7 +272,7 @@ Partial Friend Class ReportExportForm
 
             ' The Access backend checks the base Reports database and then numbered instances 1 to
             ' 12.
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _dataHandler.CheckDb("Reports")
                 For X As Integer = 1 To 12
                     _dataHandler.CheckDbWithCount("Reports", X)
@@ -301,7 +301,7 @@ Partial Friend Class ReportExportForm
             txtStatus.Text = "Collecting report..."
             Refresh()
 
-            Await RunReportAsync(_reportSource("Report Name").Value, _taskName, IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp, strEmail, strEmailFormat, strToAddress, strFromAddress, strMailSubject, strMailBody, strSmtpServer, strIsZip, _reportSource("Export").value)
+            Await RunReportAsync(_reportSource("Report Name").Value, _taskName, IIf(DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp, strEmail, strEmailFormat, strToAddress, strFromAddress, strMailSubject, strMailBody, strSmtpServer, strIsZip, _reportSource("Export").value)
 
             _progressControl.Increment()
 
@@ -468,7 +468,7 @@ Partial Friend Class ReportExportForm
                 GoTo Jump
             End If
 
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _dataHandler.CheckDb("Reports")
             Else
                 _dataHandler.CheckScheduleSQLDB("Reports", _dataHandler.Gstr_TableTimeStamp, _taskName)
@@ -515,7 +515,7 @@ Partial Friend Class ReportExportForm
 
             ' The include-error option is stored as "True" in the Access backend and as "-1" in
             ' the SQL Server backend.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 IncludeError = IIf(strIncludeError = "True", True, False)
             Else
                 IncludeError = IIf(strIncludeError = "-1", True, False)
@@ -548,11 +548,11 @@ Partial Friend Class ReportExportForm
             ' email loops read this list by the same index as their folder lists, so the two must
             ' stay aligned entry for entry.
             If ReportType = "Report219" Then
-                LoadFolderPaths(vecFormulaReports, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
+                LoadFolderPaths(vecFormulaReports, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
 
                 For Each varFormula As String In vecFormulaReports
                     If varFormula IsNot Nothing Then
-                        ReadFolderContacts(strFormulaFilePath, strFormulaLeafFolder, strFormulaEndIndex, varFormula, ReportType, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strFormulaStartIndex)
+                        ReadFolderContacts(strFormulaFilePath, strFormulaLeafFolder, strFormulaEndIndex, varFormula, ReportType, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strFormulaStartIndex)
 
                         If Not String.IsNullOrEmpty(strFormulaFilePath) Then
                             vecFormulaReportFilePath.Add(strFormulaFilePath)
@@ -562,7 +562,7 @@ Partial Friend Class ReportExportForm
             End If
 
             Dim DBName As String
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBName = _dataHandler.DbName("Reports")
             Else
                 DBName = _dataHandler.SingleSQLDbName("Reports")
@@ -650,12 +650,12 @@ Partial Friend Class ReportExportForm
                     End If
 
                     If strExport = "Y" Then
-                        LoadFolderPaths(lstExportFolders, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
+                        LoadFolderPaths(lstExportFolders, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
 
-                        If DataAccessHelper.BackEndDatabase = 0 Then
+                        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             For Each strFolder As String In lstExportFolders
                                 If strFolder IsNot Nothing Then
-                                    ReadFolderContacts(strExportFilePath, strExportLeafFolder, strExportEndIndex, strFolder, ReportType, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strExportStartIndex)
+                                    ReadFolderContacts(strExportFilePath, strExportLeafFolder, strExportEndIndex, strFolder, ReportType, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strExportStartIndex)
 
                                     If strExportFormat <> "SQL" Then
                                         objExporter = New ScheduleExporter("NTFS Security Auditor", "NTFSSecurityAuditor", "4.1.3", _dataHandler.Gstr_ExportPath, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), bEvaluation, ReportName & " " & strExportStartIndex & " " & strExportEndIndex & " " & strExportLeafFolder, Now.ToString(), strExportFormat, objReportsExportInfo, objReportHeaderInfo, DataAccessHelper.lngTotalUnits, arrstr.Count(), NTFSSecurityManagementSuiteCommon.mGlob.gstrLicenseType)
@@ -692,7 +692,7 @@ Partial Friend Class ReportExportForm
                             Next
                         End If
 
-                        If strEmail = "Y" AndAlso DataAccessHelper.BackEndDatabase = 0 Then
+                        If strEmail = "Y" AndAlso DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                             txtStatus.Text = "Emailing report..."
                             Refresh()
@@ -751,7 +751,7 @@ Partial Friend Class ReportExportForm
 
                 _progressControl.Increment()
 
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     For Each strRelFilePath As String In IO.Directory.GetFiles(DataAccessHelper.ReportExportFolderPath(""), "NTFSSABR*")
                         sSQL_TblTaskInfo = ""
 
@@ -818,7 +818,7 @@ Partial Friend Class ReportExportForm
             End If
 
             If ReportType = "Report219" Then
-                If DataAccessHelper.BackEndDatabase = 1 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If strExport = "Y" Or strEmail = "Y" Then
                         Dim strBackEndPath As String = String.Empty
                         Dim strLeafFolderName As String = String.Empty
@@ -834,13 +834,13 @@ Partial Friend Class ReportExportForm
                             Dim Sql_conn_Servercopy As SqlClient.SqlConnection = New SqlClient.SqlConnection
                             Dim objConnectionEvalCustom As SqlClient.SqlConnection = New SqlClient.SqlConnection
 
-                            LoadFolderPaths(vecMailBodyQueryCustom, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
+                            LoadFolderPaths(vecMailBodyQueryCustom, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName)
 
                             If strExportFormat = "SQL" Then
                                 For Each strMailBodyQueryCustom As String In vecMailBodyQueryCustom
                                     If strMailBodyQueryCustom IsNot Nothing Then
 
-                                        ReadFolderContacts(strBackEndPath, strLeafFolderName, strEndIndex, strMailBodyQueryCustom, ReportType, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strStartIndex)
+                                        ReadFolderContacts(strBackEndPath, strLeafFolderName, strEndIndex, strMailBodyQueryCustom, ReportType, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strStartIndex)
 
                                         ' Two connections are opened for each folder. Export
                                         ' happens only when the first is open, and both are
@@ -905,7 +905,7 @@ Partial Friend Class ReportExportForm
 
                                 For Each custom_str As String In vecMailBodyQueryCustom
                                     If custom_str IsNot Nothing Then
-                                        ReadFolderContacts(strBackEndPath, strLeafFolderName, strEndIndex, custom_str, ReportType, IIf(ADConnectionManager.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strStartIndex)
+                                        ReadFolderContacts(strBackEndPath, strLeafFolderName, strEndIndex, custom_str, ReportType, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), strTableName, strStartIndex)
 
                                         If strExportFormat <> "SQL" Then
                                             objExporter = New ScheduleExporter("NTFS Security Auditor", "NTFSSecurityAuditor", "4.1.3", _dataHandler.Gstr_ExportPath, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), bEvaluation, ReportName & " " & strStartIndex & " " & strEndIndex & " " & strLeafFolderName, Now.ToString(), strExportFormat, objReportsExportInfo, objReportHeaderInfo, DataAccessHelper.lngTotalUnits, arrstr.Count(), NTFSSecurityManagementSuiteCommon.mGlob.gstrLicenseType)
@@ -964,7 +964,7 @@ Partial Friend Class ReportExportForm
                     End If
                 End If
 
-            ElseIf DataAccessHelper.BackEndDatabase = 1 Then
+            ElseIf DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 If strExport = "Y" Then
                     _sqlExporter = New SQLExportInfo

@@ -38,7 +38,7 @@ Partial Friend Class ReportExportForm
         End If
         Dim obj_DataHandler As DataHandler = _dataHandler
         obj_DataHandler.GFrm.ReportGrid.ColumnCount = 0
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             drSchedule = CreateObject("ADODB.RecordSet")
             drSchedule.CursorLocation = 3
             ' TaskName matching ignores case because both sides are lowercased. Cursor 3 is
@@ -69,7 +69,7 @@ Partial Friend Class ReportExportForm
                     obj_DataHandler.GStr_Domain = ""
                 End If
             End If
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 obj_DataHandler.CheckDb(".")
             Else
                 obj_DataHandler.CheckScheduleSQLDB(".", obj_DataHandler.Gstr_TableTimeStamp, "")
@@ -97,7 +97,7 @@ Partial Friend Class ReportExportForm
             ElseIf obj_DataHandler.GStr_Resource = "Domains" And (obj_DataHandler.GStr_Tab = "Domains-Summary" Or obj_DataHandler.GStr_Tab = "Domains-Shares" Or obj_DataHandler.GStr_Tab = "Domains-Applications") Then
                 Dim rtnVal As Int16 = 0
                 rtnVal = GetScanOption(obj_DataHandler.GStr_Domain, obj_DataHandler.GStr_Tab, _taskName)
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' When GetScanOption returns 1, the stored host list for this domain is
                     ' deleted and saved again before Collect receives that option.
                     If rtnVal = 1 Then

@@ -13,7 +13,7 @@ Partial Class ReportExportForm
 
         ' A back end of 0 means local Jet files. Any other value uses SQL Server, where table
         ' names carry a prefix.
-        If (DataAccessHelper.BackEndDatabase = 0) Then
+        If (DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             infoConnection = CreateObject("ADODB.Connection")
             reportsConnection = CreateObject("ADODB.Connection")
             criteriaRecordset = CreateObject("ADODB.Recordset")
@@ -24,7 +24,7 @@ Partial Class ReportExportForm
         End If
 
         If infoConnection.State Then
-            If (DataAccessHelper.BackEndDatabase = 0) Then
+            If (DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ' Cursor type 0 and lock type 1 open a forward-only, read-only recordset, which is
                 ' enough for a single pass.
                 criteriaRecordset.Open("Select * from tblCriteria1 where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
@@ -60,7 +60,7 @@ Partial Class ReportExportForm
         Dim criteriaRecordset As Object = Nothing
         Dim detail As String = ""
 
-        If (DataAccessHelper.BackEndDatabase = 0) Then
+        If (DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             infoConnection = CreateObject("ADODB.Connection")
             reportsConnection = CreateObject("ADODB.Connection")
             criteriaRecordset = CreateObject("ADODB.Recordset")
@@ -74,7 +74,7 @@ Partial Class ReportExportForm
             ' Takes the number from a name such as "Report150". A name that leaves non-numeric
             ' text fails the conversion to Short.
             reportNumber = Replace(_reportSource("Report Name").value, "Report", "")
-            If (DataAccessHelper.BackEndDatabase = 0) Then
+            If (DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 criteriaRecordset.Open("Select * from tblCriteria2 where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value), infoConnection, 0, 1)
             Else
                 mGlob.OpenRecordsetEx(infoConnection, criteriaRecordset, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "InfotblCriteria2] where TaskName = " & mGlob.Quotes(_taskName) & " and ReportID = " & mGlob.Quotes(_reportSource("Report Name").value))

@@ -24,7 +24,7 @@ Partial Friend Class ReportExportForm
             ConRemove = Nothing
         End If
         ' The domain list is loaded only when tblDomains has no rows at all.
-        If Not RecordExists("Select * from tblDomains", IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports"))) Then
+        If Not RecordExists("Select * from tblDomains", IIf(DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports"))) Then
             Dim objarkinfo As Object
             objarkinfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             objarkinfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
@@ -51,7 +51,7 @@ errHandler:
         ' Stays False if any step below raises, such as opening the database or reading EOF on a
         ' recordset that was never opened.
         RecordExists = False
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConProgrammersGroups = CreateObject("ADODB.Connection")
             ConRecordset = CreateObject("ADODB.Recordset")
             ConProgrammersGroups.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & MstrDbName)
@@ -65,12 +65,12 @@ errHandler:
 ' Reached on success and on error alike, so the recordset and connection are always released
 ' through the helper for the active back end.
 errHandler:
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mGlob.CloseRecordset(ConRecordset, True)
         Else
             mGlob.CloseRecordsetEx(ConRecordset)
         End If
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mGlob.CloseConnection(ConProgrammersGroups)
         Else
             mGlob.CloseDBConnectionEx(ConProgrammersGroups)
@@ -141,7 +141,7 @@ errHandler:
         StrTableName = String.Empty
         ' Does nothing unless both the domain and the database name are non-empty.
         If (Not mGlob.ISEmpty(StrDName)) And (Not mGlob.ISEmpty(DBName)) Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConRecordHostLists = CreateObject("ADODB.Connection")
                 ConNTFSSAInfo = CreateObject("ADODB.Connection")
                 ConHostLists = CreateObject("ADODB.Recordset")
@@ -159,7 +159,7 @@ errHandler:
                 End If
             End If
             If ConRecordHostLists.State Then
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Both sides are lowercased, so task and domain names match regardless of
                     ' case.
                     ConHostLists.Open("Select * from tblDomainSummaryHostsList where lcase(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and lcase([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)), ConRecordHostLists, 0, 1)
@@ -206,14 +206,14 @@ ErrHandler:
     Private Function GetScanOption(ByRef StrDName As String, ByRef ReportTitle As String, ByVal DBName As String) As Short
         Dim ConRecordHostLists As Object = Nothing
         Dim ConHostListsRS As Object = Nothing
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ConRecordHostLists = CreateObject("ADODB.Connection")
             ConRecordHostLists.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
         Else
             mGlob.OpenDBConnectionEx(ConRecordHostLists, ADConnectionManager.GetSQLDBName())
         End If
         If ConRecordHostLists.State Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ConHostListsRS = CreateObject("ADODB.Recordset")
                 ConHostListsRS.Open("Select * from tblDomainScanOption Where lcase(TaskName) = " & LCase(mGlob.Quotes(_taskName)) & " and lcase([Domain Name]) = " & mGlob.Quotes(LCase(StrDName)) & " and lcase([Report Name]) = " & mGlob.Quotes(ReportTitle), ConRecordHostLists, 0, 1)
             Else

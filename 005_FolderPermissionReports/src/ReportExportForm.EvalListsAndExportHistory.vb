@@ -121,10 +121,10 @@ ErrHand:
 L0:
         ' The recordset and connection are closed only when BackEndDatabase is 0. With any other
         ' backend they are left as they are.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseRecordset(L_RecordSet, True)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseConnection(L_AccessConnection)
         End If
         Exit Function
@@ -165,10 +165,10 @@ ErrHand:
             End If
         End If
 L0:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseRecordset(L_RecordSet, True)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call CloseConnection(L_AccessConnection)
         End If
         Exit Function

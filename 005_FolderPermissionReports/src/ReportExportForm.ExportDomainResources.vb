@@ -22,7 +22,7 @@ Partial Friend Class ReportExportForm
         Dim vnt_RetDomainArray As Object = Nothing
         Dim vntOU As Object = Nothing
         lstr_ComputerList = String.Empty
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Check whether All Tables Exist or Copy from the Main DB
             _dataHandler.CheckDb(gstr_Resource)
         Else
@@ -40,7 +40,7 @@ Partial Friend Class ReportExportForm
                     ' Reset per domain so an existing computer list counts as success. A domain is
                     ' skipped and logged only when its list is missing and saving it fails.
                     profileflg = True
-                    If DataAccessHelper.BackEndDatabase = 1 Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ' On the SQL backend the table name carries the schedule timestamp after
                         ' the table-name prefix. Other backends use the plain table.
                         lstr_ComputerList = "[" & ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblProfileComputerList]"
@@ -245,7 +245,7 @@ ErrHandle:
 
         ' On the Access backend the ADODB connection and recordset are created here. The SQL path
         ' passes them uninitialised to the Ex helpers.
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lConnection = CreateObject("ADODB.Connection")
             lRecordset = CreateObject("ADODB.Recordset")
             lbln_Connected = mGlob.OpenConnection(lConnection, gstrmain_profile)

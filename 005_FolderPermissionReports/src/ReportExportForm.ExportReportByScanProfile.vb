@@ -58,7 +58,7 @@ Partial Friend Class ReportExportForm
         With _dataHandler
             .GFrm.ReportGrid.ColumnCount = 0
             .GStr_Resource = "Reports"
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 .CheckDb(".")
                 configConn = CreateObject("ADODB.Connection")
                 configConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
@@ -71,7 +71,7 @@ Partial Friend Class ReportExportForm
             configConn.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblReportConfig] where TaskName = " & Quotes(_taskName))
             CopyCriteria1()
             CopyCriteria2()
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 scheduleRst = CreateObject("ADODB.RecordSet")
                 scheduleRst.CursorLocation = 3
                 scheduleRst.Open("Select * from tblSchedules" & " Where lcase(TaskName)=" & Quotes(LCase(_taskName)) & " And  [STab]=" & Quotes(_reportSource("Report Name").value), _connection, 2, 3)
@@ -98,10 +98,10 @@ Partial Friend Class ReportExportForm
                 ' current length of serverList and domainList.
                 _reportRows = 0
                 _pageIndex = 0
-                PrepareBuiltinReportData(IIf(BackEndDatabase = 0, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), _reportSource("Report Name").value, inputSource, profileName, computerListOption)
+                PrepareBuiltinReportData(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName("Reports"), _dataHandler.SingleSQLDbName("Reports")), _reportSource("Report Name").value, inputSource, profileName, computerListOption)
                 connOpened = False
                 rstOpened = False
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     profileConn = CreateObject("ADODB.Connection")
                     profileRst = CreateObject("ADODB.Recordset")
                     connOpened = OpenConnection(profileConn, _dataHandler.DbName("Reports"))
@@ -109,7 +109,7 @@ Partial Friend Class ReportExportForm
                     connOpened = OpenDBConnectionEx(profileConn, _dataHandler.SingleSQLDbName("Reports"))
                 End If
                 If connOpened Then
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rstOpened = OpenRecordSet(profileRst, "SELECT * FROM [tblProfileComputerList] WHERE [Profile Name] = " & Quotes(profileName), profileConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer)
                     Else
                         rstOpened = OpenRecordsetEx(profileConn, profileRst, "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTimeStamp & "tblProfileComputerList] WHERE [Profile Name] = " & Quotes(profileName))
@@ -159,7 +159,7 @@ Partial Friend Class ReportExportForm
             criteriaRequired = gobj_Reports.IsCriteriaRequiredToCollect(_reportSource("Report Name").value)
             If criteriaRequired Then
                 criteriaCount = 0
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     criteriaRst = CreateObject("ADODB.Recordset")
                     criteriaRst.Open("Select Criteria2 from tblCriteria2 where TaskName =" & Quotes(_taskName) & " and ReportID = " & Quotes(_reportSource("Report Name").value), _connection, 2, 3)
                 Else
@@ -234,7 +234,7 @@ Partial Friend Class ReportExportForm
             reportQuery = gobj_Reports.QueryWithoutReportFilter + Space(1) & gobj_Reports.GroupBy & gobj_Reports.OrderBy
             ' The grid header is kept in _logFilePath and later passed to SendPowerMail.
             _logFilePath = gobj_Reports.GetGridHeader
-            FillDGrid(.GGrid, reportQuery, IIf(BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), gobj_Reports.GetGridHeader, False, True)
+            FillDGrid(.GGrid, reportQuery, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), gobj_Reports.GetGridHeader, False, True)
             .GStr_Tab = gobj_Reports.GetReportName(_reportSource("Report Name").value)
             If _reportSource("Export").value = "Y" Then
                 ' serverName comes from the last criteria row processed. It stays empty when the
@@ -246,7 +246,7 @@ Partial Friend Class ReportExportForm
                     exportServer = Mid(serverName, InStr(serverName, "\") + 1)
                 End If
                 exportDbName = String.Empty
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     exportDbName = .DbName(".")
                 Else
                     exportDbName = .SingleSQLDbName(".")
@@ -268,7 +268,7 @@ Partial Friend Class ReportExportForm
                     attach = False
                 End If
                 mailDbName = String.Empty
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mailDbName = .DbName(".")
                 Else
                     mailDbName = .SingleSQLDbName(".")

@@ -62,7 +62,7 @@ Partial Friend Class ReportExportForm
             ReportName = Mid(strReportName, 1, InStr(strReportName, "-") - 1).Trim()
             ReportTaskName = Mid(strReportName, InStr(strReportName, "-") + 1).Trim()
 
-            If DataAccessHelper.BackEndDatabase = 1 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportName = "Domains" Then
                     ' Domains tables get the "STDDOMREP" prefix in front of the yyyyMMdd plus
                     ' hhmmss stamp. Other reports use the bare stamp. This only applies when
@@ -119,7 +119,7 @@ Partial Friend Class ReportExportForm
 
             DHObj.Gstr_ExportFormat = _reportSource("Export Format").value
 
-            intReadHidden = DataAccessHelper.GetReportHostInputOption(IIf(DataAccessHelper.BackEndDatabase = 0,
+            intReadHidden = DataAccessHelper.GetReportHostInputOption(IIf(DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess,
                                                           mGlob.CurrentPath("NTFSSAInfo.src", True), ADConnectionManager.GetSQLDBName()),
                                                           _reportSource("Report Name").value,
                                                           _taskName,
@@ -138,7 +138,7 @@ Partial Friend Class ReportExportForm
                                 _printerName,
                                 ReportName,
                                 Nothing,
-                                IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
+                                IIf(DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
                                 _reportSource("Email").value,
                                 _reportSource("Email Format").value,
                                 _reportSource("To Address").value,
@@ -150,7 +150,7 @@ Partial Friend Class ReportExportForm
 
             ElseIf intReadHidden = mVariables.ReportHostInputOptionEnum.HostInputOptionFromScanProfile Then
 
-                ProcessDomainComputers(IIf(DataAccessHelper.BackEndDatabase = 0, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
+                ProcessDomainComputers(IIf(DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess, _dataHandler.DbName(ReportName), _dataHandler.SingleSQLDbName(ReportName)),
                                        ReportName,
                                        _reportSource("Report Name").value,
                                        strReportName,

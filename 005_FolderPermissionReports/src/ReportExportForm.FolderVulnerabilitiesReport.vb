@@ -162,7 +162,7 @@ Partial Friend Class ReportExportForm
         If PrepareSharedFoldersList(strScanPath, strPermissionsReportPath, strServer, varSharedFoldersList, strTimeWait) = True Then
             ' BackEndDatabase 0 uses the local database path and 1 uses SQL Server. Any other
             ' value only runs CheckScheduleSQLDB here, and neither export block below runs.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _dataHandler.CheckDb("Vulnerabilities")
             Else
                 _dataHandler.CheckScheduleSQLDB("Vulnerabilities", _dataHandler.Gstr_TableTimeStamp, _taskName)
@@ -201,7 +201,7 @@ Partial Friend Class ReportExportForm
             Dim isIncludeErrorDetails As Boolean = False
             ' The error-details flag is stored as "True" for the local backend and "-1" for SQL
             ' Server. Any other text means off.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 isIncludeErrorDetails = IIf(StrLoc = "True", True, False)
             Else
                 isIncludeErrorDetails = IIf(StrLoc = "-1", True, False)
@@ -222,7 +222,7 @@ Partial Friend Class ReportExportForm
 
             EnumeratedSharedFoldersList = Permreports.varEnumeratedSharedFoldersList
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 sMDBName = _dataHandler.DbName("Vulnerabilities")
             Else
                 sMDBName = _dataHandler.SingleSQLDbName("Vulnerabilities")
@@ -319,7 +319,7 @@ Partial Friend Class ReportExportForm
             ' Progress steps here and after the local export, plus one more at the end of the SQL
             ' branch only.
             _progressControl.Increment()
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 Dim ExcelFName As String
                 ' Every NTFSSASV* file in the export folder gets the queries of all folders. If
@@ -381,7 +381,7 @@ Partial Friend Class ReportExportForm
             End If
             _progressControl.Increment()
 
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Dim strSQLCom As String
                 If strIsExportReport = "Y" Then
                     _sqlExporter = New SQLExportInfo

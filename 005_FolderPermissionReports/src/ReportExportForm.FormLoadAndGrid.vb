@@ -60,13 +60,13 @@ Partial Friend Class ReportExportForm
             ' Only the exact result "MDB" selects Access (0); any other non-empty result selects
             ' SQL Server (1).
             If SQLResult = "MDB" Then
-                DataAccessHelper.BackEndDatabase = 0
+                DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess
             Else
-                DataAccessHelper.BackEndDatabase = 1 ' SQL
+                DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer ' SQL
             End If
         End If
-        If DataAccessHelper.BackEndDatabase = 1 Then ' SQL database backup
-            ADConnectionManager.BackEndDatabase = 1
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' SQL database backup
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             If GBool_CDConfig Then
                 ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB
             Else
@@ -85,7 +85,7 @@ Partial Friend Class ReportExportForm
 
         End If
 
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Len(Dir(mGlob.CurrentPath("NTFSSAInfo.src", True))) = 0 Then
                 DataAccessHelper.WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True), 0, "Could not find the Schedule information database.", "Schedule", "form_load", Nothing)
                 _isCancelled = False
@@ -104,14 +104,14 @@ Partial Friend Class ReportExportForm
         ADConnectionManager.SQLServerUserPassword = DataAccessHelper.SQLServerUserPassword
         ADConnectionManager.CurrentAuthMode = DataAccessHelper.CurrentAuthMode
 
-        If DataAccessHelper.BackEndDatabase = 1 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The schema choice made above feeds these names, so it has to be set before this
             ' point.
             mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             mGlob.TempDBNameforSQL = mGlob.GetTempDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
         End If
 
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Both sides are lowercased, so the task name matches regardless of case.
             If Not RecordExists("Select * from tblScheduleMain where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), mGlob.CurrentPath("NTFSSAInfo.src", True)) Then
                 End
@@ -121,7 +121,7 @@ Partial Friend Class ReportExportForm
                 End
             End If
         End If
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             _connection = CreateObject("ADODB.Connection")
             _reportSource = CreateObject("ADODB.Recordset")
             _connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
@@ -154,7 +154,7 @@ Partial Friend Class ReportExportForm
         ' Values 0 and 1 scale progress by schedule rows, 2 and 3 use a fixed range, and any other
         ' value leaves _progressControl unset.
         If _exportCount = 0 Or _exportCount = 1 Then ''Permission audit,Report
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 _reportSource.Open("Select * From tblSchedules Where lcase(TaskName) = " & mGlob.Quotes(LCase(_taskName)), _connection, 2, 3)
             Else
                 DataAccessHelper.OpenRecordsetEx_WithLocation(_connection, _reportSource, "Select * From [" & ADConnectionManager.GetSQLTablesName() & "InfotblSchedules] Where LOWER(TaskName) = " & mGlob.Quotes(LCase(_taskName)), mGlob.CursorLocationEnum.adUseClient)
@@ -222,7 +222,7 @@ Partial Friend Class ReportExportForm
         ARsPr = Nothing
 
 
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             AConPr = CreateObject("ADODB.Connection")
             ARsPr = CreateObject("ADODB.Recordset")
 

@@ -31,7 +31,7 @@ Partial Friend Class ReportExportForm
         Try
             ' BackEndDatabase 0 means the Jet OLE DB file at strDBPath. Any other value goes
             ' through the Ex helpers.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCon = CreateObject("ADODB.Connection")
                 objCon.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + strDBPath)
             Else
@@ -41,7 +41,7 @@ Partial Friend Class ReportExportForm
             ' A nonzero State means the connection opened. If it did not, the function returns
             ' False and strPath is left unchanged.
             If objCon.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRS = CreateObject("ADODB.Recordset")
                     ' 3 is adUseClient. A client cursor fetches every row, so RecordCount is known
                     ' before the loop.
@@ -203,7 +203,7 @@ Partial Friend Class ReportExportForm
                 'Ouverture une connexion à la base de données.
                 If OpenConnection(objCon, strDBPath) = True Then
                     ' 128 is adExecuteNoRecords, because CREATE TABLE returns no rows.
-                    objCon.execute(strSQLString, , 128S)
+                    objCon.execute(strSQLString, , adExecuteNoRecords)
 
                     'Open recordset for  table.
                     If OpenRecordSet(objRS, "SELECT * FROM [tblPermissions] WHERE 1=2", objCon, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseServer) = True Then
@@ -441,7 +441,7 @@ Partial Friend Class ReportExportForm
 
             ' Backend 0 uses the Jet file checked by CheckDb. Other backends use the schedule SQL
             ' check with the table timestamp loaded above.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Vérifie la base de données spécifiée ....
                 _dataHandler.CheckDb("Reports")
             Else
@@ -487,7 +487,7 @@ Partial Friend Class ReportExportForm
             'IncludeErrorDetails Property for NTFSAuditorManager.Reports Class
             Dim blnIncludeErrorDetails As Boolean = False
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ' The Jet option store holds the boolean as "True" and the other backends hold
                 ' "-1". Any other text counts as False.
                 blnIncludeErrorDetails = IIf(strIncludeErrorDetails = "True", True, False)
@@ -508,7 +508,7 @@ Partial Friend Class ReportExportForm
             objReports.Collect(strReportID, 0, False, Nothing, Nothing, Nothing, strPath, Nothing, Nothing, False, Nothing)
 
             'Récupérer le nom de table DB en fonction dépendant du choix de Backend(dbName ou SingleDBName)
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBTable = _dataHandler.DbName("Reports")
             Else
                 DBTable = _dataHandler.SingleSQLDbName("Reports")

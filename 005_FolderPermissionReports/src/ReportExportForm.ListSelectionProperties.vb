@@ -14,14 +14,14 @@ Partial Friend Class ReportExportForm
         Dim logFileName As String
 
         Try
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conn = CreateObject("ADODB.Connection")
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             Else
                 mGlob.OpenDBConnectionEx(conn, ADConnectionManager.GetSQLDBName)
             End If
             If conn.State Then
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     ' Cursor 0 and lock 1 are ADO forward-only and read-only, enough for a single
                     ' read.
@@ -133,7 +133,7 @@ Partial Friend Class ReportExportForm
         rsTask = CreateObject("ADODB.Recordset")
         Dim tablePrefix As String = String.Empty
         Try
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSSAInfo.src", True))
             reportsConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _dataHandler.DbName("Reports"))
         Else

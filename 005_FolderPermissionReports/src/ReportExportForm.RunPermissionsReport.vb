@@ -64,7 +64,7 @@ Partial Friend Class ReportExportForm
 
 		If PrepareSharedFoldersList(strCLIReportName, strSendEmail, strReportExportFolder, varArrSkippedFolderList, strExportType) Then
 			' check the connectivity to the database server
-			If BackEndDatabase = 0 Then
+			If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				Call _dataHandler.CheckDb("Reports")
 				For i As Integer = 1 To 9
 					Call _dataHandler.CheckDbWithCount("Reports", i)
@@ -108,7 +108,7 @@ Partial Friend Class ReportExportForm
 				objReports214.IncludefilesOwner = blnIncludeOwnerforF
 			End If
 			Dim blnIncludeErrorDetails As Boolean = False
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				blnIncludeErrorDetails = IIf(strIncludeErrorDetails = "True", True, False)
 			Else
 				blnIncludeErrorDetails = IIf(strIncludeErrorDetails = "-1", True, False)
@@ -146,7 +146,7 @@ ErrorHandler:
 		Dim lObj_Rs As Object
 		lObj_Conn = Nothing
 		lObj_Rs = Nothing
-		If BackEndDatabase = 0 Then
+		If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			lObj_Conn = CreateObject("ADODB.Connection")
 			lObj_Rs = CreateObject("ADODB.Recordset")
 			lObj_Conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DbFullPath)

@@ -26,7 +26,7 @@ Partial Friend Class ReportExportForm
         blnHideIdenticalPermissions = False
         ' Nothing is read when both the report ID and the task name are empty.
         If Not ISEmpty(strReportID) Or Not ISEmpty(strTaskName) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lcn_Conx = CreateObject("ADODB.Connection")
                 blnRetVal = OpenConnection(lcn_Conx, mGlob.CurrentPath("NTFSSAInfo.src", True))
                 ' For the Access store the table name is built without the resource name prefix.
@@ -48,7 +48,7 @@ Partial Friend Class ReportExportForm
                     End If
                 End If
                 strSQL = strSQL & strCriteria
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rcd_Aux = CreateObject("ADODB.Recordset")
                     blnIsAllOK = OpenRecordSet(rcd_Aux, strSQL, lcn_Conx, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseServer)
                 Else
@@ -86,13 +86,13 @@ Partial Friend Class ReportExportForm
                         blnIncludefilesOwner = IIf(rcd_Aux("Include Files").Value = "Y", True, False)
                     End If
                     ' The recordset is closed whether or not a row was found.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call CloseRecordset(rcd_Aux, True)
                     Else
                         Call CloseRecordsetEx(rcd_Aux)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(lcn_Conx)
                 Else
                     Call CloseDBConnectionEx(lcn_Conx)
@@ -103,14 +103,14 @@ Partial Friend Class ReportExportForm
 ' closed here.
 Hell:
         If Not rcd_Aux Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseRecordset(rcd_Aux, True)
             Else
                 Call CloseRecordsetEx(rcd_Aux)
             End If
         End If
         If Not lcn_Conx Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseConnection(lcn_Conx)
             Else
                 Call CloseDBConnectionEx(lcn_Conx)
@@ -159,7 +159,7 @@ ErrHandler:
         If PrepareSharedFoldersList(strReportName, strDBFullPath, strTaskName, aryTemp, strResName) Then
             ' DataAccessHelper's back end decides between the Access check and the SQL schedule
             ' check for Vulnerabilities.
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call _dataHandler.CheckDb("Vulnerabilities")
             Else
                 Call _dataHandler.CheckScheduleSQLDB("Vulnerabilities", _dataHandler.Gstr_TableTimeStamp, "")
@@ -187,7 +187,7 @@ ErrHandler:
             oReports.PermissionReportFolderProcessingTexbox_PowerExport = txtFolderName
 
             bIncludeErrors = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bIncludeErrors = IIf(CanIncludeErrors = "True", True, False)
             Else
                 bIncludeErrors = IIf(CanIncludeErrors = "-1", True, False)
@@ -231,7 +231,7 @@ ErrHandler:
             ' Back end 0 opens the file at strDBFullPath and queries an unprefixed table. Back end
             ' 1 uses the configured SQL database and prefixes the table with the tables name and
             ' StrResName. Any other value does nothing.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lcnDB = CreateObject("ADODB.Connection")
                 rstMailID = CreateObject("ADODB.Recordset")
 
@@ -254,7 +254,7 @@ ErrHandler:
                     Call CloseRecordset(rstMailID, True)
                 End If
                 Call CloseConnection(lcnDB)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 DBName = ADConnectionManager.GetSQLDBName()
                 If OpenDBConnectionEx(lcnDB, DBName) Then
 
@@ -280,14 +280,14 @@ ErrHandler:
             ' new values.
             mGlob.WriteToLog(Err.Number, Err.Description, "Schedule", "GetEmailforExport")
             If Not rstMailID Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseRecordset(rstMailID, True)
                 Else
                     Call CloseRecordsetEx(rstMailID)
                 End If
             End If
             If Not lcnDB Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseConnection(lcnDB)
                 Else
                     Call CloseDBConnectionEx(lcnDB)

@@ -25,7 +25,7 @@ Partial Friend Class ReportExportForm
         Dim rstInfoClone As Boolean = False
         Dim strCurPath As String
 
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strCurPath = "NTFSSAInfo.src"
             isSourceConnected = mGlob.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
             isTargetConnected = mGlob.OpenConnection(DBConnection1, _dataHandler.DbName("Vulnerabilities"))
@@ -79,25 +79,25 @@ Partial Friend Class ReportExportForm
                         ' The close helper must match the open helper used for this back end:
                         ' CloseRecordset with True for the file database, CloseRecordsetEx for SQL
                         ' Server.
-                        If DataAccessHelper.BackEndDatabase = 0 Then
+                        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             mGlob.CloseRecordset(rstInfo, True)
                         Else
                             mGlob.CloseRecordsetEx(rstInfo)
                         End If
                     End If
-                    If DataAccessHelper.BackEndDatabase = 0 Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mGlob.CloseRecordset(rtReport, True)
                     Else
                         mGlob.CloseRecordsetEx(rtReport)
                     End If
                 End If
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mGlob.CloseConnection(DBConnection1)
                 Else
                     mGlob.CloseDBConnectionEx(DBConnection1)
                 End If
             End If
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection)
@@ -106,7 +106,7 @@ Partial Friend Class ReportExportForm
         ' This cleanup runs on every path, including when a connection or recordset failed to
         ' open, so anything left assigned is still passed to a close helper.
         If rtReport IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(rstInfo, True)
             Else
                 mGlob.CloseRecordsetEx(rstInfo)
@@ -114,21 +114,21 @@ Partial Friend Class ReportExportForm
 
         End If
         If rstInfo IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(rtReport, True)
             Else
                 mGlob.CloseRecordsetEx(rtReport)
             End If
         End If
         If DBConnection IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If DBConnection1 IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection1)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection1)
@@ -158,7 +158,7 @@ Partial Friend Class ReportExportForm
         Dim rstInfoClone As Boolean = False
         Dim strCurPath As String
 
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strCurPath = "NTFSSAInfo.src"
             isSourceConnected = mGlob.OpenConnection(DBConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(strCurPath, True))
             ' The target here is the "Reports" database rather than "Vulnerabilities".
@@ -193,32 +193,32 @@ Partial Friend Class ReportExportForm
                             rstInfo.Update()
                             rtReport.MoveNext()
                         End While
-                        If DataAccessHelper.BackEndDatabase = 0 Then
+                        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             mGlob.CloseRecordset(rstInfo, True)
                         Else
                             mGlob.CloseRecordsetEx(rstInfo)
                         End If
                     End If
-                    If DataAccessHelper.BackEndDatabase = 0 Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mGlob.CloseRecordset(rtReport, True)
                     Else
                         mGlob.CloseRecordsetEx(rtReport)
                     End If
                 End If
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mGlob.CloseConnection(DBConnection1)
                 Else
                     mGlob.CloseDBConnectionEx(DBConnection1)
                 End If
             End If
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If rtReport IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(rstInfo, True)
             Else
                 mGlob.CloseRecordsetEx(rstInfo)
@@ -226,21 +226,21 @@ Partial Friend Class ReportExportForm
 
         End If
         If rstInfo IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(rtReport, True)
             Else
                 mGlob.CloseRecordsetEx(rtReport)
             End If
         End If
         If DBConnection IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection)
             End If
         End If
         If DBConnection1 IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(DBConnection1)
             Else
                 mGlob.CloseDBConnectionEx(DBConnection1)

@@ -122,7 +122,7 @@ Partial Friend Class ReportExportForm
         Try
             ' Only the SQL Server back end (1) has task tables, so with Access nothing is done and
             ' the function returns False.
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If OpenDBConnectionEx(Conn, strDatabase) Then
                     'Using this sql we are retriving user defined tables.
                     strSQL = "Select name from sys.objects where name like " & Quotes(NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & _dataHandler.Gstr_TableTaskName & _dataHandler.Gstr_TableTimeStamp & "%")
@@ -156,7 +156,7 @@ Partial Friend Class ReportExportForm
         Dim strSQL As String = String.Empty
 
         Try
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If OpenDBConnectionEx(Conn, strDatabase) Then
                     'Using this sql we are retriving user defined tables.
                     strSQL = "Select name from sys.objects where name like " & Quotes(_dataHandler.Gstr_TableTimeStamp & "%")
@@ -201,7 +201,7 @@ Partial Friend Class ReportExportForm
 
         If Not ISEmpty(strReportID) Or Not ISEmpty(strTaskName) Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnectionObject = VB.CreateObject("ADODB.Connection")
                 blnRetVal = OpenConnection(objConnectionObject, strDBFullPath)
                 ' The Access back end has no per-resource table prefix, so the name is cleared
@@ -229,7 +229,7 @@ Partial Friend Class ReportExportForm
 
                 strSQL = strSQL & strASQL
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     recordset = VB.CreateObject("ADODB.Recordset")
                     blnRetVal = OpenRecordSet(recordset, strSQL, objConnectionObject, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseServer)
@@ -278,7 +278,7 @@ Partial Friend Class ReportExportForm
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         bln = True
                         CloseRecordset(recordset, bln)
                     Else
@@ -287,7 +287,7 @@ Partial Friend Class ReportExportForm
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnectionObject)
                 Else
                     CloseDBConnectionEx(objConnectionObject)
@@ -299,7 +299,7 @@ Partial Friend Class ReportExportForm
 
 L0:     If recordset IsNot Nothing Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bln = True
                 CloseRecordset(recordset, bln)
             Else
@@ -309,7 +309,7 @@ L0:     If recordset IsNot Nothing Then
         End If
 
         If objConnectionObject IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnectionObject)
             Else
                 CloseDBConnectionEx(objConnectionObject)

@@ -33,7 +33,7 @@ Partial Class ReportExportForm
         ' Connect, open and close calls must come from the family that matches BackEndDatabase. A
         ' value of 0 uses OpenConnection/OpenRecordSet/CloseRecordset, and any other value uses
         ' the ...Ex calls.
-        If DataAccessHelper.BackEndDatabase = 0 Then
+        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             isSourceConnected = mGlob.OpenConnection(sourceConnection, CurrentPath("NTFSSAInfo.src", True))
             isTargetConnected = mGlob.OpenConnection(targetConnection, _dataHandler.DbName("Reports"))
 
@@ -101,14 +101,14 @@ Partial Class ReportExportForm
                             targetRecordset.Update()
                             sourceRecordset.MoveNext()
                         End While
-                        If DataAccessHelper.BackEndDatabase = 0 Then
+                        If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             mGlob.CloseRecordset(targetRecordset, True)
                         Else
                             mGlob.CloseRecordsetEx(targetRecordset)
                         End If
                     End If
 
-                    If DataAccessHelper.BackEndDatabase = 0 Then
+                    If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         mGlob.CloseRecordset(sourceRecordset, True)
                     Else
                         mGlob.CloseRecordsetEx(sourceRecordset)
@@ -116,14 +116,14 @@ Partial Class ReportExportForm
                 End If
 
                 ' The target connection is closed here only when both connections opened.
-                If DataAccessHelper.BackEndDatabase = 0 Then
+                If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mGlob.CloseConnection(targetConnection)
                 Else
                     mGlob.CloseDBConnectionEx(targetConnection)
                 End If
             End If
 
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(sourceConnection)
             Else
                 mGlob.CloseDBConnectionEx(sourceConnection)
@@ -131,7 +131,7 @@ Partial Class ReportExportForm
         End If
 
         If sourceRecordset IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(targetRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(targetRecordset)
@@ -139,7 +139,7 @@ Partial Class ReportExportForm
         End If
 
         If targetRecordset IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(sourceRecordset, True)
             Else
                 mGlob.CloseRecordsetEx(sourceRecordset)
@@ -149,7 +149,7 @@ Partial Class ReportExportForm
         ' This pass runs regardless of the nested closes above, so a connection may receive a
         ' second close call.
         If sourceConnection IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(sourceConnection)
             Else
                 mGlob.CloseDBConnectionEx(sourceConnection)
@@ -157,7 +157,7 @@ Partial Class ReportExportForm
         End If
 
         If targetConnection IsNot Nothing Then
-            If DataAccessHelper.BackEndDatabase = 0 Then
+            If DataAccessHelper.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(targetConnection)
             Else
                 mGlob.CloseDBConnectionEx(targetConnection)

@@ -75,13 +75,13 @@ Partial Public Class DataHandler
         Dim strPrefix As String = ADConnectionManager.GetSQLTablesName() & TimeStampName
         Try
             If Not IsTableExist(ObjSqlConnection, strPrefix & "tblError") Then
-                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , adExecuteNoRecords)
             End If
             If Not IsTableExist(ObjSqlConnection, strPrefix & "tblStatus") Then
-                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , adExecuteNoRecords)
             End If
             If Not IsTableExist(ObjSqlConnection, strPrefix & "tblComparison") Then
-                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblComparison] (Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & strPrefix & "tblComparison] (Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , adExecuteNoRecords)
             End If
         Catch e As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "MakeDefaultScheduleSQLTables")

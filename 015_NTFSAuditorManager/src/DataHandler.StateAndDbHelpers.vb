@@ -195,9 +195,9 @@ ErrorMessage:
 
     ''' <summary>The tables every module file carries: errors, status and comparison.</summary>
     Public Sub MakeDefaultTables(ByRef AObj_Cn As Object)
-        AObj_Cn.execute("Create Table [tblError] (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , CShort(128))
-        AObj_Cn.execute("Create Table [tblStatus] (Src Text(255), ReportName Text(255), ReportStatus Text(2),[ReportDate] Text(100))", , CShort(128))
-        AObj_Cn.execute("Create Table [tblComparison] (Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , CShort(128))
+        AObj_Cn.execute("Create Table [tblError] (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)", , adExecuteNoRecords)
+        AObj_Cn.execute("Create Table [tblStatus] (Src Text(255), ReportName Text(255), ReportStatus Text(2),[ReportDate] Text(100))", , adExecuteNoRecords)
+        AObj_Cn.execute("Create Table [tblComparison] (Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)", , adExecuteNoRecords)
     End Sub
 
     ''' <summary>True when the Access file holds the table.</summary>
@@ -338,8 +338,8 @@ ErrorMessage:
         Dim lConnection As Object = Nothing
         Try
             If Not mGlob.OpenConnection(lConnection, strDataBasePath) Then Exit Sub
-            If Not TableExists(strDataBasePath, "tblCriteria1") Then lConnection.execute("Create table tblCriteria1 (TaskName Text(255), ReportID Text(50), [Criteria1] Text (255))", , 128S)
-            If Not TableExists(strDataBasePath, "tblCriteria2") Then lConnection.execute("Create table tblCriteria2 (TaskName Text(255), ReportID Text(50), [Criteria2] Text (255))", , 128S)
+            If Not TableExists(strDataBasePath, "tblCriteria1") Then lConnection.execute("Create table tblCriteria1 (TaskName Text(255), ReportID Text(50), [Criteria1] Text (255))", , adExecuteNoRecords)
+            If Not TableExists(strDataBasePath, "tblCriteria2") Then lConnection.execute("Create table tblCriteria2 (TaskName Text(255), ReportID Text(50), [Criteria2] Text (255))", , adExecuteNoRecords)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, ex.Message, MODULE_NAME, "UpgradeCriteriaTable")
         Finally

@@ -159,7 +159,7 @@ Imports NTFSSecurityManagementSuiteCommon
         Get
             Select Case lobj_DataHandler.GStr_Tab
                 Case "Domains-Shares-Enum"
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         If lobj_DataHandler.Gstr_SelectedAccount.Count = 0 Then
                             ' Leaves out rows marked '[Admin Share]' and any share name containing
                             ' "$".
@@ -182,7 +182,7 @@ Imports NTFSSecurityManagementSuiteCommon
                 Case "Domains-Trust"
                     Str_FromClause = " From tblTrust Where [Domain Name]=" & Quotes(lobj_DataHandler.GStr_Domain)
                 Case "Domains-Shares", "Resources-Shares"
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Matches disk rows to security rows on domain, host/server and share
                         ' name. This case filters on GstrCustomDomainName, not GStr_Domain.
                         Str_FromClause = " From tblDisk, tblDiskSecurity Where tblDisk.[Domain Name]=" & Quotes(lobj_DataHandler.GstrCustomDomainName) & " And tblDisk.[Domain Name] = tblDiskSecurity.[Domain Name] And [Host Name] = [Server Name] And [Share Name]= [SecShareName]"
@@ -192,7 +192,7 @@ Imports NTFSSecurityManagementSuiteCommon
                 Case "Domains-Applications"
                     Str_FromClause = " From tblApplicationSummary where [Domain Name]=" & Quotes(lobj_DataHandler.GStr_Domain)
                 Case "Resources-Folders"
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' "Contents" reads tblFolders alone with no security join, which matches
                         ' the two-column Fields list for that option.
                         If (ListOption = "Contents") Then
@@ -210,7 +210,7 @@ Imports NTFSSecurityManagementSuiteCommon
                         End If
                     End If
                 Case "Resources-Files"
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Str_FromClause = " From tblFiles, tblFileSecurity Where tblFiles.[Host Name]=" & Quotes("\\" & lobj_DataHandler.GStr_Host) & " And tblFiles.[Host Name] = tblFileSecurity.[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
                     Else
                         Str_FromClause = " From [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblFiles],[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] Where [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name]=" & Quotes("\\" & lobj_DataHandler.GStr_Host) & " And [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblFiles].[Host Name] =[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName() & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity].[Host Name] And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]= [SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -292,7 +292,7 @@ Imports NTFSSecurityManagementSuiteCommon
                     lstr_Tables = astr_Temp.Clone
                 Case "Domains-Shares", "Resources-Shares"
                     ReDim lstr_Tables(2)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         lstr_Tables(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblDisk]"
                         lstr_Tables(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity]"
                         lstr_Tables(2) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblOther]"
@@ -303,7 +303,7 @@ Imports NTFSSecurityManagementSuiteCommon
                     End If
                 Case "Domains-Shares-Enum"
                     ReDim lstr_Tables(2)
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         lstr_Tables(0) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblDisk]"
                         lstr_Tables(1) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity]"
                         lstr_Tables(2) = "[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & lobj_DataHandler.Gstr_TableTimeStamp & "tblOther]"
@@ -435,9 +435,9 @@ Imports NTFSSecurityManagementSuiteCommon
             End If
 
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 AStr_Status = GetReportStatus(.GStr_Domain, .CollectionKey, .DbName("."), (lobj_DataHandler.GStr_Interactive = "Y"), .GetTableResName("."), GeneratedDate)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 AStr_Status = GetReportStatusWithTableName(.GStr_Domain, .CollectionKey, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), (lobj_DataHandler.GStr_Interactive = "Y"), "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError", "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
             End If
 
@@ -463,15 +463,15 @@ Imports NTFSSecurityManagementSuiteCommon
 ' status row. The status re-read after collection then reflects only this run.
 ContinueCollector:
             For lint_DummyCount = 0 To UBound(Tables)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap(Tables(lint_DummyCount), .DbName("."), "[Domain Name]=" & Quotes(.GStr_Domain))
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ZapSQLTable(Tables(lint_DummyCount), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "[Domain Name]=" & Quotes(.GStr_Domain))
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblStatus", .DbName("."), "Src=" & Quotes(.GStr_Domain) & " And ReportName=" & Quotes(.CollectionKey))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(.GStr_Domain) & " And ReportName=" & Quotes(.CollectionKey))
             End If
 
@@ -479,7 +479,7 @@ StartCollector:
             lobj_data = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             lobj_data.bstrInteractive = lobj_DataHandler.GStr_Interactive
             lobj_data.ErrorLogFileName = lobj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Each "where 1=2" query returns no rows but carries the table's columns. The
                 ' collector gets these empty recordsets to append to. All of them share lobj_CN,
                 ' which is closed last after collection, or at CloseCollector when an open fails.
@@ -509,14 +509,14 @@ StartCollector:
                 lobj_data.rsStatus = rsStatus
                 lobj_data.rsErrorInfo = rsErrorInfo
                 lobj_data.rsEnumeration = rsEnumeration
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lobj_data.IsMDB = True
             End If
 
             ' The collector writes through the recordsets given above when IsMDB is False. For
             ' Access, it gets only the database name.
             lobj_data.GetDomainDetails(.GStr_Domain, strUserName, strPassword, .CollectionKey, .DbName("."), AScanOption, strScanProfileName)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(lobj_RS)
                 CloseRecordsetEx(lobj_rs1)
                 CloseRecordsetEx(rsShareothers)
@@ -528,9 +528,9 @@ StartCollector:
 
             ' The status is read again so the caller sees the result of this run, not the one
             ' checked before.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 AStr_Status = GetReportStatus(.GStr_Domain, .CollectionKey, .DbName("."), (lobj_DataHandler.GStr_Interactive = "Y"), .GetTableResName("."), GeneratedDate)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 AStr_Status = GetReportStatusWithTableName(.GStr_Domain, .CollectionKey, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), (lobj_DataHandler.GStr_Interactive = "Y"), "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError", "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
             End If
 
@@ -542,7 +542,7 @@ errHandler:
         MsgBox(Err.Description, , "Domain - Collect")
 ' Releases the SQL recordsets and the connection left open by a failed open or an error.
 CloseCollector:
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             CloseRecordsetEx(lobj_RS)
             CloseRecordsetEx(lobj_rs1)
             CloseRecordsetEx(rsShareothers)
@@ -615,9 +615,9 @@ CloseCollector:
             End If
 
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 AStr_Status = GetReportStatus(.GstrCustomDomainName, .CollectionKey, .DbName("."), (lobj_DataHandler.GStr_Interactive = "Y"), .GetTableResName("."), GeneratedDate)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 AStr_Status = GetReportStatusWithTableName(.GstrCustomDomainName, .CollectionKey, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), (lobj_DataHandler.GStr_Interactive = "Y"), "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError", "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
             End If
 
@@ -644,15 +644,15 @@ CloseCollector:
 ' status row, so the next status read sees only this run.
 ContinueCollector:
             For lint_DummyCount = 0 To UBound(Tables)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap(Tables(lint_DummyCount), .DbName("."), "[Domain Name]=" & Quotes(.GstrCustomDomainName))
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ZapSQLTable(Tables(lint_DummyCount), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "[Domain Name]=" & Quotes(.GstrCustomDomainName))
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblStatus", .DbName("."), "Src=" & Quotes(.GstrCustomDomainName) & " And ReportName=" & Quotes(.CollectionKey))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "Src=" & Quotes(.GstrCustomDomainName) & " And ReportName=" & Quotes(.CollectionKey))
             End If
 
@@ -660,7 +660,7 @@ StartCollector:
             lobj_data = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             lobj_data.bstrInteractive = lobj_DataHandler.GStr_Interactive
             lobj_data.ErrorLogFileName = lobj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Each "where 1=2" query returns no rows but carries the table's columns, so the
                 ' collector can append to it. All of them share lobj_CN, which is closed after
                 ' GetDomainDetails, or at CloseCollector when an open fails.
@@ -690,7 +690,7 @@ StartCollector:
                 lobj_data.rsStatus = rsStatus
                 lobj_data.rsErrorInfo = rsErrorInfo
                 lobj_data.rsEnumeration = rsEnumeration
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lobj_data.IsMDB = True
             End If
 
@@ -699,7 +699,7 @@ StartCollector:
             NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetUserNamePasswordForDomain(.GstrCustomDomainName, strUserName, strPassword)
 
             lobj_data.GetDomainDetails(.GstrCustomDomainName, strUserName, strPassword, .CollectionKey, .DbName("."), AScanOption, strScanProfileName)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(lobj_RS)
                 CloseRecordsetEx(lobj_rs1)
                 CloseRecordsetEx(rsShareothers)
@@ -710,9 +710,9 @@ StartCollector:
             End If
 
             ' The status is read again so the caller sees the result of this run.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 AStr_Status = GetReportStatus(.GstrCustomDomainName, .CollectionKey, .DbName("."), (lobj_DataHandler.GStr_Interactive = "Y"), .GetTableResName("."), GeneratedDate)
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 AStr_Status = GetReportStatusWithTableName(.GstrCustomDomainName, .CollectionKey, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), (lobj_DataHandler.GStr_Interactive = "Y"), "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError", "" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus", GeneratedDate)
             End If
 
@@ -724,7 +724,7 @@ errHandler:
         MsgBox(Err.Description, , "Domain - Collect")
 ' Releases the SQL recordsets and the connection left open by a failed open or an error.
 CloseCollector:
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             CloseRecordsetEx(lobj_RS)
             CloseRecordsetEx(lobj_rs1)
             CloseRecordsetEx(rsShareothers)
@@ -903,10 +903,10 @@ CloseCollector:
             ' the dialog returns False.
             CollectFolders = True
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Str_DbName = .DbName(".")
 
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Str_DbName = .SingleSQLDbName(".")
             End If
 
@@ -915,7 +915,7 @@ CloseCollector:
             End If
             ' Each IIf picks plain Access names or prefixed SQL names. Both branches are evaluated
             ' before the call.
-            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), Str_DbName), lbln_Interactive, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, "tblError", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, "tblStatus", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
+            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), Str_DbName), lbln_Interactive, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblError", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblStatus", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
 
             If AStr_Status = "Error" Then
                 Exit Function
@@ -946,14 +946,14 @@ CloseCollector:
 ' row for this host and collection key.
 ContinueCollector1:
             For lintLoop = 0 To UBound(Deprecated_Tables)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap(Deprecated_Tables(lintLoop), Str_DbName, "[Host Name]=" & Quotes("\\" & .GStr_Host))
 
                 Else
                     ZapSQLTable(Deprecated_Tables(lintLoop), Str_DbName, "[Host Name]=" & Quotes("\\" & .GStr_Host))
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblStatus", .DbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
 
             Else
@@ -966,7 +966,7 @@ StartCollector1:
             lobj_data.bstrInteractive = lobj_DataHandler.GStr_Interactive
             lobj_data.ErrorLogFileName = lobj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' Each "where 1=2" query returns an empty recordset with the table's columns, for
                 ' the collector to append folder, security, status and error rows.
@@ -981,7 +981,7 @@ StartCollector1:
                 lobj_data.rsStatus = lobj_rsStatus
                 lobj_data.rsErrorInfo = lobj_rsErrorInfo
 
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 lobj_data.IsMDB = True
             End If
@@ -990,7 +990,7 @@ StartCollector1:
             ' HideIdenticalPermissions must be set before this call, because they are read only
             ' here.
             lobj_data.GetFolderDetails(.GStr_Host, .CollectionKey, ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, Str_DbName)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(lobj_RS)
                 CloseRecordsetEx(lobj_rs1)
                 CloseRecordsetEx(lobj_rsStatus)
@@ -1001,7 +1001,7 @@ StartCollector1:
             lobj_data = Nothing
 
 
-            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, .DbName("."), Str_DbName), lbln_Interactive, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, "tblError", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, "tblStatus", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
+            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), Str_DbName), lbln_Interactive, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblError", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblError"), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblStatus", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
 
         End With
     End Function
@@ -1040,10 +1040,10 @@ StartCollector1:
                 lbln_Interactive = False
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Str_DbName = .DbName(".")
 
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Str_DbName = .SingleSQLDbName(".")
             End If
 
@@ -1073,13 +1073,13 @@ StartCollector1:
 ' row for this host and collection key.
 ContinueCollector:
             For lintLoop = 0 To UBound(Deprecated_FTables)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap(Deprecated_FTables(lintLoop), .DbName("."), "[Host Name]=" & Quotes("\\" & .GStr_Host))
                 Else
                     ZapSQLTable(Deprecated_FTables(lintLoop), Str_DbName, "[Host Name]=" & Quotes("\\" & .GStr_Host))
                 End If
             Next
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblStatus", .DbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
             Else
                 ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & .Gstr_TableTimeStamp & "tblStatus]", Str_DbName, "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
@@ -1091,7 +1091,7 @@ StartCollector:
             lobj_data.bstrInteractive = lobj_DataHandler.GStr_Interactive
             lobj_data.ErrorLogFileName = lobj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' Each "where 1=2" query returns an empty recordset with the table's columns, for
                 ' the collector to append file, security, status and error rows.
@@ -1105,14 +1105,14 @@ StartCollector:
                 lobj_data.rsSQLConSec = lobjr_sshares
                 lobj_data.rsStatus = rsStatus
                 lobj_data.rsErrorInfo = rsErrorInfo
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 lobj_data.IsMDB = True
             End If
             ' ListOfShares, Enumerate, SubFolderLevel and HideIdenticalPermissions must be set
             ' before this call.
             lobj_data.GetFileDetails(.GStr_Host, .CollectionKey, ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, Str_DbName)
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(lobj_RS)
                 CloseRecordsetEx(lobjr_sshares)
                 CloseRecordsetEx(rsStatus)

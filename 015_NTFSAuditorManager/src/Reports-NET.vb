@@ -125,7 +125,7 @@ Partial Public Class Reports
         ElseIf Sqlstr = "Report15" Then
             GetSQL = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') And (type in (Select name from tblReportConfig where name <> null) And Privilege in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') And ReportID = 'Report15'"
         ElseIf Sqlstr = "Report16" Then
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' This is the SQL Server form of the Access query below. Every table, including
                 ' tblReportConfig inside the subqueries, is qualified with the database and the
@@ -137,7 +137,7 @@ Partial Public Class Reports
                 GetSQL = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name <> null) or ShareName like 'Error:%') And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
             End If
         ElseIf Sqlstr = "Report17" Then
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' tblShare and tblShareSecurity are joined on domain, server and share name. In
                 ' the security table the share name is held in SecShareName.
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity] where ([ShareType] in (Select [name] from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [name] is not null) or [ShareName] like 'Error%') And ([" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ServerName] in (Select detail1 from [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[DomainName ]= ' ') And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].DomainName =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[DomainName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].ServerName =[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].ServerName And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShare].[ShareName] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
@@ -156,7 +156,7 @@ Partial Public Class Reports
             ' GetSqlStr builds a condition on the named column from e. Its result is appended
             ' below as a complete AND term.
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Folder and file reports from here on insert Gstr_TableTaskName between the
                 ' tables prefix and the timestamp. For example, database "Audit", prefix "P_",
                 ' task "T_" and timestamp "S_" give [Audit].dbo.[P_T_S_tblUserGroups-Folders].
@@ -189,7 +189,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
             ' Unlike Report222, this report has no tblAccountsList test, so rows for every account
             ' are returned.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                               objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                               objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-UserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -209,7 +209,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' This table is queried alone, so the path condition opens the WHERE clause
                 ' instead of extending it.
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups]"
@@ -232,7 +232,7 @@ Partial Public Class Reports
             ' This report filters on [Full Path] rather than [Share Path].
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Full Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                  objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                  objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-SOXUserGroups].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -250,7 +250,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                               objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-FolderPermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                               objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-FolderPermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -271,7 +271,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' File reports join on [Folder/File Name] and [Folder/File Path] instead of
                 ' [Sub-Folders] and [Folder Path].
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -297,7 +297,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                               objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                               objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-UserGroups-FileSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -318,7 +318,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity]" & _
                          " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Users-EffectivePermissions].[Host Name] =[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-User-EffectivePermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
             Else
@@ -336,7 +336,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                 objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                 objDataHandler.Gstr_TableTimeStamp & "tblFolders-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
@@ -356,7 +356,7 @@ Partial Public Class Reports
 
             ' This test is on 0, so the first branch is the Access form and the Else branch is the
             ' SQL Server form. These DAC tables have no task-name segment.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 GetSQL = " From [tblFolders-Users-DACFolderPermissions], [tblFolders-User-DACFolderPermissionsSecurity] Where [tblFolders-Users-DACFolderPermissions].[Host Name] = [tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
@@ -380,7 +380,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 GetSQL = " From [tblFolders-Users-DACFolderPermissions], [tblFolders-User-DACFolderPermissionsSecurity] Where [tblFolders-Users-DACFolderPermissions].[Host Name] = [tblFolders-User-DACFolderPermissionsSecurity].[Host Name]  And [Sub-Folders]=SecFolderName And [Folder Path]=SecFolderPath And [Share Name]=SecShareName "
 
@@ -400,7 +400,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' Policy rows are paired with rule rows wherever a policy's Rule Value equals a
                 ' rule's Rule Name.
@@ -419,7 +419,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The whole table is read; there is no filter.
                 GetSQL = " From [tblFolders-AppliedPolicy]"
@@ -436,7 +436,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Users-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
                 GetSQL = " From [tblFiles-Users-EffectivePermissions], [tblFiles-User-EffectivePermissionsSecurity] Where [tblFiles-Users-EffectivePermissions].[Host Name] = [tblFiles-User-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -451,7 +451,7 @@ Partial Public Class Reports
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissions].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
             Else
                 GetSQL = " From [tblFiles-Specific-EffectivePermissions], [tblFiles-Specific-EffectivePermissionsSecurity] Where [tblFiles-Specific-EffectivePermissions].[Host Name] = [tblFiles-Specific-EffectivePermissionsSecurity].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath] And [Share Name]=[SecShareName]"
@@ -465,7 +465,7 @@ Partial Public Class Reports
             Dim reportName As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompare-FolderSecurity]"
             Else
                 GetSQL = "From [tblCompare-FolderSecurity] "
@@ -474,7 +474,7 @@ Partial Public Class Reports
             Dim reportName As String = ""
             ' Get the active link 
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = "From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblCompareExportFile-FolderSecurity]"
             Else
                 GetSQL = "From [tblCompareExportFile-FolderSecurity]"
@@ -488,7 +488,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblExplicit-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblExplicit-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -510,7 +510,7 @@ Partial Public Class Reports
             ' actually appended compares [Share Path] with e exactly.
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblBrokenInheritance-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -534,7 +534,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblOrphaned-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -555,7 +555,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDisabledAccount-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -576,7 +576,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDestructiveAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -598,7 +598,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblDenyAccess-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -620,7 +620,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblIndirectInherited-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -640,7 +640,7 @@ Partial Public Class Reports
             reportName = Replace(DataHandler.GStr_Tab, "Reports-", "")
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblEffectivePermissions-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -660,7 +660,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Folder Path]")
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName & _
                                           objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-Folder], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblHiddenGroup-FolderSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & _
@@ -681,7 +681,7 @@ Partial Public Class Reports
             sharePath = GetUNCFolderPathNameSQLCondition(e, "[Share Path]")
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTaskName &
                                           objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFiles], [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
                                           objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp & "tblParentFolder-FoldersFilesSecurity] Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() &
@@ -701,7 +701,7 @@ Partial Public Class Reports
             ' IsAuditReport chooses the AuditPowerSearch tables over the PowerSearch tables. Both
             ' pairs are joined the same way.
             If IsAuditReport = False Then
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' This branch declares no local reportName, and VB names are case-insensitive,
                     ' so ReportName here is the class member, not the tab ID. Property and
                     ' security rows are matched on TaskName, host, folder or file name, folder or
@@ -719,7 +719,7 @@ Partial Public Class Reports
                 End If
 
             Else
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     GetSQL = " From [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property],[" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security]" & _
                                          " Where [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName]=" & mGlob.Quotes(ReportName) & _
                                          " And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[TaskName] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[TaskName] And [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Property].[Host Name] = [" & ADConnectionManager.GetSQLDBName() & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & DataHandler.Gstr_TableTimeStamp & "tblFolders-AuditPowerSearch-Security].[Host Name]  And [Folder/File Name]=[SecFolder/FileName] And [Folder/File Path]=[SecFolder/FilePath]" & _

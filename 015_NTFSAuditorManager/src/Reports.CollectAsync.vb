@@ -96,7 +96,7 @@ Partial Public Class Reports
             If ClearData Then
                 ' A value of 0 means Access and any other value takes the SQL Server branch.
                 ' Later, IsMDB is set only for the values 0 and 1.
-                If ADConnectionManager.BackEndDatabase = 0 Then ' MS Access Database Clear table-----
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' MS Access Database Clear table-----
                     If Not IsNothing(DBFileNameArray) And IsArray(DBFileNameArray) Then
                         ' GI is a Short, so the selection can hold at most 32767 entries before
                         ' the loop counter overflows.
@@ -132,16 +132,16 @@ Partial Public Class Reports
             ' built.
             If Not IsNothing(DBFileNameArray) And IsArray(DBFileNameArray) Then
 
-                GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, False, IncludeMembership, IncludeSID, IncludeMember, True, False)
+                GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, False, IncludeMembership, IncludeSID, IncludeMember, True, False)
 
                 For GI = 0 To UBound(DBFileNameArray)
                     If Trim(DBFileNameArray(GI)) <> "" Then
                         ' This call and the next one come before the key is built. The key and
                         ' every row below read GBln_ControlFlag, GI_AclId, GStr_DomainName and
                         ' GBln_IncludeMember as they stand after these calls.
-                        Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
+                        Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
 
-                        EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
+                        EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
 
                         ' The section key has the form
                         ' name|ControlFlag|AclId|IncludeShares|IncludeMember, with Booleans
@@ -150,7 +150,7 @@ Partial Public Class Reports
                         GStr_ReportSection = DBFileNameArray(GI) & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
                         ' Only the value "C" in GStr_ReportStatus is acted on below. The variable
                         ' starts empty and is not reset inside the loop.
-                        GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
+                        GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
 
                         If GBln_IncludeMember Then
                             ' The leading backslashes are removed in place, so the caller's array
@@ -326,7 +326,7 @@ Partial Public Class Reports
 
                 ' With SQL Server the late-bound object writes through the recordsets opened here.
                 ' With Access only IsMDB is set and no recordset is handed over.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                     GObj_AuditorRpt.IsMDB = False
 
@@ -349,12 +349,12 @@ Partial Public Class Reports
                         GObj_AuditorRpt.rsShareSecurity = GREC_rsShareSecurity
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     GObj_AuditorRpt.IsMDB = True
                 End If
 
                 ' This runs before any collector, so it happens even if a collector below throws.
-                InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
 
                 If ObjectType = ObjectTypeEnum.ObjectTypeFolders Then
 
@@ -472,7 +472,7 @@ Partial Public Class Reports
                 Finally
                 ' Recordsets and the connection are released here only on SQL Server, and only for
                 ' reports other than 214, 224, 215 and 225.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If Not (GStr_ReportID = "Report214" Or GStr_ReportID = "Report224" Or GStr_ReportID = "Report215" Or GStr_ReportID = "Report225") Then
                         CloseRecordsetEx(GREC_rsShareProp)
                         CloseRecordsetEx(GREC_rsShareSecurity)
@@ -502,12 +502,12 @@ Partial Public Class Reports
                             ' abbreviation and the designator come from the current culture, so
                             ' the text changes with regional settings.
                             Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
+                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                             Exit For
                         Else
                             Dim GDt_CallTime As DateTime = DateTime.Now
                             Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                            UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                         End If
                     End If
                 Next
@@ -570,7 +570,7 @@ Partial Public Class Reports
                 .GGrid.ColumnCount = 0 'Clears Enumerator Grid array.
                 GObj_DB = .DbName("Enumerator")
                 If ClearData Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then ' MS Access Database Clear table-----
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' MS Access Database Clear table-----
                         If Not IsNothing(DBFileNameArray) And IsArray(DBFileNameArray) Then
                             For GI = 0 To UBound(DBFileNameArray)
                                 If Trim(DBFileNameArray(GI)) <> "" Then
@@ -601,18 +601,18 @@ Partial Public Class Reports
 
                 If Not IsNothing(DBFileNameArray) And IsArray(DBFileNameArray) Then
 
-                    GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, GBln_ReportOption, False, False, False, True, False)
+                    GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, GBln_ReportOption, False, False, False, True, False)
 
                     For GI = 0 To UBound(DBFileNameArray)
                         If Trim(DBFileNameArray(GI)) <> "" Then
-                            Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
+                            Shared_ParseDrivesInformation(DBFileNameArray(GI), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, GStr_DomainName, GBln_IncludeMember)
 
-                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
+                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, DBFileNameArray(GI))
 
                             GStr_ReportSection = DBFileNameArray(GI) & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
                             ' Status is looked up in the Power Search table, which matches the
                             ' table cleared above.
-                            GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, .GetTableResName("Power Search"))
+                            GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, .GetTableResName("Power Search"))
 
                             If GBln_IncludeMember Then
                                 DBFileNameArray(GI) = DBFileNameArray(GI).ToString.TrimStart("\"c)
@@ -742,7 +742,7 @@ Partial Public Class Reports
                     ' Search reports skip this block entirely, so no recordsets are opened and
                     ' IsMDB is not set on the late-bound object.
                     If Not IsSearchReport And GStr_ReportID <> "Report214" And GStr_ReportID <> "Report224" And GStr_ReportID <> "Report215" And GStr_ReportID <> "Report225" And GStr_ReportID <> "Report255" Then
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                             GObj_AuditorRpt.IsMDB = False
 
@@ -752,12 +752,12 @@ Partial Public Class Reports
                             GObj_AuditorRpt.rsShareProp = GREC_rsShareProp
                             GObj_AuditorRpt.rsShareSecurity = GREC_rsShareSecurity
 
-                        ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             GObj_AuditorRpt.IsMDB = True
                         End If
                     End If
 
-                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
 
                     If ObjectType = ObjectTypeEnum.ObjectTypeFolders Then
 
@@ -873,7 +873,7 @@ Partial Public Class Reports
                         End If
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         If Not (GStr_ReportID = "Report214" Or GStr_ReportID = "Report224" Or GStr_ReportID = "Report215" Or GStr_ReportID = "Report225") Then
                             CloseRecordsetEx(GREC_rsShareProp)
                             CloseRecordsetEx(GREC_rsShareSecurity)
@@ -895,12 +895,12 @@ Partial Public Class Reports
                             If (Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                             End If
                         End If
                     Next
@@ -974,7 +974,7 @@ Partial Public Class Reports
                 .GGrid.ColumnCount = 0 'Clears Enumerator Grid array.
                 GObj_DB = .DbName("Enumerator")
                 If ClearData Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then ' MS Access Database Clear table-----
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' MS Access Database Clear table-----
                         ' AndAlso stops ShareWrapper from being read when AuditReportInfoSelection
                         ' is Nothing.
                         If Not IsNothing(AuditReportInfoSelection) AndAlso AuditReportInfoSelection.ShareWrapper.Count > 0 Then
@@ -1005,16 +1005,16 @@ Partial Public Class Reports
 
                 If Not IsNothing(AuditReportInfoSelection) AndAlso AuditReportInfoSelection.ShareWrapper.Count > 0 Then
 
-                    GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, GBln_ReportOption, False, False, False, True, False)
+                    GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_IncludeShares, GBln_ReportOption, False, False, False, True, False)
 
                     For Each objShare As ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                         If Trim(objShare.ShareName) <> "" Then
-                            Shared_ParseDrivesInformation(objShare.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, objShare.DomainName, GBln_IncludeMember)
+                            Shared_ParseDrivesInformation(objShare.ShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_ControlFlag, GI_AclId, objShare.DomainName, GBln_IncludeMember)
 
-                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, objShare.ShareName)
+                            EnumerateFileDirectoryInfoGet(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportID, GBln_UserNameFilter, GBln_SharePermission, GBln_ExcludeInheritance, GBln_ExcludeAdministrative, GI_AclId, GStr_AclProtocol, objShare.ShareName)
 
                             GStr_ReportSection = objShare.ShareName & "|" & GBln_ControlFlag & "|" & GI_AclId & "|" & GBln_IncludeShares & "|" & GBln_IncludeMember
-                            GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, .GetTableResName("Power Search"))
+                            GetBuiltinReportStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), GStr_ReportStatus, .GetTableResName("Power Search"))
 
                             If GBln_IncludeMember Then
                                 ' The trimmed name is written back to the wrapper, so
@@ -1135,7 +1135,7 @@ Partial Public Class Reports
                     ' least two names.
                     GArr_Tables = VB6.Support.CopyArray(Tables)
 
-                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                    InsertTimeStampTable(GStr_ReportID, ReportDetails, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
 
                     If IsSearchReport And IsAuditReport Then
                         If WndHandle <> 0 Then
@@ -1188,12 +1188,12 @@ Partial Public Class Reports
                             If (Not txtReportStatus Is Nothing) AndAlso txtReportStatus.Text <> "" Then 'True condition comes for the Agent Direct call.
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, GStr_CallDateTime)
                                 Exit For
                             Else
                                 Dim GDt_CallTime As DateTime = DateTime.Now
                                 Dim GStr_CallDateTime As String = GDt_CallTime.ToString("dd MMM, yyyy hh:mm:ss tt")
-                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
+                                UpdateStatus(GStr_ReportSection, GStr_ReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, GStr_CallDateTime) 'If the call is from report studio.
                             End If
                         End If
                     Next

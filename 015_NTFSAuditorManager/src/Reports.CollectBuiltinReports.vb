@@ -166,7 +166,7 @@ Partial Public Class Reports
             If ABForced Then
                 ' Backend 0 deletes through mGlob.Zap on the DbName file. Backend 1 deletes
                 ' through ZapSQLTable on the SQL database.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     If Not IsNothing(varServers) And IsArray(varServers) Then
                         For intCtr = 0 To UBound(varServers)
@@ -195,7 +195,7 @@ Partial Public Class Reports
                         Next intCtr
                     End If
 
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If Not IsNothing(varServers) And IsArray(varServers) Then
                         For intCtr = 0 To UBound(varServers)
                             If Not Trim(varServers(intCtr)) = "" Then
@@ -223,7 +223,7 @@ Partial Public Class Reports
                 End If
             End If
         ElseIf strReportID = "Report217" Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.Zap(strTables(0), mGlob.CurrentPath("NTFSSABR.ark", True), "")
                 mGlob.Zap(strTables(1), mGlob.CurrentPath("NTFSSABR.ark", True), "")
             Else
@@ -334,7 +334,7 @@ Partial Public Class Reports
             End Select
             mHDb = Nothing
             For Each varSource As Object In varServerList.Concat(varDomainList)
-                SetReportStatus(varSource, strReportID, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("."), objDataHandler.SingleSQLDbName(".")), Nothing, Nothing)
+                SetReportStatus(varSource, strReportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("."), objDataHandler.SingleSQLDbName(".")), Nothing, Nothing)
             Next
         End If
 

@@ -102,7 +102,7 @@ Partial Public Class Reports
                             For memberIndex = 0 To UBound(serverList)
                                 ' A BackEndDatabase of 0 selects the local database file. Any
                                 ' other value selects the single SQL database name.
-                                If Trim(serverList(CInt(memberIndex))) <> "" Then Call SetCollectionStatus(serverList(CInt(memberIndex)), statusName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                If Trim(serverList(CInt(memberIndex))) <> "" Then Call SetCollectionStatus(serverList(CInt(memberIndex)), statusName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                             Next memberIndex
                         End If
                     End If
@@ -135,7 +135,7 @@ Partial Public Class Reports
                             reportObject.GetGroupMembers(domainList, groupList, groupTypes, True)
                             statusName = reportId & "-" & groups(groupIndex)
                             For memberIndex = 0 To UBound(domainList)
-                                If Trim(domainList(CInt(memberIndex))) <> "" Then Call SetCollectionStatus(domainList(CInt(memberIndex)), statusName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
+                                If Trim(domainList(CInt(memberIndex))) <> "" Then Call SetCollectionStatus(domainList(CInt(memberIndex)), statusName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), Nothing, Nothing)
                             Next memberIndex
                         End If
                     End If

@@ -88,7 +88,7 @@ Partial Public Class Reports
                 .bstrInteractive = objDataHandler.GStr_Interactive
                 .ErrorLogFileName = objDataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
             End With
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The "where 1=2" filter opens each recordset with the table's columns but no
                 ' rows, so it can be handed to arkInfo for writing. If any open fails, the method
                 ' returns with GStr_Tab still set to the enumeration tab.
@@ -99,7 +99,7 @@ Partial Public Class Reports
                 arkInfo.rsSQLConnct = rsShares
                 arkInfo.rsStatus = rsStatus
                 arkInfo.rsErrorInfo = rsError
-            ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 arkInfo.IsMDB = True
             End If
 
@@ -113,7 +113,7 @@ Partial Public Class Reports
                             ' Blank or whitespace server entries are skipped entirely, with no
                             ' status or share rows cleared.
                             If Not Trim(serverList(serverIndex)) = "" Then
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ' Status rows for this server and collection key are removed
                                     ' before the status query is built and run.
                                     mGlob.Zap("tblStatus", _
@@ -134,20 +134,20 @@ Partial Public Class Reports
                                 ' In non-interactive mode the Enumerator database or tables are
                                 ' checked before each server is used.
                                 If objDataHandler.GStr_Interactive = "N" Then
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         .CheckDb("Enumerator")
-                                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                         .CheckSQLDBTables("Enumerator")
                                     End If
                                 End If
 
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     dbName = .DbName("Enumerator")
-                                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     dbName = .SingleSQLDbName("Enumerator")
                                 End If
 
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                                     query = "Select [ReportStatus] " & _
@@ -155,7 +155,7 @@ Partial Public Class Reports
                                         mGlob.Quotes("\\" & serverList(serverIndex)) & _
                                         " And [ReportName] = " & mGlob.Quotes(.CollectionKey())
 
-                                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                                     query = "Select [ReportStatus] " & _
                                         "from [" & ADConnectionManager.GetSQLTablesName & _
@@ -166,7 +166,7 @@ Partial Public Class Reports
 
                                 End If
 
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ' The empty filter clears the whole shares table for every
                                     ' server, so the read below sees only the shares just
                                     ' enumerated for this server.
@@ -262,7 +262,7 @@ Partial Public Class Reports
         reportList = Nothing
         arkInfo = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.CloseRecordsetEx(rsShares)
             mGlob.CloseRecordsetEx(rsOther)
             mGlob.CloseDBConnectionEx(dbConnection)

@@ -19,7 +19,7 @@ Partial Public Class Reports
         Dim objFldRst As Object = Nothing
         Dim strSql As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             If OpenConnection(objFldConnection, strConnectionString) = True Then
 
@@ -42,7 +42,7 @@ Partial Public Class Reports
 
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If OpenDBConnectionEx(objFldConnection, strConnectionString) = True Then
 
@@ -74,7 +74,7 @@ err_trap:
             Call WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Auditor-modglob", "GetFolderOptionsForSharedFolder")
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not objFldRst Is Nothing Then
                 If objFldRst.State Then objFldRst.Close()
             End If
@@ -84,7 +84,7 @@ err_trap:
 
             objFldConnection = Nothing
             objFldRst = Nothing
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Call CloseRecordsetEx(objFldRst)
             Call CloseDBConnectionEx(objFldConnection)
         End If
@@ -108,7 +108,7 @@ err_trap:
             intCompareSubFolderLevels = 0
             strSuffixValue = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objDefaultCon = CreateObject("ADODB.Connection")
 
@@ -147,7 +147,7 @@ err_trap:
 
                 End If
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 Call OpenDBConnectionEx(objDefaultCon, strConnectionString)
 

@@ -75,7 +75,7 @@ Partial Public Class Reports
         strTemp = String.Empty
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & varDBPath)
                 strReport = strReportName
@@ -83,25 +83,25 @@ Partial Public Class Reports
                 ' literals. When strReportDate is omitted, Replace returns Nothing and the
                 ' concatenation writes ReportDate as ''. The 128 option is ADO's
                 ' adExecuteNoRecords.
-                objConn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , 128S)
+                objConn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , adExecuteNoRecords)
                 objConn.Close()
                 objConn = Nothing
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenDBConnectionEx(objConn, varDBPath) Then
                     strReport = strReportName
                     ' On SQL the table is [<tables prefix><Gstr_TableTimeStamp>tblstatus], so each
                     ' timestamped collection keeps its own status table. DeleteShareSecurityData
                     ' clears rows from the same composed name.
-                    objConn.Execute("insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , 128S)
+                    objConn.Execute("insert into [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(Convert.ToString(varSource), "'", "''") & "','" & Replace(strReport, "'", "''") & "','D','" & Replace(strReportDate, "'", "''") & "')", , adExecuteNoRecords)
                     NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(objConn)
                 End If
             End If
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err().Number, Err().Description, "NTFSSecurityManagementSuite-Auditor-modglob", "SetStatus")
         Finally
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = Nothing
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NTFSSecurityManagementSuiteCommon.mGlob.CloseDBConnectionEx(objConn)
             End If
         End Try
@@ -314,7 +314,7 @@ Partial Public Class Reports
         Dim lngShareCount As Long
         Dim strCriteria As String
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then
@@ -355,7 +355,7 @@ Partial Public Class Reports
         Dim lngShareCount As Long
         Dim strCriteria As String
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then
@@ -395,7 +395,7 @@ Partial Public Class Reports
         Dim strWkgGrpCriteria As String
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then
@@ -430,7 +430,7 @@ Partial Public Class Reports
         Dim strDomCriteria As String
 
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not IsNothing(varServers) And IsArray(varServers) Then
                     For lngCount = 0 To UBound(varServers)
                         If Not Trim$(varServers(lngCount)) = "" Then

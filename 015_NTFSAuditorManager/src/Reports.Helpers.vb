@@ -10,7 +10,7 @@ Partial Public Class Reports
     ''' </summary>
     Private Function ZapSQLTableWithConnection(ByVal objConnection As Object, ByVal Astr_TableName As String, ByVal Astr_DbName As String, Optional ByVal astrCondition As String = "") As Boolean
         Try
-            objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , CShort(128))
+            objConnection.Execute("Delete from " & Astr_TableName & IIf(Len(astrCondition) > 0, " Where " & astrCondition, ""), , adExecuteNoRecords)
             ZapSQLTableWithConnection = True
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Reports", "ZapSQLTableWithConnection")
@@ -91,7 +91,7 @@ Partial Public Class Reports
         Dim objRecordset As Object
         objConnection = Nothing
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If Not mGlob.OpenConnection(objConnection, strDbName) Then Return Nothing
             Else
                 If Not mGlob.OpenDBConnectionEx(objConnection, strDbName) Then Return Nothing
@@ -129,7 +129,7 @@ Partial Public Class Reports
 
     Private Sub CloseOptionsRow(ByRef objConnection As Object)
         If objConnection Is Nothing Then Exit Sub
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mGlob.CloseConnection(objConnection)
         Else
             mGlob.CloseDBConnectionEx(objConnection)
@@ -204,7 +204,7 @@ Partial Public Class Reports
         strStatus = String.Empty
         ReportDate = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If Not mGlob.OpenConnection(objConnection, strReportDBName) Then Exit Sub
             Else
                 If Not mGlob.OpenDBConnectionEx(objConnection, strReportDBName) Then Exit Sub
@@ -269,7 +269,7 @@ Partial Public Class Reports
         Dim objCommand As Object
         Dim strTable As String = "tblstatus"
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If Not mGlob.OpenConnection(objConnection, strDbName) Then Exit Sub
             Else
                 If Not mGlob.OpenDBConnectionEx(objConnection, strDbName) Then Exit Sub

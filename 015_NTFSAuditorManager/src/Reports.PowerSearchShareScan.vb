@@ -58,7 +58,7 @@ Partial Public Class Reports
             If blnClearData Then
                 ' When BackEndDatabase is 0, the .DbName path is used. Otherwise the SQL database
                 ' and table names are used. The same choice is repeated for every later call.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     If Not IsNothing(AuditReportInfoSelection) AndAlso AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                         For Each objShareWrapper As NTFSSecurityManagementSuiteCommon.ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                             If Trim(objShareWrapper.ShareName) <> "" Then
@@ -89,16 +89,16 @@ Partial Public Class Reports
             If Not IsNothing(AuditReportInfoSelection) AndAlso AuditReportInfoSelection.ShareWrapper.Count > 0 Then
                 ' Called once before the loop, so blnPreviousScan holds the same value for every
                 ' share and every status string.
-                GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPreviousScan, blnNTFSAuditManagerPermissions, False, False, False, True, False)
+                GetReportSelectionOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), reportID, blnPreviousScan, blnNTFSAuditManagerPermissions, False, False, False, True, False)
                 For Each objShareWrapper As NTFSSecurityManagementSuiteCommon.ShareFolderWrapper In AuditReportInfoSelection.ShareWrapper
                     If Trim(objShareWrapper.ShareName) <> "" Then
-                        Shared_ParseDrivesInformation(objShareWrapper.ShareName, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), reportID, blnPermScanned, intStatus, objShareWrapper.DomainName, blnDefaultORG)
+                        Shared_ParseDrivesInformation(objShareWrapper.ShareName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), reportID, blnPermScanned, intStatus, objShareWrapper.DomainName, blnDefaultORG)
                         ' Five pipe-separated fields: share, scanned flag, status, previous-scan
                         ' flag, default flag. For example "\\srv\data|True|1|False|False".
                         strPermissions = objShareWrapper.ShareName & "|" & blnPermScanned & "|" & intStatus & "|" & blnPreviousScan & "|" & blnDefaultORG
 
                         ' Sets strPreviousScan. The value "C" triggers the refresh prompt below.
-                        GetBuiltinReportStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), strPreviousScan, .GetTableResName("Power Search"))
+                        GetBuiltinReportStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), strPreviousScan, .GetTableResName("Power Search"))
 
                         ' When blnDefaultORG is True, the entry is treated as a server and its
                         ' shares are enumerated. Leading backslashes are removed from the
@@ -210,7 +210,7 @@ Partial Public Class Reports
                 ' least two entries.
                 strPermissionReports = CopyArray(Me.Tables)
 
-                InsertTimeStampTable(reportID, arrSharedFolderNames, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")))
+                InsertTimeStampTable(reportID, arrSharedFolderNames, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")))
                 ' The report object is built only when both flags are set. Otherwise, only scan
                 ' results are gathered and statuses written.
                 If IsSearchReport And IsAuditReport Then
@@ -275,14 +275,14 @@ Partial Public Class Reports
                             Dim strFDT2 As DateTime = DateTime.Now
                             ' MMM and tt follow the current culture, and hh is a 12-hour clock.
                             Dim fdt2 As String = strFDT2.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, fdt2)
+                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), txtReportStatus.Text, CurrentWindowHandle, fdt2)
 
                             Exit For
 
                         Else
                             Dim strFDT2 As DateTime = DateTime.Now
                             Dim fdt2 As String = strFDT2.ToString("dd MMM, yyyy hh:mm:ss tt")
-                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, fdt2)
+                            UpdateStatus(strPermissions, reportID, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), .SingleSQLDbName(".")), "D", CurrentWindowHandle, fdt2)
 
                         End If
                     End If

@@ -91,7 +91,7 @@ Partial Public Class Reports
 
             ' BackEndDatabase 0 works against the gobj.DbName store. Any other value uses the SQL
             ' database from GetSQLDBName.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 If Not IsNothing(varSharedFolders) And IsArray(varSharedFolders) Then
 
@@ -139,7 +139,7 @@ Partial Public Class Reports
             ' IIf is an ordinary function, so both DbName(".") and SingleSQLDbName(".") are
             ' evaluated on every call, whichever back end is used. Enumerate_ParseFolder runs once
             ' for the whole batch, before any folder is processed.
-            Enumerate_ParseFolder(CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, IncludeFiles, IncludeMember)
+            Enumerate_ParseFolder(CStr(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, IncludeFiles, IncludeMember)
 
             For intobjCnt = 0 To UBound(varSharedFolders)
 
@@ -148,9 +148,9 @@ Partial Public Class Reports
                     ' Whatever flags, level and parent path these variables hold after these two
                     ' calls are copied to every entry added for this folder, including every share
                     ' found under it.
-                    Call Shared_ParseDrivesInformation(varSharedFolders(intobjCnt), CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, blnSharedFolderClass, intSharedFolderLevel, strSharedFolderParentPath, blnIsShare)
+                    Call Shared_ParseDrivesInformation(varSharedFolders(intobjCnt), CStr(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, blnSharedFolderClass, intSharedFolderLevel, strSharedFolderParentPath, blnIsShare)
 
-                    Call EnumerateFileDirectoryInfoGet(CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, blnSharedFolderOwner, blnSharedFolderGroup, blnSharedFolderCreated, blnSharedFolderLastAccess, intSharedFolderLevel, strSharedFolderSDDL, varSharedFolders(intobjCnt))
+                    Call EnumerateFileDirectoryInfoGet(CStr(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, gobj.DbName("."), gobj.SingleSQLDbName("."))), strReportID, blnSharedFolderOwner, blnSharedFolderGroup, blnSharedFolderCreated, blnSharedFolderLastAccess, intSharedFolderLevel, strSharedFolderSDDL, varSharedFolders(intobjCnt))
 
                     ' Pipe-joined status key: folder, class, level, folder status, is-share.
                     ' blnFolderStatus is not assigned before this point, so that field is always
@@ -159,7 +159,7 @@ Partial Public Class Reports
 
                     ' Only a StartTime of "C" after this call is acted on; it brings up the
                     ' refresh prompt below.
-                    Call GetBuiltinReportStatus(varDeleteOUDNs, strReportID, CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))), StartTime, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
+                    Call GetBuiltinReportStatus(varDeleteOUDNs, strReportID, CStr(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, gobj.DbName("."), gobj.SingleSQLDbName("."))), StartTime, objDataHandler.Gstr_TableTaskName & objDataHandler.Gstr_TableTimeStamp)
 
                     If blnIsShare Then
 
@@ -347,7 +347,7 @@ Partial Public Class Reports
             TablesArray = Tables.Clone()
 
             ' Timestamp rows for the same entry list are written before the report runs.
-            Call InsertTimeStampTable(strReportID, lvarSFolders, CStr(IIf(BackEndDatabase = 0, gobj.DbName("."), gobj.SingleSQLDbName("."))))
+            Call InsertTimeStampTable(strReportID, lvarSFolders, CStr(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, gobj.DbName("."), gobj.SingleSQLDbName("."))))
 
             objReports = New NTFSAuditorDataCom.BuiltinReports
 

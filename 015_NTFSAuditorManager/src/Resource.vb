@@ -146,7 +146,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 		Get
             Select Case Replace(mObj_DataHandler.GStr_Tab, "Resources-", "")
                 Case "Shares"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Host names are stored with a leading "\\", so host FS01 is matched as
                         ' "\\FS01". Every branch filters on that form, and the Zap calls in
                         ' Collect delete on the same form.
@@ -164,7 +164,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                         "Where [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host) & " And [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk].[Host Name] =[" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity].[Host Name] And [Share Name]=SecShareName"
                     End If
                 Case "Folders"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Contents lists folders only, so the security table is not joined; Fields
                         ' switches to the two folder columns to match.
                         If ListOption = "Contents" Then
@@ -188,7 +188,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                         End If
                     End If
                 Case "Files"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblFiles, tblFileSecurity Where tblFiles.[Host Name]=" & _
                         Quotes("\\" & mObj_DataHandler.GStr_Host) & _
                         " And tblFiles.[Host Name] = tblFileSecurity.[Host Name]" & _
@@ -203,14 +203,14 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     FromClause = " From tblDrive Where [Host Name]=" & _
                      Quotes("\\" & mObj_DataHandler.GStr_Host)
                 Case "Printers"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblPrinter Where [Host Name]=" & _
                     Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
                         FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
                 Case "Current Sessions"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblCurrent Where [Host Name]=" & _
                     Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
@@ -220,28 +220,28 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     FromClause = " From tblReplications Where [Host Name]=" & _
                 Quotes("\\" & mObj_DataHandler.GStr_Host)
                 Case "Open Files"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblOpenFiles Where [Host Name]=" & _
                     Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
                         FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblOpenFiles] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
                 Case "Data Sources"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblDSN Where [Host Name]=" & _
                     Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
                         FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDSN] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
                 Case "Scheduled Tasks"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblScheduledTasks Where [Host Name]=" & _
                     Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
                         FromClause = " From [" & ADConnectionManager.GetSQLDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblScheduledTasks] Where [Host Name]=" & Quotes("\\" & mObj_DataHandler.GStr_Host)
                     End If
                 Case "Others"
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         FromClause = " From tblOther Where [Host Name]=" & _
                        Quotes("\\" & mObj_DataHandler.GStr_Host)
                     Else
@@ -265,7 +265,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     ' Shares, Disks and Others share one set of three tables, because a single
                     ' resource collection fills all three recordsets.
                     ReDim StrArr_Tables(2)
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StrArr_Tables(0) = "[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDisk]"
                         StrArr_Tables(1) = "[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblDiskSecurity]"
                         StrArr_Tables(2) = "[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblOther]"
@@ -277,7 +277,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
                 Case "Printers"
                     ReDim StrArr_Tables(0)
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StrArr_Tables(0) = "[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblPrinter]"
                     Else
                         StrArr_Tables(0) = "[tblPrinter]"
@@ -491,16 +491,16 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Else
                 ' Collect stays True from here on unless the user picks Cancel below.
                 Collect = True
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Call Function to check data was already collected or not?
                     StrMDBPath = .DbName(".")
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     StrMDBPath = .SingleSQLDbName(".")
                 End If
                 ' A forced run skips every status check and prompt and goes straight to clearing
                 ' and collecting.
                 If Not ABForced Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         AStr_Status = GetReportStatus("\\" & .GStr_Host, .CollectionKey, StrMDBPath, (mObj_DataHandler.GStr_Interactive = "Y"), .GetTableResName("."), ReportGeneratedDate)
                     Else
                         AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, StrMDBPath, (mObj_DataHandler.GStr_Interactive = "Y"), ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -519,7 +519,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                                 'case 2 refresh main applicaton on no active frame
                                 AStr_Status = "Not Collected"
                                 For IntIdx = 0 To UBound(Tables)
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         Zap(Tables(IntIdx), .DbName("."), "[Host Name]=" & _
                                        Quotes("\\" & .GStr_Host))
                                     Else
@@ -527,7 +527,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                                        Quotes("\\" & .GStr_Host))
                                     End If
                                 Next
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     ' Only this host's status row for this report key is removed,
                                     ' so other reports collected from the same host keep their
                                     ' status. Without this delete, the next status check would
@@ -569,7 +569,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 ' them twice.
                 If ABForced OrElse Dlg_Result = MsgBoxResult.Yes Then
                     For IntIdx = 0 To UBound(Tables)
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Zap(Tables(IntIdx), .DbName("."), "[Host Name]=" & _
                            Quotes("\\" & .GStr_Host))
                         Else
@@ -577,7 +577,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                            Quotes("\\" & .GStr_Host))
                         End If
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Zap("tblStatus", .DbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
                     Else
                         ZapSQLTable(ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus", .SingleSQLDbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
@@ -591,7 +591,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 ' with one.
                 Obj_Collectionobject.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Select Case Replace(mObj_DataHandler.GStr_Tab, "Resources-", "")
                         Case "Shares", "Disks", "Others"
                             ' "where 1=2" matches no row, so each recordset opens with the table's
@@ -617,7 +617,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     Obj_Collectionobject.rsStatus = RstStatus
                     Obj_Collectionobject.rsErrorInfo = RstErrorInfo
 
-                ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Obj_Collectionobject.IsMDB = True
                 End If
 
@@ -639,7 +639,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 Obj_Collectionobject.GetResourceDetails(.GStr_Host, StrUserName, StrPassword, .CollectionKey, .DbName("."))
 
                 '**Objects are to be closed very fast.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' Recordsets are closed only after GetResourceDetails has returned. The
                     ' connection is closed last, after every recordset opened on it.
                     Call CloseRecordsetEx(RstSQLConnect)
@@ -655,7 +655,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
                 ' Status is read again after collection. This gives the caller the final state,
                 ' and ReportGeneratedDate then reflects the new run rather than the earlier one.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AStr_Status = GetReportStatus("\\" & .GStr_Host, .CollectionKey, StrMDBPath, BlnInteractive, .GetTableResName("."), ReportGeneratedDate)
                 Else
                     AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, StrMDBPath, BlnInteractive, ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus", ReportGeneratedDate)
@@ -691,17 +691,17 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             End If
             CollectFolders = True
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Call Function to check data was already collected or not?
                 StrMDBPath = .DbName(".")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StrMDBPath = .SingleSQLDbName(".")
             End If
             If Not ABForced Then
                 ' IIf picks either the Access names tblError and tblStatus or the prefixed SQL
                 ' names. IIf evaluates both branches, so DbName and the SQL name calls run
                 ' whichever backend is in use.
-                AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), StrMDBPath), BlnInteractive, IIf(ADConnectionManager.BackEndDatabase = 0, "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError"), IIf(ADConnectionManager.BackEndDatabase = 0, "tblStatus", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
+                AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), StrMDBPath), BlnInteractive, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError"), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblStatus", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
                 If AStr_Status = "Error" Then Exit Function
                 ' A Done report is not offered for refresh here; only a forced run collects folder
                 ' data again.
@@ -729,7 +729,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             If ABForced OrElse Dlg_Result = MsgBoxResult.Yes Then
                 'case 2 refresh main applicaton on no active frame
                 For IntIdx = 0 To UBound(ProductFiles)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Zap(ProductFiles(IntIdx), StrMDBPath, "[Host Name]=" & _
                        Quotes("\\" & .GStr_Host))
                     Else
@@ -737,7 +737,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                        Quotes("\\" & .GStr_Host))
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblStatus", .DbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
                 Else
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus]", StrMDBPath, "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
@@ -748,7 +748,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Obj_Collectionobject.bstrInteractive = mObj_DataHandler.GStr_Interactive
             Obj_Collectionobject.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'For Sql Server Connection
                 If Not GetSQLRecordSet(RstOleDBCon, RstSQLConnect, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblFolders] where 1=2") Then Exit Function
                 If Not GetSQLRecordSet(RstOleDBCon, RstSQLConSecurity, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblFolderSecurity] where 1=2") Then Exit Function
@@ -759,7 +759,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 Obj_Collectionobject.rsSQLConSec = RstSQLConSecurity
                 Obj_Collectionobject.rsStatus = RstStatus
                 Obj_Collectionobject.rsErrorInfo = RstErrorInfo
-            ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Obj_Collectionobject.IsMDB = True
             End If
 
@@ -768,7 +768,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             ' are passed straight to the collector.
             Obj_Collectionobject.GetFolderDetails(.GStr_Host, .CollectionKey, ListOfShares, ListOption, ListWhat, Enumerate, SubFolderLevel, HideIdenticalPermissions, StrMDBPath)
             '**Objects are to be closed very fast.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Call CloseRecordsetEx(RstSQLConnect)
                 Call CloseRecordsetEx(RstSQLConSecurity)
                 Call CloseRecordsetEx(RstStatus)
@@ -778,7 +778,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
             Obj_Collectionobject = Nothing
 
-            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = 0, .DbName("."), StrMDBPath), BlnInteractive, IIf(ADConnectionManager.BackEndDatabase = 0, "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError"), IIf(ADConnectionManager.BackEndDatabase = 0, "tblStatus", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
+            AStr_Status = GetReportStatusWithTableName("\\" & .GStr_Host, .CollectionKey, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, .DbName("."), StrMDBPath), BlnInteractive, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblError", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblError"), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "tblStatus", ADConnectionManager.GetSQLTablesName & .Gstr_TableTimeStamp & "tblStatus"), ReportGeneratedDate)
 
         End With
     End Function
@@ -808,10 +808,10 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 BlnInteractive = False
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Call Function to check data was already collected or not?
                 StrMDBPath = .DbName(".")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StrMDBPath = .SingleSQLDbName(".")
             End If
 
@@ -840,7 +840,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             If ABForced OrElse Dlg_Result = MsgBoxResult.Yes Then
                 'case 2 refresh main applicaton on no active frame
                 For IntIdx = 0 To UBound(FPProductFiles)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Zap(FPProductFiles(IntIdx), .DbName("."), "[Host Name]=" & _
                        Quotes("\\" & .GStr_Host))
                     Else
@@ -849,7 +849,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                     End If
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblStatus", .DbName("."), "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
                 Else
                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblStatus]", StrMDBPath, "Src=" & Quotes("\\" & .GStr_Host) & " And ReportName=" & Quotes(.CollectionKey))
@@ -862,7 +862,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Obj_Collectionobject.bstrInteractive = mObj_DataHandler.GStr_Interactive
             Obj_Collectionobject.ErrorLogFileName = mObj_DataHandler.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'For Sql Server Connection
                 If Not GetSQLRecordSet(RstOleDBCon, RstSQLConnect, ADConnectionManager.GetSQLDBName, "Select * from  [" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblFiles] where 1=2") Then Exit Function
                 If Not GetSQLRecordSet(RstOleDBCon, RstSQLConSecurity, ADConnectionManager.GetSQLDBName, "Select * from  [" & ADConnectionManager.GetSQLTablesName & mObj_DataHandler.Gstr_TableTimeStamp & "tblFileSecurity] where 1=2") Then Exit Function
@@ -873,7 +873,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
                 Obj_Collectionobject.rsSQLConSec = RstSQLConSecurity
                 Obj_Collectionobject.rsStatus = RstStatus
                 Obj_Collectionobject.rsErrorInfo = RstErrorInfo
-            ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Obj_Collectionobject.IsMDB = True
             End If
 
@@ -882,7 +882,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
             Obj_Collectionobject.GetFileDetails(.GStr_Host, .CollectionKey, ListOfShares, Enumerate, SubFolderLevel, HideIdenticalPermissions, StrMDBPath)
 
             '**Objects are to be closed very fast.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Call CloseRecordsetEx(RstSQLConnect)
                 Call CloseRecordsetEx(RstSQLConSecurity)
                 Call CloseRecordsetEx(RstStatus)

@@ -102,7 +102,7 @@ Public Class EventLogs
         End Sub
 
         Private Function TableName(ByVal strTable As String) As String
-            If ADConnectionManager.BackEndDatabase = 1 AndAlso Not IsMultiInstanceDB Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso Not IsMultiInstanceDB Then
                 Return System.Environment.MachineName & strTable
             End If
             Return strTable
@@ -166,7 +166,7 @@ Public Class EventLogs
         End Sub
 
         Private Sub OpenConnections(ByRef sqlCn As SqlConnection, ByRef oleCn As OleDbConnection)
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.OpenSQLConnection(sqlCn, SQLDBName)
             Else
                 oleCn = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("ChangeAuditor.dat", True))

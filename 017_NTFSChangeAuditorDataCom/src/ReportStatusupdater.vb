@@ -207,7 +207,7 @@ Public Class ReportStatusupdater
         Dim objADOConn As Object = Nothing
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADOConn = CreateObject("ADODB.Connection")
                 If mGlob.OpenConnection(objADOConn, MDBName) = True Then
                     Me.Invoke(Sub() ProcessStatus.OnProcessStatusUpdate(String.Format("Migrate data from '{0}' to '{1}' table. Please wait...", SourceTable, TargetTable)))
@@ -215,11 +215,11 @@ Public Class ReportStatusupdater
                     mSQLSearchQuery = GetSqlWhereQuery(ShareSettingsCollection)
 
                     strSqlQuery = String.Format("INSERT INTO [{0}] SELECT * FROM [{1}] Where {2}", TargetTable, SourceTable, strDeleteQuery)
-                    objADOConn.Execute(strSqlQuery, , 128S)
+                    objADOConn.Execute(strSqlQuery, , adExecuteNoRecords)
                     strSqlQuery = String.Format("DELETE FROM [{0}] Where {1}", SourceTable, mSQLSearchQuery)
-                    objADOConn.Execute(strSqlQuery, , 128S)
+                    objADOConn.Execute(strSqlQuery, , adExecuteNoRecords)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If dbConn.State = ConnectionState.Open Then
 
 
@@ -323,7 +323,7 @@ Public Class ReportStatusupdater
                 End If
             Else
                 ' Constructing Query for Date range
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     builderDateQuery.Append("([Change made on] >= #" & Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture) & "# AND [Change made on] < #" & Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture) & "#)")
                 Else
                     builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < " & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & ")")
@@ -449,7 +449,7 @@ Public Class ReportStatusupdater
                 End If
             Else
                 ' Constructing Query for Date range
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     builderDateQuery.Append("([Change made on] >= #" & Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture) & "# AND [Change made on] < #" & Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture) & "#)")
                 Else
                     builderDateQuery.Append("([Change made on] >=" & mGlob.Quotes(Me.FromDate.ToString(Globalization.CultureInfo.InvariantCulture)) & " AND [Change made on] < " & mGlob.Quotes(Me.ToDate.AddDays(1).ToString(Globalization.CultureInfo.InvariantCulture)) & ")")
@@ -603,7 +603,7 @@ Public Class ReportStatusupdater
         Try
 
 
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objADOConn = New OleDb.OleDbConnection("Provider = Microsoft.jet.oledb.4.0; data source = " & MDBName)
                 objADOConn.Open()
                 If objADOConn.State = ConnectionState.Open Then

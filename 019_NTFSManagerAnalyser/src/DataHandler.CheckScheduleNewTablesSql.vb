@@ -34,7 +34,7 @@ Partial Public Class DataHandler
                             ' Option 128 is ADO's adExecuteNoRecords. The statement returns no
                             ' rows, so no recordset is built. Every create and add in this method
                             ' passes the same option.
-                            Conn.Execute("alter table tblServers Add [Server Type] nvarchar(15)", , 128S)
+                            Conn.Execute("alter table tblServers Add [Server Type] nvarchar(15)", , adExecuteNoRecords)
                         End If
                     End If
 
@@ -58,43 +58,43 @@ Partial Public Class DataHandler
                     Exit Sub
                 Else
                     If Not F_TableExists(DestFile, "tbltCustomList") Then
-                        Conn.Execute("Create table tbltCustomList (TaskName nvarchar(255), ReportID nvarchar(50), [NodeText] nvarchar (255), [NodeTag] nvarchar(50))", , 128S)
+                        Conn.Execute("Create table tbltCustomList (TaskName nvarchar(255), ReportID nvarchar(50), [NodeText] nvarchar (255), [NodeTag] nvarchar(50))", , adExecuteNoRecords)
                     End If
 
                     'Check for Min Version 3.1 tables
                     If Not F_TableExists(DestFile, "tblHostsListForObjectEnum") Then
-                        Conn.Execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblHostsListForObjectEnum]     ([TaskName] nvarchar(255), [Host Name] nvarchar(255), [Report Name] nvarchar(50), [Enum Object Type] nvarchar(40),[HostOption] Integer,[ProfileName] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblSharedFoldersList") Then
-                        Conn.Execute("Create Table [tblSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblAccountsList") Then
-                        Conn.Execute("Create Table [tblAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblManagerSharedFoldersList") Then
-                        Conn.Execute("Create Table [tblManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblManagerSharedFoldersList] ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,[DomainName] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblManagerAccountsList") Then
-                        Conn.Execute("Create Table [tblManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                     End If
                     If Not F_TableExists(DestFile, "tblManagerPermissions") Then
-                        Conn.Execute("Create Table [tblManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , adExecuteNoRecords)
                     End If
                     If Not F_TableExists(DestFile, "tblManagerAceTypes") Then
-                        Conn.Execute("Create Table [tblManagerAceTypes]        ([TaskName] nvarchar(255),  [Name] nvarchar(25))", , 128S)
+                        Conn.Execute("Create Table [tblManagerAceTypes]        ([TaskName] nvarchar(255),  [Name] nvarchar(25))", , adExecuteNoRecords)
                     End If
                     'Task Name does not appears in the list, if you have saved a task with name a-1.xml
                     If Not F_TableExists(DestFile, "tblManagerApplyontoOption") Then
-                        Conn.Execute("Create Table [tblManagerApplyontoOption]        ([TaskName] nvarchar(255),  [Name] nvarchar(255),  [Mode] nvarchar(3))", , 128S)
+                        Conn.Execute("Create Table [tblManagerApplyontoOption]        ([TaskName] nvarchar(255),  [Name] nvarchar(255),  [Mode] nvarchar(3))", , adExecuteNoRecords)
                     End If
                     'Revoke SharedFolder
                     If F_TableExists(DestFile, "tblManagerSelectedApplyRules") Then
                         If Not CheckFieldExists(DestFile, "tblManagerSelectedApplyRules", "[ExportPermissions]") Then
-                            Conn.Execute("alter table tblManagerSelectedApplyRules Add [ExportPermissions] nvarchar(3)", , 128S)
+                            Conn.Execute("alter table tblManagerSelectedApplyRules Add [ExportPermissions] nvarchar(3)", , adExecuteNoRecords)
                         End If
                     Else
                         ' Created with ExportPermissions already in place, so the Add above is
@@ -143,17 +143,17 @@ Partial Public Class DataHandler
                     End If
 
                     If Not F_TableExists(DestFile, "tblRevokeManagerAccountsList") Then
-                        Conn.Execute("Create Table [tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblRevokeManagerAccountsList]        ([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Account Name] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblRevokeManagerPermissions") Then
-                        Conn.Execute("Create Table [tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblRevokeManagerPermissions]        ([TaskName] nvarchar(255),  [Permissions] nvarchar(255))", , adExecuteNoRecords)
                     End If
                     If Not F_TableExists(DestFile, "tblRevokeManagerAceTypes") Then
-                        Conn.Execute("Create Table [tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , 128S)
+                        Conn.Execute("Create Table [tblRevokeManagerAceTypes]    ([TaskName] nvarchar(255), [Name] nvarchar(25))", , adExecuteNoRecords)
                     End If
                     If Not F_TableExists(DestFile, "tblRevokeManagerFolderSearch") Then
-                        Conn.Execute("Create Table [tblRevokeManagerFolderSearch]   ([TaskName] nvarchar(255), [SearchStartString] nvarchar(255), [SearchEndString] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblRevokeManagerFolderSearch]   ([TaskName] nvarchar(255), [SearchStartString] nvarchar(255), [SearchEndString] nvarchar(255))", , adExecuteNoRecords)
                     End If
                     If Not F_TableExists(DestFile, "tblRevokeManagerFolderLevels") Then
                         Conn.Execute("Create Table [tblRevokeManagerFolderLevels] " & _
@@ -169,11 +169,11 @@ Partial Public Class DataHandler
 
                     If Not F_TableExists(DestFile, "tblManagerScheduledReports") Then
                         bolAddDateTimeCols = True
-                        Conn.Execute("Create Table [tblManagerScheduledReports]  ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), [Export Path] nvarchar(255), [Export Format] nvarchar(25), [File Name] nvarchar(255), [Report Title] nvarchar(255))", , 128S)
+                        Conn.Execute("Create Table [tblManagerScheduledReports]  ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), [Export Path] nvarchar(255), [Export Format] nvarchar(25), [File Name] nvarchar(255), [Report Title] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblFolderPermReportLevelOptions") Then
-                        Conn.Execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , 128S)
+                        Conn.Execute("Create Table [tblFolderPermReportLevelOptions] ([TaskName] nvarchar(255), ReportID nvarchar(50), [Hide Identical Permissions] nvarchar(3),[Include Membership] nvarchar(3),[Include SID] nvarchar(3))", , adExecuteNoRecords)
                     End If
 
 
@@ -181,14 +181,14 @@ Partial Public Class DataHandler
                     'the servertype property for domains are not expanded automatically
                     If F_TableExists(DestFile, "tblScheduleMain") Then
                         If Not CheckFieldExists(DestFile, "tblScheduleMain", "[TaskType]") Then
-                            Conn.Execute("alter table tblScheduleMain Add [TaskType] nvarchar(50)", , 128S)
+                            Conn.Execute("alter table tblScheduleMain Add [TaskType] nvarchar(50)", , adExecuteNoRecords)
                         End If
                     End If
 
                     'Check for Min Version 3.2 tables
                     If F_TableExists(DestFile, "tblSchedules") Then
                         If Not CheckFieldExists(DestFile, "tblSchedules", "[Option]") Then
-                            Conn.Execute("alter table tblSchedules Add [Option] nvarchar(50)", , 128S)
+                            Conn.Execute("alter table tblSchedules Add [Option] nvarchar(50)", , adExecuteNoRecords)
                         End If
                     End If
 
@@ -197,13 +197,13 @@ Partial Public Class DataHandler
                     'New table named tblDomainSummaryHostsList  is added.
                     If Not F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
                         bolAddDateTimeCols = True
-                        Conn.Execute("Create table tblDomainSummaryHostsList ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , 128S)
+                        Conn.Execute("Create table tblDomainSummaryHostsList ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Host Name] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     'New table named tblDomainScanOption  is added.
                     If Not F_TableExists(DestFile, "tblDomainScanOption") Then
                         bolAddDateTimeCols = True
-                        Conn.Execute("Create table tblDomainScanOption ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Scan Option] Integer)", , 128S)
+                        Conn.Execute("Create table tblDomainScanOption ([TaskName] nvarchar(255), [Report Name] nvarchar(80), [Domain Name] nvarchar(255), [Scan Option] Integer)", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblScheduledReports") Then
@@ -211,7 +211,7 @@ Partial Public Class DataHandler
                         bolAddDateTimeCols = True
                         ' The address, body and display name columns use nvarchar(max). This lifts
                         ' the 4000-character cap of a sized nvarchar, so long recipient lists fit.
-                        Conn.Execute("Create Table [tblScheduledReports]  ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), [Export Path] nvarchar(255), [Export Format] nvarchar(25), [Print] nvarchar(1), [Printer] nvarchar(255), [File Name] nvarchar(255), [Report Title] nvarchar(255),[Email] nvarchar(6),[Email Format] nvarchar(6),[To Address] nvarchar(max),[From Address] nvarchar(max),[Mail Subject] nvarchar(255),[Mail Body] nvarchar(max),[SMTP Server] nvarchar(50),[Is Zip] nvarchar(6),[Display Name] nvarchar(max))", , 128S)
+                        Conn.Execute("Create Table [tblScheduledReports]  ([TaskName] nvarchar(255), [Report Name] nvarchar(55), [Export] nvarchar(1), [Export Path] nvarchar(255), [Export Format] nvarchar(25), [Print] nvarchar(1), [Printer] nvarchar(255), [File Name] nvarchar(255), [Report Title] nvarchar(255),[Email] nvarchar(6),[Email Format] nvarchar(6),[To Address] nvarchar(max),[From Address] nvarchar(max),[Mail Subject] nvarchar(255),[Mail Body] nvarchar(max),[SMTP Server] nvarchar(50),[Is Zip] nvarchar(6),[Display Name] nvarchar(max))", , adExecuteNoRecords)
                     End If
 
                     ' True only when at least one of tblDomainSummaryHostsList,
@@ -234,12 +234,12 @@ Partial Public Class DataHandler
                         ' creates one of the three scheduler tables.
                         AddDateTimeColumns(DestFile, "")
                         'DC and SB entries are changed as OS type and Server type in the criteria2 table
-                        Conn.Execute("Update tblcriteria1 set criteria1 = " & Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & Quotes("OS type (ex: Windows 2000 Server)"), , 128S)
+                        Conn.Execute("Update tblcriteria1 set criteria1 = " & Quotes("OS type (e.g. Windows 2000 Server)") & " where criteria1 = " & Quotes("OS type (ex: Windows 2000 Server)"), , adExecuteNoRecords)
                         ' This and the previous update replace the stored criteria text that uses
                         ' the "ex:" wording with the "e.g." wording. Rows that already hold the
                         ' new wording match neither WHERE clause, so running them again changes
                         ' nothing.
-                        Conn.Execute("update tblcriteria1 set criteria1 = " & Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & Quotes("Server type (ex: Domain Controller, Member Server)"), , 128S)
+                        Conn.Execute("update tblcriteria1 set criteria1 = " & Quotes("Server type (e.g. Domain Controller, Member Server)") & " where criteria1 = " & Quotes("Server type (ex: Domain Controller, Member Server)"), , adExecuteNoRecords)
 
                     Else
                         If F_TableExists(DestFile, "tblDomainSummaryHostsList") Then
@@ -257,38 +257,38 @@ Partial Public Class DataHandler
 
                     'Registry Tables
                     If Not F_TableExists(DestFile, "tblRegKeyHistory") Then
-                        Conn.Execute("Create Table [tblRegKeyHistory] ([SNo] Integer, [Key Root] Integer, [Key Name] nvarchar(max))", , 128S)
+                        Conn.Execute("Create Table [tblRegKeyHistory] ([SNo] Integer, [Key Root] Integer, [Key Name] nvarchar(max))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblTipSetting") Then
-                        Conn.Execute("Create Table [tblTipSetting]       ([ShowTips] nvarchar(1))", , 128S)
+                        Conn.Execute("Create Table [tblTipSetting]       ([ShowTips] nvarchar(1))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblCustomPropertySettings") Then
-                        Conn.Execute("Create Table [tblCustomPropertySettings] ([Property Name] nvarchar(50), [Property Value] nvarchar(50))", , 128S)
+                        Conn.Execute("Create Table [tblCustomPropertySettings] ([Property Name] nvarchar(50), [Property Value] nvarchar(50))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblUsefulKeys") Then
-                        Conn.Execute("create table [tblUsefulKeys] ([Key Name] nvarchar(255))", , 128S)
+                        Conn.Execute("create table [tblUsefulKeys] ([Key Name] nvarchar(255))", , adExecuteNoRecords)
                     End If
 
                     'Check tables for menu
                     If Not F_TableExists(DestFile, "tblCriteria1") Then
-                        Conn.Execute("Create table tblCriteria1 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria1] nvarchar (255))", , 128S)
+                        Conn.Execute("Create table tblCriteria1 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria1] nvarchar (255))", , adExecuteNoRecords)
                     End If
 
                     If Not F_TableExists(DestFile, "tblCriteria2") Then
-                        Conn.Execute("Create table tblCriteria2 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria2] nvarchar (255))", , 128S)
+                        Conn.Execute("Create table tblCriteria2 (TaskName nvarchar(255), ReportID nvarchar(50), [Criteria2] nvarchar (255))", , adExecuteNoRecords)
                     End If
 
                     'Table for check report result hosts
                     If Not F_TableExists(DestFile, "tblReportHostInputSettings") Then
-                        Conn.Execute("Create table [tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , 128S)
+                        Conn.Execute("Create table [tblReportHostInputSettings] ([Domain Name] nvarchar(255), [TaskName] nvarchar(255), [Report Name] nvarchar(55), [Host Input Option] Integer, [Profile Name] nvarchar(150), [Profile Type] Integer)", , adExecuteNoRecords)
                     End If
 
                     'Auto Enum Dialog doesn't populate the saved report results hosts
                     If Not CheckFieldExists(DestFile, "tblSchedules", "[Host Input Option]") Then
-                        Conn.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Integer", , 128S)
+                        Conn.Execute("ALTER TABLE tblSchedules ADD [Host Input Option] Integer", , adExecuteNoRecords)
                     End If
 
                     'timebomb due to host size exceeds criteria 1 size

@@ -11,15 +11,15 @@ Partial Public Class DataHandler
             ' the missing ones.
             If Not F_TableExists(ObjSqlConnection, TimeStampName & "tblError") Then
                 ' 128 is ADO's adExecuteNoRecords, so the CREATE statement returns no recordset.
-                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , adExecuteNoRecords)
             End If
 
             If Not F_TableExists(ObjSqlConnection, TimeStampName & "tblStatus") Then
-                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , adExecuteNoRecords)
             End If
 
             If Not F_TableExists(ObjSqlConnection, TimeStampName & "tblComparison") Then
-                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblComparison] " & "" & "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , 128S)
+                ObjSqlConnection.Execute("Create Table [" & TimeStampName & "tblComparison] " & "" & "(Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , adExecuteNoRecords)
             End If
 
         Catch e As Exception

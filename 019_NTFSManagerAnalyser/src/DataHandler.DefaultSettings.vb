@@ -27,7 +27,7 @@ Partial Public Class DataHandler
         ' EOF and BOF both true means the query returned no rows.
         If oRS.EOF And oRS.bof Then
             ' 128 is adExecuteNoRecords, so ADO builds no result set for the insert.
-            oConn.execute("insert into [tblTipSetting] values ('Y')", , 128S)
+            oConn.execute("insert into [tblTipSetting] values ('Y')", , adExecuteNoRecords)
         End If
         oRS.Close()
 
@@ -37,27 +37,27 @@ Partial Public Class DataHandler
             NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(oConn, oRS, "Select * from tblCustomPropertySettings")
         End If
         If oRS.EOF And oRS.bof Then
-            oConn.execute("insert into tblCustomPropertySettings values ('ShowActionPane','Y')", , 128S)
+            oConn.execute("insert into tblCustomPropertySettings values ('ShowActionPane','Y')", , adExecuteNoRecords)
         End If
 
         ' The recordset is not re-read after an insert, so each check sees the state at open time
         ' and all five defaults are added together.
         If oRS.EOF And oRS.bof Then
-            oConn.execute("insert into tblCustomPropertySettings values ('AutoHideMode','Y')", , 128S)
+            oConn.execute("insert into tblCustomPropertySettings values ('AutoHideMode','Y')", , adExecuteNoRecords)
         End If
 
         If oRS.EOF And oRS.bof Then
-            oConn.execute("insert into tblCustomPropertySettings values ('ActionPaneAlertMSG','Y')", , 128S)
-        End If
-
-
-        If oRS.EOF And oRS.bof Then
-            oConn.execute("insert into tblCustomPropertySettings values ('ShowConfigPane','Y')", , 128S)
+            oConn.execute("insert into tblCustomPropertySettings values ('ActionPaneAlertMSG','Y')", , adExecuteNoRecords)
         End If
 
 
         If oRS.EOF And oRS.bof Then
-            oConn.execute("insert into tblCustomPropertySettings values ('Startup','Y')", , 128S)
+            oConn.execute("insert into tblCustomPropertySettings values ('ShowConfigPane','Y')", , adExecuteNoRecords)
+        End If
+
+
+        If oRS.EOF And oRS.bof Then
+            oConn.execute("insert into tblCustomPropertySettings values ('Startup','Y')", , adExecuteNoRecords)
         End If
 
         oRS.Close()

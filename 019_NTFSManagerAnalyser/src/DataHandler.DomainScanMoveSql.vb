@@ -30,7 +30,7 @@ Partial Public Class DataHandler
 			Do While rsDomainScan.State <> 0 AndAlso Not rsDomainScan.EOF
 				strSQL = strSQL2 & ") Values(" & Quotes(rsDomainScan("Domain Name").Value) & ", " & intOptionNumber & ", " & Quotes("Domains-Summary") & ")"
 				' 128 is ADO's adExecuteNoRecords, so no recordset is built for the insert.
-				cnFind.Execute(strSQL, , 128S)
+				cnFind.Execute(strSQL, , adExecuteNoRecords)
 				rsDomainScan.MoveNext()
 			Loop 
 			rsDomainScan.Close()
@@ -58,7 +58,7 @@ Partial Public Class DataHandler
 					strSQL = strSQL2 & ") Values(" & Quotes(rsDomainScan("Domain Name").Value) & ", " & intOptionNumber & ", " & Quotes("Domains-Summary") & ")"
 				End If
 				If Len(strSQL) > 0 Then
-					cnFind.Execute(strSQL, , 128S)
+					cnFind.Execute(strSQL, , adExecuteNoRecords)
 				End If
 				rsDomainScan.MoveNext()
 			Loop 
@@ -73,7 +73,7 @@ Partial Public Class DataHandler
 				strSQL = "Select [TaskName] from [" & lpszManagerDBName & "tblScheduleMain] where [TaskName] = " & Quotes(rsDomainScan("TaskName").Value)
 				If HasData(strSQL, lpszServer) Then
 					strSQL = strSQL2 & ", [TaskName]) Values(" & Quotes(rsDomainScan("Domain Name").Value) & ", " & Quotes(rsDomainScan("Option Number").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(rsDomainScan("TaskName").Value) & ")"
-					cnFind.Execute(strSQL, , 128S)
+					cnFind.Execute(strSQL, , adExecuteNoRecords)
 				End If
 				rsDomainScan.MoveNext()
 			Loop 
@@ -106,7 +106,7 @@ ErrHandler:
 				If rsDomainHost.State Then
 					Do While Not rsDomainHost.EOF
 						strSQL = strSQL2 & ") Values(" & Quotes(rsDomainHost("Domain Name").Value) & ", " & Quotes(rsDomainHost("Host Name").Value) & ", " & Quotes("Domains-Summary") & ")"
-						cnFind.Execute(strSQL, , 128S)
+						cnFind.Execute(strSQL, , adExecuteNoRecords)
 						rsDomainHost.MoveNext()
 					Loop 
 					rsDomainHost.Close()
@@ -121,7 +121,7 @@ ErrHandler:
 						' check task exists in tblScheduleMain
 						If HasData("Select [TaskName] from [" & lpszManagerDBName & "tblScheduleMain] where [TaskName] = " & Quotes(rsDomainHost("TaskName").Value), lpszServer) Then
 							strSQL = strSQL2 & ") Values(" & Quotes(rsDomainHost("Domain Name").Value) & ", " & Quotes(rsDomainHost("Host Name").Value) & ", " & Quotes("Domains-Summary") & ", " & Quotes(rsDomainHost("TaskName").Value) & ")"
-							cnFind.Execute(strSQL, , 128S)
+							cnFind.Execute(strSQL, , adExecuteNoRecords)
 						End If
 						rsDomainHost.MoveNext()
 					Loop 

@@ -89,14 +89,14 @@ Partial Public Class DataHandler
 					End If
 					If Not mGlob.ISEmpty(strTab) Then
 						' A row with STab set has its Src Name and STab values swapped.
-						objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strTab) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & "And [STab] = " & mGlob.Quotes(strTab), , 128S)
+						objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strTab) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & "And [STab] = " & mGlob.Quotes(strTab), , adExecuteNoRecords)
 					Else
 						Dim objRptMod As Reports
 						Dim CheckDomainRpt As Boolean = False
 						objRptMod = New Reports
 						CheckDomainRpt = objRptMod.IsOnlyDomainReport(strDName)
 						If CheckDomainRpt = True Then
-							objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strLevel) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & " And [RLevel] = " & mGlob.Quotes(strLevel), , 128S)
+							objConnect.execute("Update tblSchedules Set [Src Name] = " & mGlob.Quotes(strLevel) & ", [STab] = " & mGlob.Quotes(strDName) & " Where [TaskName] = " & mGlob.Quotes(strTaskName) & " And [Src Name] = " & mGlob.Quotes(strDName) & " And [RLevel] = " & mGlob.Quotes(strLevel), , adExecuteNoRecords)
 						Else
 							If Not mGlob.HasData("Select * from tblServers where [Domain name]=" & mGlob.Quotes(strLevel), DbName("ServerList")) Then GenerateServerFiles(strLevel)
 							objConnect1 = CreateObject("ADODB.Connection")
@@ -124,10 +124,10 @@ Partial Public Class DataHandler
 				Loop
 				objRecordSet2.Close()
 			End If
-			objConnect.execute("Update tblSchedules set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , 128S)
-			objConnect.execute("Update tblSchedules Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , 128S)
+			objConnect.execute("Update tblSchedules set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , adExecuteNoRecords)
+			objConnect.execute("Update tblSchedules Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , adExecuteNoRecords)
 			' The "D" prefix goes only on rows with no Option whose RLevel is not "Domains".
-			objConnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
+			objConnect.execute("Update tblSchedules Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , adExecuteNoRecords)
 			objConnect.Close()
 		End If
 CleanUp:

@@ -193,9 +193,9 @@ Partial Public Class DataHandler
 	'*****************************************************************************
 	Public Sub MakeDefaultTables(ByRef AObj_Cn As Object)
 		' Theme - Create Default Tables
-		AObj_Cn.execute("Create Table [tblError] " & " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)",  , CShort(128))
-		AObj_Cn.execute("Create Table [tblStatus] (Src Text(255), ReportName Text(255), ReportStatus Text(2),[ReportDate] Text(100))",  , CShort(128))
-		AObj_Cn.execute("Create Table [tblComparison] (Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)",  , CShort(128))
+		AObj_Cn.execute("Create Table [tblError] " & " (Src Text(255), ReportName Text(255), ErrorNumber Long, ErrorItemName Text(255), ErrorMessage Memo)",  , adExecuteNoRecords)
+		AObj_Cn.execute("Create Table [tblStatus] (Src Text(255), ReportName Text(255), ReportStatus Text(2),[ReportDate] Text(100))",  , adExecuteNoRecords)
+		AObj_Cn.execute("Create Table [tblComparison] (Category Text(255), Property Text(255), Value1 Memo, Value2 Memo, Value3 Memo, Value4 Memo, Value5 Memo, Value6 Memo, Sno Integer)",  , adExecuteNoRecords)
 	End Sub
 	Public Function GetOs(ByVal Astr_ServerName As String) As String
 		Dim Acre_ArkInfo As Object

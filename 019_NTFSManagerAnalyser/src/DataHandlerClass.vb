@@ -95,7 +95,7 @@ Partial Public Class DataHandler
                         If Not mGlob.ISEmpty(SName) Then
                             ' If STab is already filled, Src Name and STab are swapped instead of
                             ' expanded.
-                            rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(SName) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & "And [STab] = " & mGlob.Quotes(SName), , 128S)
+                            rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(SName) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & "And [STab] = " & mGlob.Quotes(SName), , adExecuteNoRecords)
                         Else
                             blnflg = False
                             objREPORTS = New Reports
@@ -103,7 +103,7 @@ Partial Public Class DataHandler
                             If blnflg Then
                                 ' For a domain-only report, the domain name itself becomes Src
                                 ' Name. No per-server rows are created.
-                                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(strRlevel) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & " And [RLevel] = " & mGlob.Quotes(strRlevel), , 128S)
+                                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = " & mGlob.Quotes(strRlevel) & ", [STab] = " & mGlob.Quotes(SourceName) & " Where [TaskName] = " & mGlob.Quotes(TaskName) & " And [Src Name] = " & mGlob.Quotes(SourceName) & " And [RLevel] = " & mGlob.Quotes(strRlevel), , adExecuteNoRecords)
                             Else
                                 Dim strSQL, db As String
                                 strSQL = "Select * from [" & GroupName & "tblServers] where [Domain name]=" & mGlob.Quotes(strRlevel)
@@ -154,13 +154,13 @@ Partial Public Class DataHandler
                     Serversrec.Close()
                 End If
 
-                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , 128S)
+                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] set [Option] = " & mGlob.Quotes("Selected") & " where [Option] is not null", , adExecuteNoRecords)
                 ' Every row with a non-null Option has its domain name in RLevel replaced by
                 ' "Reports". The second pass must read RLevel before this step runs.
-                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , 128S)
+                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Rlevel] = " & mGlob.Quotes("Reports") & " Where [Option] is not null", , adExecuteNoRecords)
                 ' Rows with a null Option get a leading "D" on Src Name, except those whose RLevel
                 ' is 'Domains'.
-                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , 128S)
+                rsSchedules.Execute("Update [" & GroupName & "tblSchedules] Set [Src Name] = 'D' & [Src Name] Where [Option] is null and [RLevel] <> 'Domains'", , adExecuteNoRecords)
 
                 rsSchedules.Close()
             End If

@@ -193,12 +193,12 @@ CleanUp:
         strValue = strReportName
         If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenConnection(oADOCon, dbPath) Then
-                oADOCon.Execute("insert into tblstatus ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
+                oADOCon.Execute("insert into tblstatus ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , adExecuteNoRecords)
                 CloseConnection(oADOCon)
             End If
         ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(oADOCon, dbPath) Then
-                oADOCon.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , 128S)
+                oADOCon.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Folder Path], [ReportName], [ReportStatus],[CurrentWindowHandle],[ReportDate])  values(" & Quotes(folderPath) & "," & Quotes(strReportName) & "," & Quotes(reportStatus) & "," & Quotes(windowHandle) & "," & Quotes(reportDate) & ")", , adExecuteNoRecords)
                 CloseDBConnectionEx(oADOCon)
             End If
         End If

@@ -42,7 +42,7 @@ Partial Public Class Reports
                 conn = CreateObject("ADODB.Connection")
                 conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbPath)
                 statusName = reportTitle
-                conn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , 128S)
+                conn.Execute("insert into tblstatus ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , adExecuteNoRecords)
                 conn.Close()
                 conn = Nothing
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
@@ -50,7 +50,7 @@ Partial Public Class Reports
                     statusName = reportTitle
                     ' SQL back end: the table name carries the Gstr_TableTimeStamp prefix, while
                     ' the Access path writes to plain tblstatus.
-                    conn.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , 128S)
+                    conn.Execute("insert into [" & m_objDataHandler.Gstr_TableTimeStamp & "tblstatus] ([Src], [ReportName], [ReportStatus],[ReportDate]) values('" & Replace(CStr(source), "'", "''") & "','" & Replace(statusName, "'", "''") & "','D','" & Replace(reportDate, "'", "''") & "')", , adExecuteNoRecords)
                     CloseDBConnectionEx(conn)
                 End If
             End If

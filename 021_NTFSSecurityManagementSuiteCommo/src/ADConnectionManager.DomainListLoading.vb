@@ -29,19 +29,19 @@ Partial Public Class ADConnectionManager
 
             strFilePath = System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "ConnectionDetails.xml")
 
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 qstADOConnect = CreateObject("ADODB.Connection")
                 qstADORs_ADDomains = CreateObject("ADODB.Recordset")
                 blnADOresult = OpenConnection(qstADOConnect, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf (BackEndDatabase = 1) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnADOresult = OpenDBConnectionEx(qstADOConnect, GetSQLDBName)
             End If
 
             If blnADOresult Then
 
-                If (BackEndDatabase = 0) Then
+                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     blnADORs_ADDomains = mGlob.OpenRecordSet(qstADORs_ADDomains, "select * from [tblADDomains] where 1=2", qstADOConnect, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf (BackEndDatabase = 1) Then
+                ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnADORs_ADDomains = mGlob.OpenRecordsetEx(qstADOConnect, qstADORs_ADDomains, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
                 End If
 
@@ -54,14 +54,14 @@ Partial Public Class ADConnectionManager
                         strADDomainNetbiosName = String.Empty
                         strADDomainNetbiosName = GetNetBiosDomainName(odomain.Name.ToString, String.Empty, String.Empty, String.Empty)
 
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strCondition = "Select * from [tblADDomains] where [Domain Name]=" & mGlob.Quotes(strADDomainNetbiosName.ToUpper)
                         Else
                             strCondition = "Select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where [Domain Name]=" & mGlob.Quotes(strADDomainNetbiosName.ToUpper)
                         End If
 
                         If Not mGlob.HasData(strCondition,
-                                         IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
+                                         IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
                         Not String.IsNullOrEmpty(strADDomainNetbiosName) Then
                             qstADORs_ADDomains.Addnew()
                             qstADORs_ADDomains("Domain Name") = strADDomainNetbiosName
@@ -92,14 +92,14 @@ Partial Public Class ADConnectionManager
 
                                 currentDomainName = drfoundConn("Domain Name")
 
-                                If (BackEndDatabase = 0) Then
+                                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                                     strCondition = "Select * from [tblADDomains] where [Domain Name]=" & mGlob.Quotes(currentDomainName.ToUpper)
                                 Else
                                     strCondition = "Select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where [Domain Name]=" & mGlob.Quotes(currentDomainName.ToUpper)
                                 End If
 
                                 If Not mGlob.HasData(strCondition,
-                                             IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
+                                             IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
                                     Not String.IsNullOrEmpty(currentDomainName) Then
                                     qstADORs_ADDomains.Addnew()
                                     qstADORs_ADDomains("Domain Name") = currentDomainName.ToUpper
@@ -109,13 +109,13 @@ Partial Public Class ADConnectionManager
                         Next
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(qstADOConnect)
             Else
                 CloseDBConnectionEx(qstADOConnect)
@@ -128,7 +128,7 @@ Partial Public Class ADConnectionManager
              MODULE_NAME, "LoadADDomainList")
         Finally
             If qstADORs_ADDomains IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
@@ -136,7 +136,7 @@ Partial Public Class ADConnectionManager
                 qstADORs_ADDomains = Nothing
             End If
             If qstADOConnect IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(qstADOConnect)
                 Else
                     CloseDBConnectionEx(qstADOConnect)
@@ -164,11 +164,11 @@ Partial Public Class ADConnectionManager
         Try
 
             '// open Connection
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 qstADOConnect = CreateObject("ADODB.Connection")
                 qstADORs_ADDomains = CreateObject("ADODB.Recordset")
                 blnADOresult = OpenConnection(qstADOConnect, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf (BackEndDatabase = 1) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 blnADOresult = OpenDBConnectionEx(qstADOConnect, GetSQLDBName)
             End If
 
@@ -176,9 +176,9 @@ Partial Public Class ADConnectionManager
             If blnADOresult Then
 
                 '// select the records on the tblADDomains table
-                If (BackEndDatabase = 0) Then
+                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     blnADORs_ADDomains = mGlob.OpenRecordSet(qstADORs_ADDomains, "select * from [tblADDomains] where 1=2", qstADOConnect, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf (BackEndDatabase = 1) Then
+                ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     blnADORs_ADDomains = mGlob.OpenRecordsetEx(qstADOConnect, qstADORs_ADDomains, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
                 End If
 
@@ -191,14 +191,14 @@ Partial Public Class ADConnectionManager
                         strADDomainNetbiosName = String.Empty
                         strADDomainNetbiosName = GetNetBiosDomainName(odomain.Name.ToString, String.Empty, String.Empty, String.Empty)
 
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strCondition = "Select * from [tblADDomains] where [Domain Name]=" & mGlob.Quotes(strADDomainNetbiosName)
                         Else
                             strCondition = "Select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where [Domain Name]=" & mGlob.Quotes(strADDomainNetbiosName)
                         End If
 
                         If Not mGlob.HasData(strCondition,
-                                             IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
+                                             IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName)) AndAlso
                             Not String.IsNullOrEmpty(strADDomainNetbiosName) Then
                             qstADORs_ADDomains.Addnew()
                             qstADORs_ADDomains("Domain Name") = strADDomainNetbiosName
@@ -209,13 +209,13 @@ Partial Public Class ADConnectionManager
                     Next odomain
                     GetConnectedForestEntries()
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(qstADOConnect)
             Else
                 CloseDBConnectionEx(qstADOConnect)
@@ -227,7 +227,7 @@ Partial Public Class ADConnectionManager
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "LoadADDomainList")
         Finally
             If qstADORs_ADDomains IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
@@ -235,7 +235,7 @@ Partial Public Class ADConnectionManager
                 qstADORs_ADDomains = Nothing
             End If
             If qstADOConnect IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(qstADOConnect)
                 Else
                     CloseDBConnectionEx(qstADOConnect)
@@ -268,7 +268,7 @@ Partial Public Class ADConnectionManager
 
             '//for store mode zap table data
             If blnCleanUp Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblADDomains", mGlob.CurrentPath("NTFSSAMain.lst", True), "")
                 Else
                     ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName, "")
@@ -276,24 +276,24 @@ Partial Public Class ADConnectionManager
             End If
 
             '// open Connection
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 qstADOConnect = CreateObject("ADODB.Connection")
                 qstADORs_ADDomains = CreateObject("ADODB.Recordset")
                 blnADOresult = OpenConnection(qstADOConnect, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnADOresult = OpenDBConnectionEx(qstADOConnect, GetSQLDBName)
             End If
 
             '// if successful, open empty recordset
             If blnADOresult Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnADORs_ADDomains =
                     OpenRecordSet(qstADORs_ADDomains,
                                   "select * from [tblADDomains] where 1=2",
                                   qstADOConnect, CursorTypeEnum.adOpenForwardOnly,
                                   LockTypeEnum.adLockOptimistic,
                                   CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnADORs_ADDomains =
                         OpenRecordsetEx(qstADOConnect, qstADORs_ADDomains, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
                 End If
@@ -324,13 +324,13 @@ Partial Public Class ADConnectionManager
                     Next odomain
                 End If
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(qstADOConnect)
             Else
                 CloseDBConnectionEx(qstADOConnect)
@@ -342,7 +342,7 @@ Partial Public Class ADConnectionManager
             mGlob.WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListUsingContext")
         Finally
             If qstADORs_ADDomains IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(qstADORs_ADDomains, True)
                 Else
                     CloseRecordsetEx(qstADORs_ADDomains)
@@ -351,7 +351,7 @@ Partial Public Class ADConnectionManager
 
             End If
             If qstADOConnect IsNot Nothing Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(qstADOConnect)
                 Else
                     CloseDBConnectionEx(qstADOConnect)

@@ -217,7 +217,7 @@ Partial Public Class ADConnectionManager
         Dim ConnectionString As String
         Dim ConnectionString1 As String
         Dim strSQLTableName As Object = String.Empty
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' With the local database the prefix is empty and the query runs against
             ' NTFSSAMain.lst; with SQL Server, a tables name of "X" gives the table
             ' [XMainDBtblADDomains].
@@ -225,7 +225,7 @@ Partial Public Class ADConnectionManager
         End If
         Try
             ConnectionString = "Select [Domain Name] from [" & strSQLTableName & "tblADDomains] where [Domain Name]=" & Quotes(DomainName)
-            ConnectionString1 = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+            ConnectionString1 = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
             If HasData(ConnectionString, ConnectionString1) Then
                 IsValidDomain = True
             End If
@@ -241,12 +241,12 @@ Partial Public Class ADConnectionManager
         Dim ConnectionString As String
         Dim ConnectionString1 As String
         Dim strSQLTableName As Object = String.Empty
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLTableName = GetSQLTablesName() & "MainDB"
         End If
         Try
             ConnectionString = "Select [Domain Name] from [" & strSQLTableName & "tblADDomains] where [Domain Name]=" & Quotes(DomainName)
-            ConnectionString1 = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+            ConnectionString1 = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
             If HasData(ConnectionString, ConnectionString1) Then
                 IsValidDomain = True
             End If
@@ -270,40 +270,40 @@ Partial Public Class ADConnectionManager
         ' A forced refresh empties the cached domain and server tables, so the domain list is
         ' rebuilt from the directory below.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName(), "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "")
             End If
         End If
 
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLTableName = GetSQLTablesName() & "MainDB"
         End If
         Dim SqlString As String
         Dim strTargetFile As String
         SqlString = "Select * from [" & strSQLTableName & "tblADDomains]"
-        strTargetFile = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+        strTargetFile = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
         ' The directory is queried only when the cached domain table is empty; otherwise the
         ' stored rows are used.
         If Not HasData(SqlString, strTargetFile) Then '' not data
             LoadADDomainList()
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
             blnIsConnected = OpenConnection(cn, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnIsConnected = OpenDBConnectionEx(cn, GetSQLDBName())
         End If
 
         If blnIsConnected Then
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blnOpenRecordSetResult = OpenRecordSet(rs, "Select distinct * from tblADDomains", cn, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpenRecordSetResult = OpenRecordsetEx(cn, rs, "Select distinct * from [" & strSQLTableName & "tblADDomains]")
             End If
             If blnOpenRecordSetResult Then
@@ -322,12 +322,12 @@ Partial Public Class ADConnectionManager
 L0:
         ' Cleanup picks the close routine by BackEndDatabase, and any value other than 0 takes the
         ' SQL Server path.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(rs, True)
         Else
             CloseRecordsetEx(rs)
         End If
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(cn)
         Else
             CloseDBConnectionEx(cn)
@@ -365,7 +365,7 @@ L1:
 
             '' MainDb is constant value.
             strSQLTableName = String.Empty
-            If BackEndDatabase = 1 Then
+            If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQLTableName = GetSQLTablesName() & "MainDB"
             End If
 
@@ -376,7 +376,7 @@ L1:
                 ' Single quotes are doubled to keep the domain inside the SQL literal; for
                 ' example, a'b becomes 'a''b'.
                 SqlString = "Select * from [" & strSQLTableName & "tblADServers" & "] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " AND [Server Type] = 'DC'"
-                strTargetFile = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+                strTargetFile = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
                 'if there is no data in the table
                 If Not HasData(SqlString, strTargetFile) Then
                     CRs = EnumerateDCComputersTreeNode(strDomain, UserName, Password, LocalBinding)
@@ -391,7 +391,7 @@ L1:
             '' If User Choices Servers Load Servers.
             If IsADServers Then
                 SqlString = "Select * from [" & strSQLTableName & "tblADServers" & "] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " AND [Server Type] = 'Server'"
-                strTargetFile = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+                strTargetFile = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
                 If Not HasData(SqlString, strTargetFile) Then
                     CRs = EnumerateServerComputersTreeNode(strDomain, UserName, Password, LocalBinding)
                     If (Not isCancelled) Then
@@ -404,7 +404,7 @@ L1:
             '' If User Choices Workstations Load Workstations.
             If IsADWorkstations Then
                 SqlString = "Select * from [" & strSQLTableName & "tblADServers" & "] where [Domain Name]='" & Replace(strDomain, "'", "''") & "'" & " AND [Server Type] = 'Workstation'"
-                strTargetFile = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
+                strTargetFile = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())
                 If Not HasData(SqlString, strTargetFile) Then
                     CRs = EnumerateWorkstationComputersTreeNode(strDomain, UserName, Password, LocalBinding)
                     If (Not isCancelled) Then

@@ -213,20 +213,20 @@ Partial Public Class ADConnectionManager
         Dim strSQL As String = String.Empty
         Try
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCon = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 blnOpen = OpenConnection(objCon, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpen = OpenDBConnectionEx(objCon, GetSQLDBName())
             End If
 
             If blnOpen Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The condition 1=2 matches no rows, so the empty recordset only supplies the
                     ' table's columns for AddNew.
                     blnSuccess = OpenRecordSet(objRs, "select * from [tblADDomains] where 1=2", objCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnSuccess = OpenRecordsetEx(objCon, objRs, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
                 End If
 
@@ -239,7 +239,7 @@ Partial Public Class ADConnectionManager
                     For Each d As Domain In domains
                         Dim strNetBIOSDomainName As String = String.Empty
                         strNetBIOSDomainName = GetNetBiosDomainName(d.Name.ToString(), String.Empty, String.Empty, String.Empty, Nothing)
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strSQL = "Select * from [tblADDomains] where [Domain Name]=" & Quotes(strNetBIOSDomainName)
                         Else
                             strSQL = "Select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where [Domain Name]=" & Quotes(strNetBIOSDomainName)
@@ -248,7 +248,7 @@ Partial Public Class ADConnectionManager
                         ' Skips domains already stored and domains whose NetBIOS name came back
                         ' empty. "And" evaluates both sides, so HasData runs even for an empty
                         ' name.
-                        If Not HasData(strSQL, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) And String.IsNullOrEmpty(strNetBIOSDomainName) = False Then
+                        If Not HasData(strSQL, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) And String.IsNullOrEmpty(strNetBIOSDomainName) = False Then
                             objRs.Addnew()
                             objRs("Domain Name") = strNetBIOSDomainName
                             objRs("Forest Name") = d.Name.ToString()
@@ -262,13 +262,13 @@ Partial Public Class ADConnectionManager
         Finally
             Try
                 If blnOpen Then
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRs, True)
                     Else
                         CloseRecordsetEx(objRs)
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)
@@ -346,25 +346,25 @@ Partial Public Class ADConnectionManager
             ' True empties the whole domain table first. With False, new domains are only added to
             ' what is already there.
             If blnCleanUp = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Else
                     ZapSQLTable("[" & GetSQLTablesName() + "MainDBtblADDomains]", GetSQLDBName(), "")
                 End If
             End If
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCon = CreateObject("ADODB.Connection")
                 objRs = CreateObject("ADODB.Recordset")
                 blnOpen = OpenConnection(objCon, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpen = OpenDBConnectionEx(objCon, GetSQLDBName())
             End If
 
             If blnOpen Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnSuccess = OpenRecordSet(objRs, "Select * from [tblADDomains] where 1=2", objCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnSuccess = OpenRecordsetEx(objCon, objRs, "Select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
                 End If
 
@@ -393,7 +393,7 @@ Partial Public Class ADConnectionManager
                         strWhereClause = String.Empty
                         strNetBIOSDomainName = GetNetBiosDomainName(d.Name.ToString(), strDcName, UserName, Password, Nothing)
 
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strTableName = "[tblADDomains]"
                             ' The lookup uses the upper-cased NetBIOS name, while the row is
                             ' stored with the name exactly as returned.
@@ -405,7 +405,7 @@ Partial Public Class ADConnectionManager
                             strWhereClause = "[Domain Name]=" & Quotes(strNetBIOSDomainName.ToUpper())
                         End If
 
-                        If Not HasData(strSQL, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) And String.IsNullOrEmpty(strNetBIOSDomainName) = False Then
+                        If Not HasData(strSQL, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) And String.IsNullOrEmpty(strNetBIOSDomainName) = False Then
                             objRs.Addnew()
                             objRs("Domain Name") = strNetBIOSDomainName
                             objRs("Forest Name") = d.Name.ToString()
@@ -419,13 +419,13 @@ Partial Public Class ADConnectionManager
         Finally
             Try
                 If blnOpen Then
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRs, True)
                     Else
                         CloseRecordsetEx(objRs)
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objCon)
                 Else
                     CloseDBConnectionEx(objCon)

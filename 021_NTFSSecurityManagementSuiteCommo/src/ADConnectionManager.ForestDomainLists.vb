@@ -25,39 +25,39 @@ Partial Public Class ADConnectionManager
         ' A forced refresh empties both the domain and server cache tables first, so the HasData
         ' check below finds nothing and LoadADDomainList reloads them.
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName(), "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "")
             End If
         End If
         ' For the local back end the prefix stays empty and the query names [tblADDomains]; for
         ' SQL a prefix P gives [PMainDBtblADDomains]. The same string builds both table names.
-        If (BackEndDatabase = 1) Then
+        If (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             strTableName = GetSQLTablesName() & "MainDB"
         End If
         ' The cache is loaded only when the domain table is empty, so stale rows stay until a
         ' forced refresh.
-        If Not (HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName()))) Then
+        If Not (HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName()))) Then
             Call LoadADDomainList()
         End If
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             ' Only the local back end creates the ADO objects here. The SQL path passes them as
             ' Nothing to OpenDBConnectionEx and OpenRecordsetEx.
             objADOConnection = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
             BConnected = OpenConnection(objADOConnection, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf (BackEndDatabase = 1) Then ' for SQL
+        ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then ' for SQL
             BConnected = OpenDBConnectionEx(objADOConnection, GetSQLDBName())
         End If
 
         If (BConnected) Then
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 BDataFound = OpenRecordSet(objRS, "Select distinct * from tblADDomains", objADOConnection, _
                     CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-            ElseIf (BackEndDatabase = 1) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 BDataFound = OpenRecordsetEx(objADOConnection, objRS, "Select distinct * from [" & strTableName & "tblADDomains]")
             End If
             If (BDataFound) Then
@@ -78,12 +78,12 @@ Partial Public Class ADConnectionManager
 L0:
         ' Opening handles only back ends 0 and 1, but any other value takes the SQL close path
         ' here.
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(objRS, True)
         Else
             CloseRecordsetEx(objRS)
         End If
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(objADOConnection)
         Else
             CloseDBConnectionEx(objADOConnection)
@@ -120,33 +120,33 @@ L1:
         BDataFound = False
         blnRetVal = True
         If ABForced Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Zap("tblADServers", CurrentPath("NTFSSAMain.lst", True), "")
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName(), "")
                 ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "")
             End If
         End If
-        If (BackEndDatabase = 1) Then
+        If (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             strTableName = GetSQLTablesName() & "MainDB"
         End If
-        If Not (HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName()))) Then
+        If Not (HasData("Select * from [" & strTableName & "tblADDomains]", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), GetSQLDBName()))) Then
             Call LoadADDomainList()
         End If
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             objADOConnection = CreateObject("ADODB.Connection")
             objRS = CreateObject("ADODB.Recordset")
             BConnected = OpenConnection(objADOConnection, CurrentPath("NTFSSAMain.lst", True))
-        ElseIf (BackEndDatabase = 1) Then ' for SQL
+        ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then ' for SQL
             BConnected = OpenDBConnectionEx(objADOConnection, GetSQLDBName())
         End If
 
         If (BConnected) Then
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 BDataFound = OpenRecordSet(objRS, "Select distinct * from tblADDomains where [Forest Name]=" & Quotes(strForestName), objADOConnection, _
                     CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
-            ElseIf (BackEndDatabase = 1) Then ' for SQL
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then ' for SQL
                 BDataFound = OpenRecordsetEx(objADOConnection, objRS, "Select distinct * from [" & strTableName & "tblADDomains] where [Forest Name]=" & Quotes(strForestName))
             End If
 
@@ -163,13 +163,13 @@ L1:
             End If
         End If
 L0:
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(objRS, True)
         Else
             CloseRecordsetEx(objRS)
         End If
 
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(objADOConnection)
         Else
             CloseDBConnectionEx(objADOConnection)
@@ -319,27 +319,27 @@ L1:
         Dim blnFound As Boolean = False
         Try
             If blnCleanUp Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblADDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Else
                     ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADDomains]", GetSQLDBName(), "")
                 End If
             End If
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADOConnection = CreateObject("ADODB.Connection")
                 objRecordset = CreateObject("ADODB.Recordset")
                 bConnected = OpenConnection(objADOConnection, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bConnected = OpenDBConnectionEx(objADOConnection, GetSQLDBName())
             End If
             If bConnected Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The "where 1=2" filter returns no rows but carries the table's columns,
                     ' giving an empty updatable recordset that AddNew below can append to.
                     blnFound = OpenRecordSet(objRecordset, "select * from [tblADDomains] where 1=2", objADOConnection, _
                             CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnFound = OpenRecordsetEx(objADOConnection, objRecordset, "select * from [" & GetSQLTablesName() & "MainDBtblADDomains] where 1=2")
 
                 End If
@@ -381,13 +381,13 @@ L1:
                 End If
                 ' The recordset is closed only when the connection was opened. The connection
                 ' close below runs for either back end.
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objADOConnection)
             Else
                 CloseDBConnectionEx(objADOConnection)
@@ -395,7 +395,7 @@ L1:
             Exit Sub
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "GetADDomainListUsingContextFromForest")
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordset, True)
                 CloseConnection(objADOConnection)
             Else

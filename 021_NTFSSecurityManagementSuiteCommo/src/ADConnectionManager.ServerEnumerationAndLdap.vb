@@ -369,22 +369,22 @@ Partial Public Class ADConnectionManager
         Dim strComputerType As String
         Dim strKey As String
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Cn = CreateObject("ADODB.Connection")
                 Rs = CreateObject("ADODB.Recordset")
                 bDone = OpenConnection(Cn, CurrentPath("NTFSSAMain.lst", True))
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bDone = OpenDBConnectionEx(Cn, GetSQLDBName())
             End If
 
 
             If bDone = True Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The condition 1=2 returns no rows. It opens an empty recordset that carries
                     ' only the column layout, so AddNew can append without loading existing rows.
                     Flag = OpenRecordSet(Rs, "Select * from [tblADServers] where 1=2", Cn, CursorTypeEnum.adOpenForwardOnly, _
                          LockTypeEnum.adLockOptimistic, CursorLocationEnum.adUseClient)
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Flag = OpenRecordsetEx(Cn, Rs, "Select * from [" & GetSQLTablesName() & "MainDBtblADServers] where 1=2")
                 End If
 
@@ -408,20 +408,20 @@ Partial Public Class ADConnectionManager
                         End If
                     Next
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseRecordset(Rs, True)
                 Else
                     Call CloseRecordsetEx(Rs)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseConnection(Cn)
             Else
                 Call CloseDBConnectionEx(Cn)
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "SaveADComputerListToDB")
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseRecordset(Rs, True)
                 Call CloseConnection(Cn)
             Else
@@ -526,7 +526,7 @@ Partial Public Class ADConnectionManager
 
         ' The SQL back end prefixes the table with "MainDB", the same name SaveADComputerListToDB
         ' writes to.
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             HasData = "MainDB"
         End If
 
@@ -539,7 +539,7 @@ Partial Public Class ADConnectionManager
             " AND [Server Type] = 'DC'"
             ' Each type is enumerated only when the table has no rows for this domain and type.
             ' Saved rows therefore act as a cache, and a refresh needs them deleted first.
-            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                 dcComputerItems = ADConnectionManager.EnumerateDCComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                 ' After a cancel nothing is saved, so the next call enumerates this type again.
                 If isCancelled = False Then
@@ -553,7 +553,7 @@ Partial Public Class ADConnectionManager
             strSQLQuery =
             "Select * from [" & GetSQLTablesName() & HasData & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" &
             " AND [Server Type] = 'Server'"
-            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                 dcComputerItems = EnumerateServerComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                 If isCancelled = False Then
                     Call SaveADComputerListToDB(strDomainName, dcComputerItems)
@@ -568,7 +568,7 @@ Partial Public Class ADConnectionManager
             strSQLQuery =
             "Select * from [" & GetSQLTablesName() & HasData & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'" &
             " AND [Server Type] = 'Workstation'"
-            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
+            If mGlob.HasData(strSQLQuery, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), GetSQLDBName())) = False Then
                 dcComputerItems = EnumerateWorkstationComputersTreeNode(strDomainName, UserName, Password, LocalBinding)
                 If isCancelled = False Then
                     Call SaveADComputerListToDB(strDomainName, dcComputerItems)

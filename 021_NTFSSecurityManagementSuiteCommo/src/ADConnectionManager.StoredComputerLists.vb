@@ -102,13 +102,13 @@ Partial Public Class ADConnectionManager
             If (GetBindingOptions(strDomainName, bIsLocal, processupdater.UpdaterUI, True)) Then
                 ' The prefix stays empty for Access, so the table name is plain tblADServers. SQL
                 ' Server adds the tables-name prefix plus MainDB.
-                If BackEndDatabase = 1 Then
+                If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strADDomainsTable = GetSQLTablesName() & "MainDB"
                 End If
 
                 If (IsADDomainControllers) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'DC'"
-                    If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
+                    If HasData(strSql, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
                         dctEnumerated = EnumerateDCComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         ' A cancelled enumeration is not saved, so no rows exist for it and the
                         ' next call enumerates again.
@@ -123,7 +123,7 @@ Partial Public Class ADConnectionManager
 
                 If (IsADServers) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'Server'"
-                    If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
+                    If HasData(strSql, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
                         dctEnumerated = EnumerateServerComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         If Not isCancelled Then
                             SaveADComputerListToDB(strDomainName, dctEnumerated)
@@ -136,7 +136,7 @@ Partial Public Class ADConnectionManager
 
                 If (IsADWorkstations) Then
                     strSql = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & strSqlDomainName & "'" & " AND [Server Type] = 'Workstation'"
-                    If HasData(strSql, IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
+                    If HasData(strSql, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())) = False Then
                         dctEnumerated = EnumerateWorkstationComputersTreeNode(strDomainName, ServerEnumUserName, ServerEnumPassword, LocalBinding)
                         If Not isCancelled Then
                             SaveADComputerListToDB(strDomainName, dctEnumerated)
@@ -150,18 +150,18 @@ Partial Public Class ADConnectionManager
                 ' The stored list is read when the enumerations above left nothing or a category
                 ' was already stored. Each enumeration is added to dctFinalServerItems.
                 If dctFinalServerItems.Count = 0 OrElse bReadStored Then
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objCon = CreateObject("ADODB.Connection") ' Creates a Connection object
                         objHostListRs = CreateObject("ADODB.Recordset") ' Creates a Recordset object
                         DBOpen = OpenConnection(objCon, CurrentPath("NTFSSAMain.lst"))
-                    ElseIf BackEndDatabase = 1 Then
+                    ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         DBOpen = OpenDBConnectionEx(objCon, GetSQLDBName())
                     End If
 
                     If DBOpen Then
-                        If (BackEndDatabase = 0) Then
+                        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                             FNDStatus = OpenRecordSet(objHostListRs, "Select * from tblADServers where [Domain Name]='" & strSqlDomainName & "'" & Where(), objCon, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient) ' Opens the Recordset
-                        ElseIf (BackEndDatabase = 1) Then
+                        ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                             FNDStatus = OpenRecordsetEx(objCon, objHostListRs, "Select * from [" & GetSQLTablesName() & "MainDBtblADServers] where [Domain Name]='" & strSqlDomainName & "'" & Where())
                         End If
 
@@ -177,14 +177,14 @@ Partial Public Class ADConnectionManager
                                 objHostListRs.MoveNext() ' Moves the pointer on one record
                             Loop
                         End If
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(objHostListRs, True)
                         Else
                             CloseRecordsetEx(objHostListRs)
                         End If
                     End If
 
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseConnection(objCon)
                     Else
                         CloseDBConnectionEx(objCon)
@@ -194,9 +194,9 @@ Partial Public Class ADConnectionManager
             Else
                 ' When binding fails, the stored computers for the domain are deleted and an empty
                 ' dictionary is returned.
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Zap("tblADServers", CurrentPath("NTFSSAMain.lst"), "[Domain Name]=" & Quotes(strDomainName))
-                ElseIf BackEndDatabase = 1 Then
+                ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ZapSQLTable("[" & GetSQLTablesName() & "MainDBtblADServers]", GetSQLDBName(), "[Domain Name]=" & Quotes(strDomainName))
                 End If
             End If
@@ -208,10 +208,10 @@ Partial Public Class ADConnectionManager
             ' The recordset and connection are closed here as well, so an error path releases
             ' them too.
             If objHostListRs IsNot Nothing Then
-                If BackEndDatabase = 0 Then CloseRecordset(objHostListRs, True) Else CloseRecordsetEx(objHostListRs)
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseRecordset(objHostListRs, True) Else CloseRecordsetEx(objHostListRs)
             End If
             If objCon IsNot Nothing Then
-                If BackEndDatabase = 0 Then CloseConnection(objCon) Else CloseDBConnectionEx(objCon)
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then CloseConnection(objCon) Else CloseDBConnectionEx(objCon)
                 objCon = Nothing
             End If
             If objHostListRs IsNot Nothing Then
@@ -308,7 +308,7 @@ Partial Public Class ADConnectionManager
         Dim strExecutionDBName As String = String.Empty
 
 
-        If BackEndDatabase = 1 Then
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strADDomainsTable = GetSQLTablesName() & "MainDB"
         End If
         DomainName = strDomainName
@@ -317,7 +317,7 @@ Partial Public Class ADConnectionManager
         If (GetBindingOptions(strDomainName, blnIsLocal, Nothing, True)) Then
             Dim strADDomainQuery As String = "Select * from [" & strADDomainsTable & "tblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'"
             Dim strDBNameADDomainValue As String
-            strDBNameADDomainValue = IIf(BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())
+            strDBNameADDomainValue = IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst"), GetSQLDBName())
             ' With no stored rows, the domain is enumerated through the "Binding to Domain"
             ' process into _dctADComputerList. Otherwise the stored list is loaded into it.
             If (HasData(strADDomainQuery, strDBNameADDomainValue) = False) Then
@@ -326,15 +326,15 @@ Partial Public Class ADConnectionManager
                 StoredADComputersForDomain(strDomainName, _dctADComputerList)
             End If
         Else
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 Zap("tblADServers", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))
-            ElseIf (BackEndDatabase = 1) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 ZapSQLTable("[" & strADDomainsTable & "tblADServers]", strDatabaseName, "[Domain Name]=" & Quotes(strDomainName))
             End If
             _dctADComputerList = New Dictionary(Of String, String)
         End If
 
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             strTempTblName = "tblDomainSummaryHostsList"
             strExecutionDBName = CurrentPath("NTFSSAMain.lst")
             ' LCase lowers the whole quoted literal so it compares equal to the lowered column.
@@ -345,7 +345,7 @@ Partial Public Class ADConnectionManager
             ' kept.
             strNameSpaces = strNameSpaces & " And TaskName is null"
             Zap(strTempTblName, CurrentPath("NTFSSAInfo.src"), strNameSpaces)
-        ElseIf (BackEndDatabase = 1) Then
+        ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             ' strResName selects the SQL Server table. The Access table name does not depend on
             ' it.
             strTempTblName = "[" & GetSQLTablesName() & strResName & "tblDomainSummaryHostsList]"
@@ -358,30 +358,30 @@ Partial Public Class ADConnectionManager
         End If
 
         ' Open the Access Database Info
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objDomTemp = CreateObject("ADODB.Connection") ' Creates a Connection object
             bADTempDomainDBOpen = OpenConnection(objDomTemp, CurrentPath("NTFSSAInfo.src")) ' Opens a connection to the database
-        ElseIf (BackEndDatabase = 1) Then
+        ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             bADTempDomainDBOpen = OpenDBConnectionEx(objDomTemp, strExecutionDBName)
         End If
         ' If the database was opened successfully 
         If bADTempDomainDBOpen Then
             Dim dctEnum As Dictionary(Of String, String).KeyCollection.Enumerator
             ' Open the Access Database Domain"
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objDomOpenTemp = CreateObject("ADODB.Connection") ' Creates a Connection object
                 bADServerDBOpen = OpenConnection(objDomOpenTemp, CurrentPath("NTFSSADom.ark")) ' Opens a connection to the database
-            ElseIf (BackEndDatabase = 1) Then
+            ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 ' With SQL Server, both connections open the same database.
                 bADServerDBOpen = OpenDBConnectionEx(objDomOpenTemp, strExecutionDBName)
             End If
             If bADServerDBOpen Then
-                If (BackEndDatabase = 0) Then
+                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     objDomTempo = CreateObject("ADODB.Recordset") ' Creates a Recordset object
                     ' WHERE 1=2 returns no rows. The recordset is opened only to append with
                     ' AddNew, without loading existing rows.
                     bADServersFound = OpenRecordSet(objDomTempo, "SELECT * FROM " & strTempTblName & " WHERE 1=2", objDomTemp, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic, CursorLocationEnum.adUseClient)
-                ElseIf (BackEndDatabase = 1) Then
+                ElseIf (BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                     bADServersFound = OpenRecordsetEx(objDomTemp, objDomTempo, "SELECT * FROM [" & GetSQLTablesName() & "InfotblDomainSummaryHostsList] WHERE 1=2")
                 End If
                 ' If the recordset was opened successfully 
@@ -401,7 +401,7 @@ Partial Public Class ADConnectionManager
                         objDomTempo.Update() ' Updates the Recordset
                         Dim strExecutionTable As String
                         strExecutionTable = String.Empty
-                        If BackEndDatabase = 1 Then
+                        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             strExecutionTable = GetSQLTablesName() & "StandardDom"
 
                         End If
@@ -416,21 +416,21 @@ Partial Public Class ADConnectionManager
 
                     Loop
                     dctEnum.Dispose()
-                    If (BackEndDatabase = 0) Then
+                    If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CloseRecordset(objDomTempo, True) ' Closes the Recordset
                     Else
                         CloseRecordsetEx(objDomTempo)
                     End If
                 End If
 
-                If (BackEndDatabase = 0) Then
+                If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     CloseConnection(objDomOpenTemp) ' Closes the Database connection
                 Else
                     CloseDBConnectionEx(objDomOpenTemp)
                 End If
             End If
 
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 CloseConnection(objDomTemp) ' Closes the Database connection
             Else
                 CloseDBConnectionEx(objDomTemp)
@@ -441,17 +441,17 @@ Partial Public Class ADConnectionManager
 ' an error happened before creation. The close helpers must accept both.
 L0:
 
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseRecordset(objDomTempo, True) ' Closes the Recordset
         Else
             CloseRecordsetEx(objDomTempo)
         End If
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(objDomOpenTemp) ' Closes the Database connection
         Else
             CloseDBConnectionEx(objDomOpenTemp)
         End If
-        If (BackEndDatabase = 0) Then
+        If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             CloseConnection(objDomTemp) ' Closes the Database connection
         Else
             CloseDBConnectionEx(objDomTemp)

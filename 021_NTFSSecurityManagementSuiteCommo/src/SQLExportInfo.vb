@@ -682,7 +682,7 @@ errHandler:
             InitializeConnection = New SqlConnection()
             ' Only BackEndDatabase = 1 opens a connection. Otherwise an unopened SqlConnection is
             ' returned, and the callers' State checks skip the write.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.SQLAuthentication Then
                     strConnection = "Data Source=" & ADConnectionManager.SQLServerName & ";Initial Catalog=" & ADConnectionManager.GetSQLDBName() &
                                   ";User ID=" & ADConnectionManager.SQLServerUserName & ";Password=" & ADConnectionManager.SQLServerUserPassword

@@ -582,9 +582,9 @@ Public Class Utilities
             ' Any mode other than "MDB" selects backend 1. This includes the empty string
             ' returned when the file could not be read.
             If strAuthenticationMode = "MDB" Then
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             Else
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
             If IsMultipleDB Then
                 ADConnectionManager.SQLDatabaseCreation = SQLDatabaseCreation.MultipleDB
@@ -601,7 +601,7 @@ Public Class Utilities
                 ADConnectionManager.CurrentAuthMode = mGlob.AuthenticationMode.WindowsAuthentication
             End If
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not IsSQLDatabase Then
                     ' Or evaluates all three checks. Any missing server, user or password
                     ' under backend 1 with mode 1 marks a first-time load.
@@ -777,7 +777,7 @@ Public Class Utilities
         Dim blnCheckSQL As Boolean = False
         Dim strError As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 SQLQuery = "Select count(*) from sys.databases where name= @DBName"
                 If OpenSQLConnection(objcn, "Master") Then
                     objCmd = New SqlClient.SqlCommand(SQLQuery, objcn)

@@ -51,7 +51,7 @@ Partial Public Module mGlob
 
         ' A BackEndDatabase of 0 uses the Jet routines in this module. Any other value goes
         ' through the Ex routines.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lobj_Connection = CreateObject("ADODB.Connection")
             lobj_Records = CreateObject("ADODB.Recordset")
 
@@ -88,14 +88,14 @@ ErrorHandler:
 ' their references to Nothing, so on the 0 back end only objects left open are closed again.
 Cleanup:
         If Not lobj_Records Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(lobj_Records, True)
             Else
                 CloseRecordsetEx(lobj_Records)
             End If
         End If
         If Not lobj_Connection Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(lobj_Connection)
             Else
                 CloseDBConnectionEx(lobj_Connection)
@@ -565,10 +565,10 @@ ExitProcedure:
         ' Cleanup code. Always close the database connection and recor-
         ' dsets and set all the object vars to nothing.
         ' ###############################################################
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(lobj_Records)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(lobj_Connection)
         End If
 

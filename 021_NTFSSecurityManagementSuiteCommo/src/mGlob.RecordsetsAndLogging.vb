@@ -15,7 +15,7 @@ Partial Public Module mGlob
 
         ' Only the SQL Server back end (1) opens anything; for any other value the recordset is
         ' left untouched and False is returned.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If objRsSrc Is Nothing Then
                 objRsSrc = CreateObject("ADODB.Recordset")
@@ -57,7 +57,7 @@ Handler_Error:
 
         OpenRecordsetExWithLocation = False
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             ' CursorLocation is applied only to a recordset created here; one passed in keeps its
             ' own location.
@@ -149,9 +149,9 @@ Handler_Error:
         ' on still returns True.
         GetComputersInDomainOnlyDC = True
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
 
@@ -160,7 +160,7 @@ Handler_Error:
         strQuery = strQuery & " where [Domain Name]='" & Replace(strDomain, "'", "''") & "'"
 
         'Deciding If we want To enumerate through computers inside The current domain, otherwise we assume that we want to get the information from The Database
-        If Not HasData(strQuery, IIf((ADConnectionManager.BackEndDatabase = 0), CurrentPath("NTFSSAMain.lst"), _
+        If Not HasData(strQuery, IIf((ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess), CurrentPath("NTFSSAMain.lst"), _
             ADConnectionManager.GetSQLDBName())) Then
 
             'code for populating the database
@@ -170,10 +170,10 @@ Handler_Error:
 
             objARK.ErrorLogFileName = (CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"))
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'passing the flag if we are in a MDB version
                 objARK.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'passing the flag if we are in a MDB version
                 objARK.IsMDB = False
 
@@ -192,7 +192,7 @@ Handler_Error:
             objARK.GetComputersInDomain(strDomain, CurrentPath("NTFSSAMain.lst"), C_USE_COMPUTER_NAME)
 
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(objSQLRS)
                 CloseDBConnectionEx(objSQLCN)
             End If
@@ -203,7 +203,7 @@ Handler_Error:
 
         'Checking For The Numberof computers in the current Domain
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             objConntmp = CreateObject("ADODB.Connection")
             objRstmp = CreateObject("ADODB.Recordset")
@@ -211,7 +211,7 @@ Handler_Error:
             OpenConnection(objConntmp, CurrentPath("NTFSSAMain.lst"))
             OpenRecordSet(objRstmp, "Select * from tblServers where [Domain Name]='" & Replace(strDomain, "'", "''") & "' and [Server Type]='DC'", objConntmp, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If OpenDBConnectionEx(objConntmp, ADConnectionManager.GetSQLDBName()) Then
 
@@ -265,7 +265,7 @@ Exit_Handler:
 
 
         ' Cleanup picks the close helpers matching the back end used to open the objects.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRstmp)
             CloseConnection(objConntmp)
         Else
@@ -392,7 +392,7 @@ Public Function GetRecordCount(ByVal strTableName As String, ByVal strDatabase A
     ' The result is 0 when the connection fails, the count on success, and -1 after any error.
     lRecCount = 0
 
-    If ADConnectionManager.BackEndDatabase = 0 Then
+    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         objCN = CreateObject("ADODB.Connection")
         objRS = CreateObject("ADODB.RecordSet")
 
@@ -437,7 +437,7 @@ Exit_Handler:
 
     ' Objects already closed above are passed to the close helpers again here.
     If Not objCN Is Nothing Then
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objCN)
         Else
             CloseDBConnectionEx(objCN)
@@ -446,7 +446,7 @@ Exit_Handler:
 
 
     If Not objCN Is Nothing Then
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRS)
         Else
             CloseRecordsetEx(objRS)

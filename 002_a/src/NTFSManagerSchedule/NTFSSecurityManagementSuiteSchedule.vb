@@ -81,13 +81,13 @@ Partial Friend Class frmManagerExport
         Dim bUseSQLAuthentication As Boolean = False
 
         If sDBType = "MDB" Then
-            BackEndDatabase = 0
+            BackEndDatabase = mGlob.backendDatabase.MSAccess
         Else
-            BackEndDatabase = 1
+            BackEndDatabase = mGlob.backendDatabase.SQLServer
         End If
 
-        If BackEndDatabase = 1 Then
-            ADConnectionManager.BackEndDatabase = 1
+        If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
 
             If bIsRestore = True Then
                 ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB
@@ -107,7 +107,7 @@ Partial Friend Class frmManagerExport
         End If
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Len(Dir(mGlob.CurrentPath("NTFSManagerInfo.src"), vbNormal)) = 0 Then
                 Call WriteToLogFile(mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), 0, "Could not find the Schedule information database.", "Schedule", "form_load", Nothing)
                 blnStartFlag = False
@@ -125,7 +125,7 @@ Partial Friend Class frmManagerExport
         ADConnectionManager.SQLServerUserPassword = SQLServerUserPassword
         ADConnectionManager.CurrentAuthMode = CurrentAuthMode
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenRecordBase("Select * from tblScheduleMain where lcase(TaskName) = " & Quotes(LCase(strTaskName)), mGlob.CurrentPath("NTFSManagerInfo.src")) = False Then
                 End
             End If
@@ -135,7 +135,7 @@ Partial Friend Class frmManagerExport
             End If
         End If
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objADOConnectionExport = vb.CreateObject("ADODB.Connection")
             objADORecordsetExport = vb.CreateObject("ADODB.Recordset")
             objADOConnectionExport.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src"))
@@ -164,7 +164,7 @@ Partial Friend Class frmManagerExport
 
         If intReportCategory = ReportCategory.PERMISSIONS_UNKNOWN Then
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADORecordsetExport.Open("Select * From tblSchedules Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 2, 3)
             Else
                 Call OpenRecordsetEx_WithLocation(objADOConnectionExport, objADORecordsetExport, "Select * From [" & ADConnectionManager.GetSQLTablesName & "InfotblSchedules] Where LOWER(TaskName) = " & Quotes(LCase(strTaskName)), CursorLocationEnum.adUseClient)
@@ -232,7 +232,7 @@ Partial Friend Class frmManagerExport
         Dim blnData As Boolean
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bOpenConnection = vb.CreateObject("ADODB.Connection")
                 bOpenConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DatabasePath)
             Else
@@ -242,7 +242,7 @@ Partial Friend Class frmManagerExport
             blnData = False
 
             If bOpenConnection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bOpenRecordSet = vb.CreateObject("ADODB.Recordset")
                     bOpenRecordSet.CursorLocation = 3
                     bOpenRecordSet.Open("Select [Folder Path] from [tblRevokeManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), bOpenConnection, 0, 1)
@@ -295,7 +295,7 @@ Partial Friend Class frmManagerExport
         Dim blnData As Boolean
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bOpenConnection = vb.CreateObject("ADODB.Connection")
                 bOpenConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & AStr_DatabasePath)
             Else
@@ -305,7 +305,7 @@ Partial Friend Class frmManagerExport
             blnData = False
 
             If bOpenConnection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bOpenRecordSet = vb.CreateObject("ADODB.Recordset")
                     bOpenRecordSet.CursorLocation = 3
                     bOpenRecordSet.Open("Select [Folder Path] from [tblManagerSharedFoldersList] where [ReportID] = " & Quotes(AStr_ReportID) & " And [TaskName] = " & Quotes(AStr_TaskName), bOpenConnection, 0, 1)

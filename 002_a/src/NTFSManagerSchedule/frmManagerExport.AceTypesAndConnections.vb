@@ -30,7 +30,7 @@ Partial Friend Class frmManagerExport
 
         ' BackEndDatabase 0 selects Access files through Jet and any other value selects SQL
         ' Server. With Access, sTableName stays empty, so the source table name has no prefix.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -87,7 +87,7 @@ Partial Friend Class frmManagerExport
         Dim strSettingsTableName As String = String.Empty
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -134,7 +134,7 @@ Partial Friend Class frmManagerExport
         AdoRs = CreateObject("ADODB.Recordset")
         Dim strSettingsTableName As String = String.Empty
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Adoconn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Adoconnauditinfo.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else

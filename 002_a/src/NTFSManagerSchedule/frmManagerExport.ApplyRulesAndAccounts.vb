@@ -25,7 +25,7 @@ Partial Friend Class frmManagerExport
         Dim FoundRecordSet3 As Boolean = False
 
         ' A BackEndDatabase of 0 selects the Access files; any other value selects SQL Server.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             FoundConnection = OpenConnection(SecuritySuiteDbconn, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             foundConnection3 = OpenConnection(rsOptions, objExport.DbName("Permission Manager"))
 
@@ -78,7 +78,7 @@ Partial Friend Class frmManagerExport
                             CurrRecordSet.MoveNext()
                         End While
 
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(nRecordEffected, True)
                         Else
                             CloseRecordsetEx(nRecordEffected)
@@ -86,7 +86,7 @@ Partial Friend Class frmManagerExport
 
                     End If
 
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(CurrRecordSet, True)
                     Else
                         CloseRecordsetEx(CurrRecordSet)
@@ -94,7 +94,7 @@ Partial Friend Class frmManagerExport
 
                 End If
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(rsOptions)
                 Else
                     CloseDBConnectionEx(rsOptions)
@@ -102,7 +102,7 @@ Partial Friend Class frmManagerExport
             End If
 
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(SecuritySuiteDbconn)
             Else
                 CloseDBConnectionEx(SecuritySuiteDbconn)
@@ -113,14 +113,14 @@ Partial Friend Class frmManagerExport
         ' These closes run whatever happened above, including after the same objects were already
         ' closed inside the nested blocks.
         If Not CurrRecordSet Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(CurrRecordSet, True)
             Else
                 CloseRecordsetEx(CurrRecordSet)
             End If
         End If
         If Not nRecordEffected Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(nRecordEffected, True)
             Else
                 CloseRecordsetEx(nRecordEffected)
@@ -128,7 +128,7 @@ Partial Friend Class frmManagerExport
         End If
 
         If Not SecuritySuiteDbconn Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(SecuritySuiteDbconn)
             Else
                 CloseDBConnectionEx(SecuritySuiteDbconn)
@@ -136,7 +136,7 @@ Partial Friend Class frmManagerExport
         End If
 
         If Not rsOptions Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(rsOptions)
             Else
                 CloseDBConnectionEx(rsOptions)
@@ -171,7 +171,7 @@ Partial Friend Class frmManagerExport
         ' tblRevokeManagerAccountsList table.
         Dim tableName As String = String.Empty
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DbConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -233,7 +233,7 @@ Partial Friend Class frmManagerExport
 
         Dim tableName As String = String.Empty
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             DbConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             DbPermissionConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else

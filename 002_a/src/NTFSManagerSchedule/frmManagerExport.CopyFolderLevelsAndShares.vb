@@ -27,7 +27,7 @@ Partial Friend Class frmManagerExport
         ' BackEndDatabase = 0 selects the file database with OpenConnection/OpenRecordSet; any
         ' other value selects the SQL Server helpers, and the matching close helpers must be used
         ' throughout.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             isConnectionOpenedSource = OpenConnection(objmun, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             isConnectionOpenedNTFSAudit = OpenConnection(objSecond, objExport.DbName("Permission Manager"))
             ' The source cursor is forward-only and read-only because rows are only read once in
@@ -68,25 +68,25 @@ Partial Friend Class frmManagerExport
                             rsSource.MoveNext()
                         End While
                         ' Recordsets are closed before the connection they were opened on.
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(rsDestination, True)
                         Else
                             CloseRecordsetEx(rsDestination)
                         End If
                     End If
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsSource, True)
                     Else
                         CloseRecordsetEx(rsSource)
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objSecond)
                 Else
                     CloseDBConnectionEx(objSecond)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objmun)
             Else
                 CloseDBConnectionEx(objmun)
@@ -95,28 +95,28 @@ Partial Friend Class frmManagerExport
         ' These checks close whatever the nested block did not, for example when a connection
         ' failed to open; repeated closes raise errors that are swallowed.
         If Not rsSource Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(rsSource, True)
             Else
                 CloseRecordsetEx(rsSource)
             End If
         End If
         If Not rsDestination Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(rsDestination, True)
             Else
                 CloseRecordsetEx(rsDestination)
             End If
         End If
         If Not objmun Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objmun)
             Else
                 CloseDBConnectionEx(objmun)
             End If
         End If
         If Not objSecond Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objSecond)
             Else
                 CloseDBConnectionEx(objSecond)
@@ -140,7 +140,7 @@ Partial Friend Class frmManagerExport
         Dim isRecordSetOpenedSource As Boolean = False
         Dim isConnectionOpenedNTFSAudit As Boolean = False
         Dim isRecordSetOpenedDestination As Boolean = False
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             isConnectionOpenedSource = OpenConnection(objmun, mGlob.CurrentPath("NTFSManagerInfo.src", True))
             isConnectionOpenedNTFSAudit = OpenConnection(objSecond, objExport.DbName("Permission Manager"))
             isRecordSetOpenedSource = OpenRecordSet(rsSource, "SELECT * FROM [tblManagerSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName), objmun, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly, CursorLocationEnum.adUseClient)
@@ -171,53 +171,53 @@ Partial Friend Class frmManagerExport
                             rsDestination.Update()
                             rsSource.MoveNext()
                         End While
-                        If BackEndDatabase = 0 Then
+                        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             CloseRecordset(rsDestination, True)
                         Else
                             CloseRecordsetEx(rsDestination)
                         End If
                     End If
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsSource, True)
                     Else
                         CloseRecordsetEx(rsSource)
                     End If
                 End If
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objSecond)
                 Else
                     CloseDBConnectionEx(objSecond)
                 End If
             End If
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objmun)
             Else
                 CloseDBConnectionEx(objmun)
             End If
         End If
         If Not rsSource Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(rsSource, True)
             Else
                 CloseRecordsetEx(rsSource)
             End If
         End If
         If Not rsDestination Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(rsDestination, True)
             Else
                 CloseRecordsetEx(rsDestination)
             End If
         End If
         If Not objmun Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objmun)
             Else
                 CloseDBConnectionEx(objmun)
             End If
         End If
         If Not objSecond Is Nothing Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objSecond)
             Else
                 CloseDBConnectionEx(objSecond)

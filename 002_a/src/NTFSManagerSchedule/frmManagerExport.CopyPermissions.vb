@@ -37,7 +37,7 @@ Partial Friend Class frmManagerExport
         Dim Lc_SQLTabName As String = String.Empty
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -103,7 +103,7 @@ Partial Friend Class frmManagerExport
         Dim Lc_SQLTabName As String = String.Empty
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -162,7 +162,7 @@ Partial Friend Class frmManagerExport
         Dim Lc_SQLTabName As String = String.Empty
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -219,7 +219,7 @@ Partial Friend Class frmManagerExport
         Dim Lc_SQLTabName As String = String.Empty
 
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Lc_Con.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             Lc_Con1.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else

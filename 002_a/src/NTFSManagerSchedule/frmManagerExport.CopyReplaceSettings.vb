@@ -23,7 +23,7 @@ Partial Friend Class frmManagerExport
         ' becomes the shared prefix plus "Info".
         Dim ltablename As String = String.Empty
         'Code to open the connection and record set to the Program database
-        If i.BackEndDatabase = 0 Then
+        If i.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -74,7 +74,7 @@ Partial Friend Class frmManagerExport
         lrst = CreateObject("ADODB.Recordset")
         Dim ltablename As String = String.Empty
         'Code to open the connection and record set to the Program database
-        If i.BackEndDatabase = 0 Then
+        If i.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -118,7 +118,7 @@ Partial Friend Class frmManagerExport
         lrst = CreateObject("ADODB.Recordset")
         Dim ltablename As String = String.Empty
         'Code to open the connection and record set to the Program database
-        If i.BackEndDatabase = 0 Then
+        If i.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mGlob.CurrentPath("NTFSManagerInfo.src", True))
             lcon_bl_bm.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objExport.DbName("Permission Manager"))
         Else
@@ -157,7 +157,7 @@ Partial Friend Class frmManagerExport
         Dim lcon_bl As Object = Nothing
         Dim lrst As Object = Nothing
         Try
-            If i.BackEndDatabase = 0 Then
+            If i.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lcon_bl = CreateObject("ADODB.Connection")
                 lcon_bl.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dbName)
             Else
@@ -166,7 +166,7 @@ Partial Friend Class frmManagerExport
             lbd = False
             'Code to open the connection and record set to the Program database
             If lcon_bl.State Then
-                If i.BackEndDatabase = 0 Then
+                If i.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     lrst = CreateObject("ADODB.Recordset")
                     ' Value 3 is a client-side cursor, matching adUseClient in the SQL Server
                     ' branch.

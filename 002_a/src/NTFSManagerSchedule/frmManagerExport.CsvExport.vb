@@ -208,7 +208,7 @@ Partial Friend Class frmManagerExport
 
         TableHasRecords = False
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objDBConnection = CreateObject("ADODB.Connection")
             objRecSet = CreateObject("ADODB.Recordset")
             objDBConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strActiveDBPath)
@@ -226,7 +226,7 @@ Partial Friend Class frmManagerExport
 
 ' Success also runs into this label, so cleanup happens on every path.
 ErrorHandler:
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRecSet, True)
             CloseConnection(objDBConnection)
         Else

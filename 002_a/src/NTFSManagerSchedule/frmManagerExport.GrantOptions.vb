@@ -20,7 +20,7 @@ Partial Friend Class frmManagerExport
             ' A value of 0 opens the Access file at databasePath through Jet. Any other value goes
             ' through the shared helper, and only that branch qualifies table names with
             ' GetSQLTablesName() and tablePrefix.
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databasePath)
             Else
@@ -31,7 +31,7 @@ Partial Friend Class frmManagerExport
             ' A nonzero State means the connection opened. Otherwise nothing is read and the
             ' outputs stay as passed in.
             If connection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     ' 3 is adUseClient, matching the other branch. The 0 and 1 below open a
                     ' forward-only, read-only cursor.
@@ -81,7 +81,7 @@ Partial Friend Class frmManagerExport
         Dim recordset As Object = Nothing
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databasePath)
             Else
@@ -90,7 +90,7 @@ Partial Friend Class frmManagerExport
 
             found = False
             If connection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     recordset.CursorLocation = 3
                     recordset.Open("Select [Permissions] from [tblManagerPermissions] where [TaskName] = " & Quotes(taskName), connection, 0, 1)
@@ -133,7 +133,7 @@ Partial Friend Class frmManagerExport
         Dim recordset As Object = Nothing
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databasePath)
             Else
@@ -142,7 +142,7 @@ Partial Friend Class frmManagerExport
 
             found = False
             If connection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     recordset.CursorLocation = 3
                     recordset.Open("Select [Name] from [tblManagerAceTypes] where [TaskName] = " & Quotes(taskName), connection, 0, 1)
@@ -187,7 +187,7 @@ Partial Friend Class frmManagerExport
         Dim recordset As Object = Nothing
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databasePath)
             Else
@@ -196,7 +196,7 @@ Partial Friend Class frmManagerExport
 
             found = False
             If connection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     recordset.CursorLocation = 3
                     recordset.Open("Select [Name],[Mode] from [tblManagerApplyontoOption] where [TaskName] = " & Quotes(taskName), connection, 0, 1)
@@ -243,7 +243,7 @@ Partial Friend Class frmManagerExport
         Dim recordset As Object = Nothing
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 connection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databasePath)
             Else
@@ -252,7 +252,7 @@ Partial Friend Class frmManagerExport
 
             found = False
             If connection.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     recordset.CursorLocation = 3
                     recordset.Open("Select [ResetAllAccountMode],[ResetExistAccountMode],[ModifyExistAccountMode],[RemoveExplicitAccount],[IncludeDescendants],[AllowInheritance],[CopyInheritance],[RemoveInheritance] from [tblManagerSelectedApplyRules] where [TaskName] = " & Quotes(taskName), connection, 0, 1)

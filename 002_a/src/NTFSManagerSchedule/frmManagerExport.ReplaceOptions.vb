@@ -10,7 +10,7 @@ Partial Friend Class frmManagerExport
         Dim OPConn As Object = Nothing
         Dim OPRecordSet As Object = Nothing
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 OPConn = CreateObject("ADODB.Connection")
                 ' A BackEndDatabase of 0 means an Access file opened through Jet. Any other value
                 ' goes through the shared SQL Server helper.
@@ -20,7 +20,7 @@ Partial Friend Class frmManagerExport
             End If
             Dim IsInitialize As Boolean = False
             If OPConn.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     OPRecordSet = CreateObject("ADODB.Recordset")
                     ' 3 is adUseClient, which matches the SQL Server branch. Then 0 and 1 give a
                     ' forward-only, read-only cursor.
@@ -60,7 +60,7 @@ Partial Friend Class frmManagerExport
         Dim RPConn As Object = Nothing
         Dim RPRecordSet As Object = Nothing
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RPConn = CreateObject("ADODB.Connection")
                 RPConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + ToConn)
             Else
@@ -68,7 +68,7 @@ Partial Friend Class frmManagerExport
             End If
             Dim IsInitialize As Boolean = False
             If RPConn.State Then
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RPRecordSet = CreateObject("ADODB.Recordset")
                     RPRecordSet.CursorLocation = 3
                     RPRecordSet.Open("Select [TaskName],[User Name],[Share Path],[Old Permissions] from [tblReplaceSelectedEntries] where [TaskName] = " & Quotes(TaskName), RPConn, 0, 1)

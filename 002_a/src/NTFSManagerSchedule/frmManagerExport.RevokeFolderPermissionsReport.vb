@@ -540,7 +540,7 @@ Label_Err:
         Dim strSiteCodesQuery As String = String.Empty
 
         Try
-            If i.BackEndDatabase = 1 Then
+            If i.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 If mGlob.OpenDBConnectionEx(ObjSession, strDatabase) Then
 

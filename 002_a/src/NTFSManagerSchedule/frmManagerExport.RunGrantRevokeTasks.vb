@@ -121,7 +121,7 @@ Partial Friend Class frmManagerExport
 
             ' With BackEndDatabase 0, CheckDb runs once and then CheckDbWithCount runs for itr 1
             ' to 12, which is 12 calls. Any other backend takes one timestamped SQL check.
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objExport.CheckDb("Permission Manager")
                 For itr = 1 To 11 + 1
                     objExport.CheckDbWithCount("Permission Manager", itr)
@@ -166,7 +166,7 @@ Partial Friend Class frmManagerExport
             Me.Refresh()
             ' IIf evaluates both DbName and SingleSQLDbName. Only the one that matches
             ' BackEndDatabase is passed on.
-            Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
+            Me.PrepareRevokeFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             objProgressBar.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing
@@ -266,7 +266,7 @@ Partial Friend Class frmManagerExport
             ADConnectionManager.CurrentAuthMode = CurrentAuthMode
 
 
-            If (BackEndDatabase = 0) Then
+            If (BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 objExport.CheckDb("Permission Manager")
                 For itr = 1 To 11 + 1
                     objExport.CheckDbWithCount("Permission Manager", itr)
@@ -298,7 +298,7 @@ Partial Friend Class frmManagerExport
             Me.txtStatus.Text = "Collecting permissions..."
             Me.Refresh()
 
-            Me.PrepareGrantFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = 0, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
+            Me.PrepareGrantFolderPermissionsReportEx(objADORecordsetExport("Report Name").Value, Me.strTaskName, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, objExport.DbName("Permission Manager"), objExport.SingleSQLDbName("Permission Manager")), objExport.Gstr_TableTimeStamp, objADORecordsetExport("Export").value)
             objProgressBar.Increment()
             .GStr_Tab = Lobj_NTFSPermission.GetReportName(objADORecordsetExport("Report Name").value)
             Lobj_NTFSPermission = Nothing

@@ -29,7 +29,7 @@ Partial Friend Class frmManagerExport
         Dim objCn As Object = Nothing
         Dim objRs As Object = Nothing
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCn = CreateObject("ADODB.Connection")
                 If Not OpenConnection(objCn, strDatabase) Then Return False
                 objRs = CreateObject("ADODB.Recordset")
@@ -59,7 +59,7 @@ Partial Friend Class frmManagerExport
         Dim objRs As Object = Nothing
         Dim dtReport As New DataTable("ViewReport")
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objCn = CreateObject("ADODB.Connection")
                 If Not OpenConnection(objCn, objDH.DbName("ViewReport")) Then Exit Sub
                 objCmd = CreateObject("ADODB.Command")

@@ -246,7 +246,7 @@ Partial Friend Class frmManagerExport
 
 
 		' Open the Recordset
-		If BackEndDatabase = 0 Then
+		If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			' Both back ends compare in lower case, so the task name matches regardless of how it
 			' was typed.
 			objADORecordsetExport.Open("Select * From tblManagerScheduledReports Where lcase(TaskName) = " & Quotes(LCase(strTaskName)), objADOConnectionExport, 0, 1)
@@ -276,7 +276,7 @@ Partial Friend Class frmManagerExport
 		' the window still closes.
 		Select Case strCheckType
 			Case "Grant Permissions"
-				If BackEndDatabase = 1 Then
+				If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 					' The table stamp is 14 characters: an 8-digit date followed by a 6-digit
 					' time.
 					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
@@ -285,7 +285,7 @@ Partial Friend Class frmManagerExport
 				RunGrantPermissionsTask()
 				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath, "<Grant permissions>", dtRunStart)
 			Case "Revoke Permissions"
-				If BackEndDatabase = 1 Then
+				If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If

@@ -629,9 +629,9 @@ Partial Public Class FrmCopyPermissionsWizard
 
             ' Back end 0 uses CheckDb and 1 uses CheckSQLDBTables. Any other value skips the table
             ' check.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -639,15 +639,15 @@ Partial Public Class FrmCopyPermissionsWizard
             _permissionManagerInfo.ReportKey = REPORT_ID
 
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
 
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
             ' whichever back end is in use.
-            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search"))), strGenReportName, returnStatus, GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search"))), strGenReportName, returnStatus, GObj_DataHandler.GetTableResName("Power Search"), "")
 
             ' Colons in the time are replaced by dots, giving a name shaped like "yyyy-mm-dd
             ' hh.mm.ss". The time part follows the current culture's format.

@@ -195,13 +195,13 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' replace the stored host list rather than append to it. An empty colHostList
                 ' therefore clears the list. The option value 128 is ADO's adExecuteNoRecords,
                 ' since the delete returns no rows.
-                ObjConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , CShort(128))
+                ObjConnection.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , mGlob.adExecuteNoRecords)
                 ObjRecordset = CreateObject("ADODB.Recordset")
                 ' The filter 1=2 matches no rows, so the recordset opens empty and only supplies
                 ' the column layout that AddNew needs.
                 GBooleanIsAdded = ReportHelpers.OpenRecordSet(ObjRecordset, "Select * from tblGrantHostsListForObjectEnum where 1=2", ObjConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                ObjConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , CShort(128))
+                ObjConnection.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strListItems), , mGlob.adExecuteNoRecords)
                 GBooleanIsAdded = mGlob.OpenRecordsetEx(ObjConnection, ObjRecordset, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
             End If
             If GBooleanIsAdded = True Then

@@ -26,7 +26,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Dim Res As Boolean = False
             Dim strSqlQuery As String = String.Empty
             Dim _TableName As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjConn = CreateObject("ADODB.Connection")
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 strSqlQuery = "Update [tblCopyHostsListForObjectEnum] " & _
@@ -34,7 +34,7 @@ Partial Public Class FrmCopyPermissionsWizard
                                      & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                                      "where [TaskName]=" & _
                                      NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 _TableName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
                 ' In the SQL database, table names carry the prefix returned by GetTableResName.
@@ -48,7 +48,7 @@ Partial Public Class FrmCopyPermissionsWizard
             If connOpen Then
 
                 ObjConn.Execute(strSqlQuery)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(ObjConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(ObjConn)
@@ -72,7 +72,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Dim Res As Boolean = False
             Dim strSqlQuery As String = String.Empty
             Dim _TableName As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjConn = CreateObject("ADODB.Connection")
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                 strSqlQuery = "Update [tblCopyReportHostInputSettings] " & _
@@ -80,7 +80,7 @@ Partial Public Class FrmCopyPermissionsWizard
                             & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskName) & _
                             "where [TaskName]=" & _
                             NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_originalTaskName)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                 _TableName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
                 strSqlQuery = "Update [" & _TableName & "tblCopyReportHostInputSettings] " & _
@@ -92,7 +92,7 @@ Partial Public Class FrmCopyPermissionsWizard
             If connOpen Then
 
                 ObjConn.Execute(strSqlQuery)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(ObjConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(ObjConn)
@@ -115,7 +115,7 @@ Partial Public Class FrmCopyPermissionsWizard
             Dim rs As Object = Nothing
             Dim connOpen As Boolean = False
             Dim Res As Boolean = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.DeleteTableRows("tblCopySearchReports", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(TaskName))
                 ObjConn = CreateObject("ADODB.Connection")
                 connOpen = ReportHelpers.OpenConnection(ObjConn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
@@ -126,7 +126,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 connOpen = ReportHelpers.OpenDBConnectionEx(ObjConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If connOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. The empty updatable recordset only
                     ' supplies the table schema for AddNew.
@@ -151,14 +151,14 @@ Partial Public Class FrmCopyPermissionsWizard
                         rs("GlobalGroup") = IIf(Globalgroup = True, "Y", "N")
                         rs.Update()
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rs)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(ObjConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(ObjConn)
@@ -201,7 +201,7 @@ Partial Public Class FrmCopyPermissionsWizard
                     End If
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(rs, True)
                 ReportHelpers.CloseConnection(ObjConn)
             Else

@@ -41,12 +41,12 @@ Partial Public Class FrmCopyPermissionsWizard
         ' Backend 0 opens an ADO connection to the database named by DbName. Backend 1 opens the
         ' SQL database, whose table names carry the ResName prefix. Any other value leaves lresult
         ' False and loads nothing.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             cn = CreateObject("ADODB.Connection")
             lresult = OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             lresult = OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' Call Open Connection function
@@ -57,7 +57,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If lresult Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rs = CreateObject("ADODB.Recordset")
 
@@ -66,7 +66,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' Call Open recordset function
                 IsReportExists = OpenRecordSet(rs, sqlstr, cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' The prefix is joined directly to the table name inside the brackets; a prefix
                 ' "X" gives [XtblCopySourceFoldersList].
@@ -112,7 +112,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 ' The recordset is closed only when it was opened, using the closer for the
                 ' backend that opened it.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseRecordset(rs)
 
@@ -124,7 +124,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 CloseConnection(cn)
 
@@ -168,12 +168,12 @@ Partial Public Class FrmCopyPermissionsWizard
 
         EvaluationLimitWarned = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             cn = CreateObject("ADODB.Connection")
             lresult = OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             lresult = OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' Call Open Connection function
@@ -184,7 +184,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If lresult Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rs = CreateObject("ADODB.Recordset")
 
@@ -193,7 +193,7 @@ Partial Public Class FrmCopyPermissionsWizard
                 ' Call Open recordset function
                 IsReportExists = OpenRecordSet(rs, sqlstr, cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 sqlstr = "Select * from [" & ResName & "tblCopyTargetFoldersList] where [TaskName] = " & Quotes(ReportName)
 
@@ -233,7 +233,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseRecordset(rs)
 
@@ -245,7 +245,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 CloseConnection(cn)
 
@@ -410,7 +410,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         bIsDBConnect = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             ' Existing rows for the task are deleted before the connection is opened. If the
             ' connection or recordset then fails to open, the task is left with no saved accounts.
@@ -431,7 +431,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If bIsDBConnect Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rsAdd = CreateObject("ADODB.Recordset")
                 ' The 1=2 filter returns no rows. The recordset is opened only to get the table's
@@ -491,7 +491,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     Call CloseRecordset(rsAdd)
 
@@ -504,7 +504,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 Call CloseConnection(cnAdd)
 
@@ -547,12 +547,12 @@ Partial Public Class FrmCopyPermissionsWizard
 
         EvaluationLimitWarned = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             cnAdd = CreateObject("ADODB.Connection")
             bIsDBConnect = OpenConnection(cnAdd, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             bIsDBConnect = OpenDBConnectionEx(cnAdd, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             ' Call Open database function
@@ -563,13 +563,13 @@ Partial Public Class FrmCopyPermissionsWizard
 
         If bIsDBConnect Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rsAdd = CreateObject("ADODB.Recordset")
                 QuerStr = "Select * from [tblCopySelectedAccounts] where [TaskName] = " & Quotes(ReportName)
                 bIsRecordsetExist = OpenRecordSet(rsAdd, QuerStr, cnAdd, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 QuerStr = "Select * from [" & ResName & "tblCopySelectedAccounts] where [TaskName] = " & Quotes(ReportName)
                 bIsRecordsetExist = mGlob.OpenRecordsetEx(cnAdd, rsAdd, QuerStr)
@@ -657,7 +657,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseRecordset(rsAdd)
 
@@ -670,7 +670,7 @@ Partial Public Class FrmCopyPermissionsWizard
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 CloseConnection(cnAdd)
 

@@ -58,13 +58,13 @@ Partial Public Class FrmCopyPermissionsWizard
                     ' Old rows are removed only for this task and this Enum Object Type, so rows
                     ' saved for other object types of the same task are kept. 128 is ADO's
                     ' adExecuteNoRecords, so the delete builds no recordset.
-                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , mGlob.adExecuteNoRecords)
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still carries the table's
                     ' columns, so AddNew can append without reading existing rows.
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblCopyHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , mGlob.adExecuteNoRecords)
 
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
@@ -142,12 +142,12 @@ Partial Public Class FrmCopyPermissionsWizard
                 If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Old rows for this task and object type are deleted before the new row is
                     ' added, so saving twice still leaves one row.
-                    conHostsForObjectEnum.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , mGlob.adExecuteNoRecords)
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblGrantHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
 
                 Else
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblGrantHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strScanProfile) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strAccountReportAccessType), , mGlob.adExecuteNoRecords)
 
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblGrantHostsListForObjectEnum] where 1=2")
                 End If
@@ -344,12 +344,12 @@ Partial Public Class FrmCopyPermissionsWizard
 
                     ' The delete comes before the insert, so saving again replaces the single row
                     ' instead of adding another.
-                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [tblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , mGlob.adExecuteNoRecords)
 
                     recHostsForObjectEnum = CreateObject("ADODB.Recordset")
                     bolOpenRecordsetAddNewSuccess = ReportHelpers.OpenRecordSet(recHostsForObjectEnum, "Select * from tblCopyHostsListForObjectEnum where 1=2", conHostsForObjectEnum, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , CShort(128))
+                    conHostsForObjectEnum.Execute("Delete from [PermissionManagertblCopyHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportAccessType), , mGlob.adExecuteNoRecords)
                     bolOpenRecordsetAddNewSuccess = mGlob.OpenRecordsetEx(conHostsForObjectEnum, recHostsForObjectEnum, "Select * from [PermissionManagertblCopyHostsListForObjectEnum] where 1=2")
                 End If
 

@@ -242,7 +242,7 @@ Public Class frmAccLoadDlg
         Try
             Collect = True
             j = -1
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strTablePath = "[" & ADConnectionManager.GetSQLTablesName() & "Enumerationtblstatus]"
             Else
                 strTablePath = "[tblstatus]"
@@ -280,7 +280,7 @@ Public Class frmAccLoadDlg
             objLogon.bstrInteractive = ("Y")
             objLogon.ErrorLogFileName = (mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
             objLogon.IsMDB = True
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.GetSQLRecordSet(objBECon, rsAllAccounts, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where 1=2") = False Then Exit Function
                 If ReportHelpers.GetSQLRecordSet(objBECon, rsStatus, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblStatus] where 1=2") = False Then Exit Function
                 If ReportHelpers.GetSQLRecordSet(objBECon, rsErrorInfo, ADConnectionManager.GetSQLDBName, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblError] where 1=2") = False Then Exit Function
@@ -288,7 +288,7 @@ Public Class frmAccLoadDlg
                 objLogon.rsSQLConnct = (rsAllAccounts)
                 objLogon.rsStatus = (rsStatus)
                 objLogon.rsErrorInfo = (rsErrorInfo)
-            ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objLogon.IsMDB = True
             End If
 

@@ -72,9 +72,9 @@ Public Class frmAccountFilter
 
             ' A value of 0 selects the OleDb database and 1 selects SQL Server. For any other
             ' value no tables are checked, and the loaders below build an empty query.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -126,7 +126,7 @@ Public Class frmAccountFilter
             If SelectedDC.Keys.Count > 0 Then
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the backend.
-                strDBName = IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                 LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, strDBName)
             End If
 
@@ -144,7 +144,7 @@ Public Class frmAccountFilter
                 strMemberServers = strMemberServers.Remove(strMemberServers.Length - 1, 1)
             End If
             If SelServerNames.Keys.Count > 0 Then
-                strDBName = IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
+                strDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))
                 ' Member-server rows are merged onto the domain rows already bound to the grid.
                 LoadAllAccountsListToListView(AccountsGrid, strMemberServers, strDBName)
             End If
@@ -166,11 +166,11 @@ Public Class frmAccountFilter
         ' never raises here. The grid may be left empty or unchanged.
         On Error Resume Next
         Dim strQuery As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' strServerName is inserted as given, so it must already be a quoted, comma-separated
             ' list.
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The SQL table is addressed as [db].dbo.[prefix + name], with the prefix taken from
             ' GetSQLTablesName.
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
@@ -188,7 +188,7 @@ Public Class frmAccountFilter
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(cn, strDBName) Then
                 Adp = New OleDb.OleDbDataAdapter(strQuery, cn)
                 dsTemp = New DataSet
@@ -203,7 +203,7 @@ Public Class frmAccountFilter
                 objgrdview.DataSource = dsTemp.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The connection is opened with no database name. The three-part table name in the
             ' query selects the database.
             If ReportHelpers.OpenSQLConnection(cmd, "") Then
@@ -250,9 +250,9 @@ Public Class frmAccountFilter
                 End If
                 ' Must run before the member-server search. LoadDCAllAccountsFiltered clears the
                 ' grid first, and LoadAllAccountsListFiltered then merges onto its result.
-                LoadDCAllAccountsFiltered(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
+                LoadDCAllAccountsFiltered(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
                 If SelServerNames.Keys.Count > 0 Then
-                    LoadAllAccountsListFiltered(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
+                    LoadAllAccountsListFiltered(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strSearchKey)
                 End If
             Else
                 'Load all by clearing the filter
@@ -264,7 +264,7 @@ Public Class frmAccountFilter
                 End If
                 ' The unfiltered loaders merge with the current grid, so it is emptied first.
                 AccountsGrid.DataSource = Nothing
-                LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 For Each key2 In SelServerNames.Keys
                     strMemberServers = strMemberServers & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key2) & ","
                 Next
@@ -272,7 +272,7 @@ Public Class frmAccountFilter
                     strMemberServers = strMemberServers.Remove(strMemberServers.Length - 1, 1)
                 End If
                 If SelServerNames.Keys.Count > 0 Then
-                    LoadAllAccountsListToListView(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                    LoadAllAccountsListToListView(AccountsGrid, strMemberServers, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                 End If
             End If
             SetNoItemCaption()
@@ -295,11 +295,11 @@ Public Class frmAccountFilter
         ' For the key "adm" the pattern is "%adm%", a substring match. The key is not escaped, so
         ' any % or _ in it act as LIKE wildcards.
         likeAccName = "%" & strUserName & "%"
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' OleDb binds parameters by position to ?, so the name given at AddWithValue is not
             ' used for matching. SqlClient binds by the @AccountName name.
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in (" & strServerName & ") and [Account Name] like ?"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblDCAllAccounts] where [ServerName] in  (" & strServerName & ") and [Account Name] like @AccountName"
         End If
         Dim cn As OleDb.OleDbConnection = Nothing
@@ -311,7 +311,7 @@ Public Class frmAccountFilter
         ' The grid is always emptied first, and dtAlreadyLoaded stays a new empty table, so the
         ' merge below adds no rows.
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(cn, strDBName) Then
                 Adp = New OleDb.OleDbDataAdapter(strQuery, cn)
                 Adp.SelectCommand.Parameters.AddWithValue("@AccountName", likeAccName)
@@ -323,7 +323,7 @@ Public Class frmAccountFilter
                 objgrdview.DataSource = dsTemp.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(cmd, "") Then
                 sqlAdp = New SqlClient.SqlDataAdapter(strQuery, cmd)
                 sqlAdp.SelectCommand.Parameters.AddWithValue("@AccountName", likeAccName)
@@ -349,11 +349,11 @@ Public Class frmAccountFilter
             For Each key In SelectedDC.Keys
                 ' One query is run per key, each with a single-item IN list.
                 strSelectedUserGrp = NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key)
-                LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                LoadDCAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             Next
             For Each key1 In SelServerNames.Keys
                 strSelectedUserGrp = NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & key1)
-                LoadAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                LoadAllAccountsListToListView(AccountsGrid, strSelectedUserGrp, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             Next
             SetNoItemCaption()
         Catch ex As Exception
@@ -371,7 +371,7 @@ Public Class frmAccountFilter
             End If
             If Not String.IsNullOrEmpty(sCurrentUser) Then
                 LoadMemberServerAccountsToListView(sCurrentUser)
-                LoadAllAccountsListToListView(AccountsGrid, sCurrentUser, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                LoadAllAccountsListToListView(AccountsGrid, sCurrentUser, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
             End If
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, ModuleString, "EnumerateSecurityPrincipals")
@@ -391,9 +391,9 @@ Public Class frmAccountFilter
         On Error Resume Next
         Dim strQuery As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [tblAllAccounts] where [ServerName] in (" & ServerName & ")"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] in (" & ServerName & ")"
         End If
         Dim cn As OleDb.OleDbConnection = Nothing
@@ -407,7 +407,7 @@ Public Class frmAccountFilter
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(cn, strDBName) Then
                 Adp = New OleDb.OleDbDataAdapter(strQuery, cn)
                 dsTemp = New DataSet
@@ -419,7 +419,7 @@ Public Class frmAccountFilter
                 objgrdview.DataSource = dsTemp.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(cmd, "") Then
                 sqlAdp = New SqlClient.SqlDataAdapter(strQuery, cmd)
                 dsTemp = New DataSet
@@ -448,9 +448,9 @@ Public Class frmAccountFilter
         Dim likeAccName As String
         likeAccName = String.Empty
         likeAccName = "%" & strUserName & "%"
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblAllAccounts] where [ServerName] in  (" & ServerName & ") and [Account Name] like ?"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] in  (" & ServerName & ") and [Account Name] like @AccountName"
         End If
         Dim cn As OleDb.OleDbConnection = Nothing
@@ -464,7 +464,7 @@ Public Class frmAccountFilter
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(cn, strDBName) Then
                 Adp = New OleDb.OleDbDataAdapter(strQuery, cn)
                 Adp.SelectCommand.Parameters.AddWithValue("@AccountName", likeAccName)
@@ -476,7 +476,7 @@ Public Class frmAccountFilter
                 objgrdview.DataSource = dsTemp.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(cmd, "") Then
                 sqlAdp = New SqlClient.SqlDataAdapter(strQuery, cmd)
                 sqlAdp.SelectCommand.Parameters.AddWithValue("@AccountName", likeAccName)
@@ -520,9 +520,9 @@ Public Class frmAccountFilter
 
             sarrModuledata(IarrModuleData) = strTempServerName
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

@@ -266,9 +266,9 @@ Public Class frmAccountSelection
 
             ' Only the values 0 and 1 trigger a table check; any other value skips both checks and
             ' loading carries on.
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

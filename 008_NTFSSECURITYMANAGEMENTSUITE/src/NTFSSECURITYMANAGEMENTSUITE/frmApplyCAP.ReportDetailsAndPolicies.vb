@@ -59,21 +59,21 @@ Partial Public Class frmApplyCAP
 
         ' Backend 0 uses an ADODB connection. Backend 1 uses the extended connection and a
         ' table-name prefix. With any other value nothing connects and the grid is left unchanged.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = mGlob.OpenConnection(connection, GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = mGlob.OpenDBConnectionEx(connection, GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             myParentFolder = GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
 
         If isConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 recordset = CreateObject("ADODB.Recordset")
                 sqlQuery = "Select * from [tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
                 isRecordsetOpened = mGlob.OpenRecordSet(recordset, sqlQuery, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 sqlQuery = "Select * from [" & myParentFolder & "tblApplyCAPSharedFoldersList] where [TaskName] = " & mGlob.Quotes(taskName)
                 isRecordsetOpened = OpenRecordsetEx(connection, recordset, sqlQuery)
             End If
@@ -134,14 +134,14 @@ Partial Public Class frmApplyCAP
                     recordset.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mGlob.CloseRecordset(recordset)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(recordset)
 
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(connection)
             Else
                 Call mGlob.CloseDBConnectionEx(connection)
@@ -162,7 +162,7 @@ Partial Public Class frmApplyCAP
         Dim isRecordsetOpened As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The existing row for this task is deleted first so each task keeps a single
                 ' report row. If the insert below fails, the task has no report row at all.
@@ -178,7 +178,7 @@ Partial Public Class frmApplyCAP
 
             If isConnected Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     recordset = CreateObject("ADODB.Recordset")
                     ' The condition 1=2 returns no rows. It opens an empty recordset with the
@@ -204,14 +204,14 @@ Partial Public Class frmApplyCAP
                         recordset.Update()
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         mGlob.CloseRecordset(recordset)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     mGlob.CloseConnection(connection)
                 Else

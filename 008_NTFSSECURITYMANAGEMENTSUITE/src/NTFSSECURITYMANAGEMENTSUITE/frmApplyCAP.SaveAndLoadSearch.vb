@@ -34,12 +34,12 @@ Partial Public Class frmApplyCAP
                                    ReportHelpers.REPORT_ID,
                                    strSearchName,
                                    _pendingFolders,
-                                   IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
+                                   IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                                        StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
             ' If no policy is selected, an empty selected policy name is saved.
             Call SavePolicies(CapCombo, ReportHelpers.REPORT_ID, strSearchName, Convert.ToString(CapCombo.SelectedItem),
-                              IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
+                              IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                                   StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")), StartupModule.GObj_DataHandler.GetTableResName("Permission Manager"))
 
             ' The placeholder text means no profile was chosen, so an empty profile name is saved.
@@ -92,23 +92,23 @@ Partial Public Class frmApplyCAP
 
         ' 0 uses the Access path through ADODB. 1 uses the SQL Server path with the table-name
         ' prefix. For any other value, b stays False and nothing is written.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             ' Saved rows for this task name are removed before the new ones are written, so saving
             ' again replaces the folder list instead of duplicating it.
             Call ReportHelpers.DeleteTableRows("tblApplyCAPSharedFoldersList", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchName))
             b = ReportHelpers.OpenConnection(connection, strConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblApplyCAPSharedFoldersList]", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strSearchName))
             b = ReportHelpers.OpenDBConnectionEx(connection, strConnection)
         End If
 
         If b Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 blnRecordExists = ReportHelpers.OpenRecordSet(rs, strSQL, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecordExists = mGlob.OpenRecordsetEx(connection, rs, "Select * from [" & strTableResName & "tblApplyCAPSharedFoldersList] where 1=2")
             End If
 
@@ -140,14 +140,14 @@ Partial Public Class frmApplyCAP
                     rs.Update()
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rs)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(connection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(connection)
@@ -178,21 +178,21 @@ Partial Public Class frmApplyCAP
         If objCombobox Is Nothing Then Return
         If objCombobox.Items.Count = 0 Then Exit Sub
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             Call ReportHelpers.DeleteTableRows("tblCentralPolicyDetails", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             b = ReportHelpers.OpenConnection(connection, strConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Call ReportHelpers.ZapSQLTable("[" & strTableResName & "tblCentralPolicyDetails]", strConnection, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             b = ReportHelpers.OpenDBConnectionEx(connection, strConnection)
         End If
 
         If b Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 blnRecordExists = ReportHelpers.OpenRecordSet(rs, strSQL, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecordExists = mGlob.OpenRecordsetEx(connection, rs, "Select * from [" & strTableResName & "tblCentralPolicyDetails] where 1=2")
             End If
 
@@ -210,14 +210,14 @@ Partial Public Class frmApplyCAP
 
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rs)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(connection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(connection)
@@ -305,20 +305,20 @@ Partial Public Class frmApplyCAP
         ' after errors, because execution resumes on error.
         ReportHelpers.LockWindowUpdate(objCombobox.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conn = CreateObject("ADODB.Connection")
             bConnection = ReportHelpers.OpenConnection(conn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bConnection = ReportHelpers.OpenDBConnectionEx(conn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             strDefaultTableResName = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
 
         If bConnection Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 strSQL = "Select * from [tblCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
                 bRecordset = ReportHelpers.OpenRecordSet(rs, strSQL, conn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSQL = "Select * from [" & strDefaultTableResName & "tblCentralPolicyDetails] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(ReportName)
 
                 bRecordset = mGlob.OpenRecordsetEx(conn, rs, strSQL)
@@ -341,7 +341,7 @@ Partial Public Class frmApplyCAP
                     rs.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rs)
@@ -349,7 +349,7 @@ Partial Public Class frmApplyCAP
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(conn)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(conn)

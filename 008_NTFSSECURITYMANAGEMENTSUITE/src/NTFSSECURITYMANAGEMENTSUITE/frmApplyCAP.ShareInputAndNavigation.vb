@@ -593,10 +593,10 @@ L_All_Set:
 
             ' BackEndDatabase 0 uses CheckDb and 1 uses CheckSQLDBTables. Any other value checks
             ' no tables.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
                 StartupModule.GObj_DataHandler.CheckDb("ViewReport")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
@@ -605,9 +605,9 @@ L_All_Set:
             ' shared input flag.
             _permissionManagerInfo.ReportKey = ReportHelpers.REPORT_ID
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
 

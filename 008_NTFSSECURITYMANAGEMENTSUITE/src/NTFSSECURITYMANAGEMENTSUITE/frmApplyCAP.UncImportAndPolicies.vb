@@ -22,11 +22,11 @@ Partial Public Class frmApplyCAP
         Dim blnSuccess As Boolean = False
         Dim mstrTablename As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objDBConnection = CreateObject("ADODB.Connection")
             lLngError = ReportHelpers.OpenConnection(objDBConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             lLngError = ReportHelpers.OpenDBConnectionEx(objDBConnection, _
                                               StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
@@ -40,11 +40,11 @@ Partial Public Class frmApplyCAP
         ' the connection closed.
         If lLngError = True Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRS = CreateObject("ADODB.Recordset")
                 blnSuccess = ReportHelpers.OpenRecordSet(objRS, "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mstrSelecteditemofSearch), _
                                         objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnSuccess = mGlob.OpenRecordsetEx(objDBConnection, objRS, "Select * from " _
                                              & "[" & mstrTablename & "tblHostsListForObjectEnum]" _
                                              & " where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mstrSelecteditemofSearch))
@@ -64,14 +64,14 @@ Partial Public Class frmApplyCAP
                     objRS.MoveNext()
                 End While
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRS, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRS)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objDBConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objDBConnection)
@@ -95,7 +95,7 @@ Partial Public Class frmApplyCAP
 
         If mcolCompNames.Count > 0 Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The table prefix applies only to backend 1; backend 0 queries the bare table
                 ' name.
                 strTableName = String.Empty

@@ -127,13 +127,13 @@ Partial Public Class frmBRWizard
             OnServerNodeClicked(tvwAccounts, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tn, System.Windows.Forms.MouseButtons.None, 0, 0, 0))
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objADcon = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(objADcon, StartupModule.GObj_DataHandler.DbName("Schedule")) = False Then
                     ' This jump still clears the input fields.
                     GoTo ResetFields
                 End If
-                objADcon.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , CShort(128))
+                objADcon.Execute("insert into tbltCustomList (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , mGlob.adExecuteNoRecords)
                 ReportHelpers.CloseConnection(objADcon)
             Else
                 If ReportHelpers.OpenDBConnectionEx(objADcon, StartupModule.GObj_DataHandler.SingleSQLDbName("Schedule")) = False Then
@@ -141,7 +141,7 @@ Partial Public Class frmBRWizard
                 End If
                 ' The SQL back end prefixes the table name with the configured table and resource
                 ' names; the other back end uses tbltCustomList as is.
-                objADcon.Execute("insert into [" & ADConnectionManager.GetSQLTablesName & StartupModule.GObj_DataHandler.GetTableResName("Schedule") & "tbltCustomList] (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , CShort(128))
+                objADcon.Execute("insert into [" & ADConnectionManager.GetSQLTablesName & StartupModule.GObj_DataHandler.GetTableResName("Schedule") & "tbltCustomList] (ReportID,NodeText,NodeTag) values (" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_reportSelection.ReportKey) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(accountNameInNTFSFormat) & "," & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNodeTag) & ")", , mGlob.adExecuteNoRecords)
                 ReportHelpers.CloseDBConnectionEx(objADcon)
             End If
 

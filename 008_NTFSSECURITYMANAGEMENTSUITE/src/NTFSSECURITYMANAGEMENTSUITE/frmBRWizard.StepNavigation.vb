@@ -317,23 +317,23 @@ ErrorHandler:
                 Parse = GetOption()
 
                 If Parse = "Selected" Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Rows with a null TaskName hold the wizard's unsaved selection. They are
                         ' deleted before SaveReportSelections so that only the new selection
                         ' remains. BackEndDatabase 0 uses the local Reports database and 1 uses
                         ' the SQL database with its table-name prefix. Any other value deletes
                         ' nothing.
                         ReportHelpers.DeleteTableRows("tblReportConfig", StartupModule.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ReportHelpers.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblReportConfig]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "[TaskName] is null")
                     End If
                     ' With "Selected", the new selection is saved only when EnumerationMode is 0.
                     ' The old rows are cleared in every mode.
                     If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = 0 Then SaveReportSelections(_reportSelection.ReportKey, shortTemp < 300, Nothing)
                 ElseIf IsNothing(Parse) Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.DeleteTableRows("tblReportConfig", StartupModule.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ReportHelpers.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "BRtblReportConfig]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "[TaskName] is null")
                     End If
                     SaveReportSelections(_reportSelection.ReportKey, shortTemp < 300, Nothing)

@@ -15,11 +15,11 @@ Partial Public Class frmBRWizard
 
         Dim isOpened As Boolean
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dbcn = CreateObject("ADODB.Connection")
             isOpened = NtfsSecurityReports.ReportHelpers.OpenConnection(dbcn, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Reports"))
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbcn, ADConnectionManager.GetSQLDBName()) Then
                 isOpened = True
             End If
@@ -27,10 +27,10 @@ Partial Public Class frmBRWizard
 
         ' If the connection did not open, nothing is saved.
         If isOpened Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "select * from tblReportConfig", dbcn, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenDynamic, NtfsSecurityReports.ReportHelpers.LockTypes.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.OpenRecordsetEx(dbcn, rs, "select * from [" & ADConnectionManager.GetSQLTablesName() & "BRtblReportConfig]")
             End If
             If Flag Then
@@ -101,10 +101,10 @@ Partial Public Class frmBRWizard
             End If
             ' Recordset and connection must be closed with the helpers that match the backend that
             ' opened them.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
                 NtfsSecurityReports.ReportHelpers.CloseConnection(dbcn)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbcn)
             End If

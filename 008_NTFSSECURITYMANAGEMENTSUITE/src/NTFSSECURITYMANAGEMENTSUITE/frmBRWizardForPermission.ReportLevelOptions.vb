@@ -60,10 +60,10 @@ Partial Public Class frmBRWizardForPermission
         ReportHelpers.LockWindowUpdate(DG.Handle.ToInt32)
 
         'Create the connection reference.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             adoCon = CreateObject("ADODB.Connection")
             blnToggle = ReportHelpers.OpenConnection(adoCon, StartupModule.GObj_DataHandler.DbName("Reports"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnToggle = ReportHelpers.OpenDBConnectionEx(adoCon, StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"))
             tstrDbFullResPath = StartupModule.GObj_DataHandler.GetTableResName("Reports")
         End If
@@ -73,10 +73,10 @@ Partial Public Class frmBRWizardForPermission
         sSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName() & tstrDbFullResPath & "tblSharedFoldersList] where [ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strCurrentFolder)
         If blnToggle Then 'Opens the recordset.
             'Create the recordset.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoRs = CreateObject("ADODB.Recordset")
                 blnRecsetOpen = ReportHelpers.OpenRecordSet(adoRs, sSQL, adoCon, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecsetOpen = mGlob.OpenRecordsetEx(adoCon, adoRs, sSQL)
             End If
 
@@ -169,7 +169,7 @@ GetNextRecord:
                     'Move to the next record
                     adoRs.MoveNext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     blnEOF = True
                     ReportHelpers.CloseRecordset(adoRs, blnEOF)
                 Else
@@ -179,7 +179,7 @@ GetNextRecord:
             End If
 
             'Close the Connection object.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(adoCon)
             Else
                 ReportHelpers.CloseDBConnectionEx(adoCon)
@@ -257,7 +257,7 @@ GetNextRecord:
         'Check for empty strReportID and strTaskName, If both empty dont perform the operation
         If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Or Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strTaskName) Then
             'Create the connection reference
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoCon = CreateObject("ADODB.Connection")
                 'Open the connection
                 blnToggle = ReportHelpers.OpenConnection(adoCon, strDBFullPath)
@@ -296,7 +296,7 @@ GetNextRecord:
                 cSQL = cSQL & cWhere
 
                 'Create the recordset.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     adoRs = CreateObject("ADODB.Recordset")
                     'Opens the recordset
                     blnRecsetOpen = ReportHelpers.OpenRecordSet(adoRs, cSQL, adoCon, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
@@ -329,7 +329,7 @@ GetNextRecord:
 
                     'Closing of recordset 
                     'close the database file
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         blnEOF = True
                         ReportHelpers.CloseRecordset(adoRs, blnEOF)
                     Else
@@ -338,7 +338,7 @@ GetNextRecord:
                 End If 'for Recordset
 
                 'close the connection
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(adoCon)
                 Else
                     ReportHelpers.CloseDBConnectionEx(adoCon)
@@ -350,7 +350,7 @@ GetNextRecord:
 L0:
         'If connection is not closed then close the connection
         If (adoRs IsNot Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blnEOF = True
                 ReportHelpers.CloseRecordset(adoRs, blnEOF)
             Else
@@ -358,7 +358,7 @@ L0:
             End If
         End If
         If (adoCon IsNot Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(adoCon)
             Else
                 ReportHelpers.CloseDBConnectionEx(adoCon)

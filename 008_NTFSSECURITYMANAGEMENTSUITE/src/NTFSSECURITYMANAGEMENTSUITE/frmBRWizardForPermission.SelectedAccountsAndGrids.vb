@@ -19,14 +19,14 @@ Partial Public Class frmBRWizardForPermission
         Try
             ' BackEndDatabase 0 selects the ADODB COM path and any other value the Ex helpers.
             ' Each close below must take the same branch as the open here.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 blnOK = ReportHelpers.OpenConnection(objConn, strDBName)
             Else
                 blnOK = ReportHelpers.OpenDBConnectionEx(objConn, strDBName)
             End If
             If blnOK = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     blnRSOpen = ReportHelpers.OpenRecordSet(objRs, "Select * from [tblAccountsList] where [Reportid]= " & mGlob.Quotes(strReportID), objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
@@ -51,13 +51,13 @@ Partial Public Class frmBRWizardForPermission
                         End If
                         objRs.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRs, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)

@@ -37,7 +37,7 @@ Partial Public Class frmBRWizardForPermission
             strSrcs = "(" & Strings.Left(strSrcs, Len(strSrcs) - 1) & ")"
             ' Only 0 (Access) and 1 (SQL Server) load rows. Any other backend value leaves the
             ' grid unchanged.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then ' If ACCESS DB backend
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' If ACCESS DB backend
                 DBCon = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(DBCon, strConstDBPath) = True Then
                     DbaRes = CreateObject("ADODB.Recordset")
@@ -52,7 +52,7 @@ Partial Public Class frmBRWizardForPermission
 
                     ReportHelpers.CloseConnection(DBCon)
                 End If
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then ' If MSSQL DB backend
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' If MSSQL DB backend
                 If ReportHelpers.OpenDBConnectionEx(DBCon, strConstDBPath) = True Then
                     ' On SQL Server the table name is the configured prefix followed by
                     ' "EnumerationtblShares".
@@ -131,10 +131,10 @@ Partial Public Class frmBRWizardForPermission
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             ' When AnySourceMissingStatus reports a host without share status, share paths are
             ' collected first so the grid below reads fresh enumeration rows.
-            If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 Call CollectSharePaths(objCol)
             End If
-            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
+            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
             Call UpdateControlStates()
             cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -148,10 +148,10 @@ Partial Public Class frmBRWizardForPermission
             Dim objCol As New List(Of String)
             LoadHostNamesForReport(_reportSelection.ReportKey, objCol)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If AnySourceMissingStatus(objCol, "Reports-Enumeration-Shares", IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 Call CollectSharePaths(objCol)
             End If
-            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
+            Call FillSharesGrid(grdFolders, IIf((NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess), StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), _selectedShares, objCol)
             Call UpdateControlStates()
             cmdCancel.Enabled = ReportHelpers.IsAnySharedFolderSelectedInListviewBR(grdFolders)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -162,7 +162,7 @@ Partial Public Class frmBRWizardForPermission
         On Error Resume Next
 
         Dim strSQL As String = String.Empty
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Without a filter the rows come back unordered. Only the filtered query sorts by
             ' account name.
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
@@ -170,7 +170,7 @@ Partial Public Class frmBRWizardForPermission
             Else
                 strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strFilter) Then
                 strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
             Else
@@ -188,7 +188,7 @@ Partial Public Class frmBRWizardForPermission
         ' than showing the previous server's accounts.
         objgrdview.DataSource = Nothing
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then ' If ACCESS DB backend
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' If ACCESS DB backend
             If ReportHelpers.OpenOLEDBConnection(DBCon, strDBName) = True Then
                 ADA = New System.Data.OleDb.OleDbDataAdapter(strSQL, DBCon)
 
@@ -201,7 +201,7 @@ Partial Public Class frmBRWizardForPermission
             End If
             ' Closed even when the open failed, because the call sits outside the If.
             ReportHelpers.CloseOLEDBConnection(DBCon)
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then ' If MSSQL DB backend
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' If MSSQL DB backend
             ' The connection is opened without a database name. strDBName reaches SQL Server only
             ' through the three-part table name in the query.
             If ReportHelpers.OpenSQLConnection(DBConSQL, "") = True Then
@@ -333,7 +333,7 @@ Partial Public Class frmBRWizardForPermission
                 For Each arrHstArr In objCol
                     If Not String.IsNullOrEmpty(arrHstArr) Then
                         'Query the (BRtblStatus) for data
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strTableFolder = ""
                         Else
                             strTableFolder = "BR"
@@ -386,9 +386,9 @@ Partial Public Class frmBRWizardForPermission
                 intIndex = intIndex + 1
             Next
             ' The database or tables are checked only when at least one host was given.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         End If

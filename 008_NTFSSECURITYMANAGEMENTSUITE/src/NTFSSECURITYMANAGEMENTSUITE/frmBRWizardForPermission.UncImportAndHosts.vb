@@ -45,7 +45,7 @@ Partial Public Class frmBRWizardForPermission
                     strSearchByName = Mid(strSearchByName, InStr(strSearchByName, "\") + 1)
                 End If
                 PrepareUserGroupEnumeration()
-                BuildAccountFilter(Me.lvwAccountsList, strSearchByName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                BuildAccountFilter(Me.lvwAccountsList, strSearchByName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
             End If
         ElseIf AllAccountsRadio.Checked Then
             ' The placeholder entry means no profile was chosen, so no computers are loaded and
@@ -53,7 +53,7 @@ Partial Public Class frmBRWizardForPermission
             If Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" Then
                 Call GetComputerListView(Me.SettingsComboBox.SelectedItem.ToString, lststrComputerList)
                 Dim lststrTrusteesInReport As New List(Of String)
-                FindUnreportedHosts(lststrComputerList, "Reports-Enumeration-UserGroups", (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), lststrTrusteesInReport)
+                FindUnreportedHosts(lststrComputerList, "Reports-Enumeration-UserGroups", (IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), lststrTrusteesInReport)
                 If lststrTrusteesInReport.Count > 0 Then
                     PrepareEnumerationTables(lststrTrusteesInReport)
                 End If
@@ -64,9 +64,9 @@ Partial Public Class frmBRWizardForPermission
         ' Both modes rebuild the list from the Enumerator database, which is picked by
         ' BackEndDatabase: 0 uses DbName and any other value uses SingleSQLDbName.
         If FolderModeRadio.Checked Then
-            BuildAccountFilter(Me.lvwAccountsList, strSearchByName, (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountFilter(Me.lvwAccountsList, strSearchByName, (IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         Else
-            BuildAccountTypeFilter(Me.lvwAccountsList, lststrComputerList, (IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountTypeFilter(Me.lvwAccountsList, lststrComputerList, (IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         End If
     End Sub
 
@@ -358,18 +358,18 @@ ErrHandler:
         Dim errSource As String = String.Empty
         Dim strHostName As String
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             blnOpen = ReportHelpers.OpenConnection(objConnection, GObj_DataHandler.DbName("Reports"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOpen = ReportHelpers.OpenDBConnectionEx(objConnection, GObj_DataHandler.SingleSQLDbName("Reports"))
             errSource = GObj_DataHandler.GetTableResName("Reports")
         End If
         If blnOpen Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnIsRecordSetOpen = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [Report Name] = " & Quotes(reportKey), objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The SQL back end prefixes the table with the shared table name and the Reports
                 ' resource name.
                 blnIsRecordSetOpen = OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & GetSQLTablesName() & errSource & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(reportKey))
@@ -385,13 +385,13 @@ ErrHandler:
                     End If
                     objRecordset.MoveNext()
                 End While
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -421,7 +421,7 @@ ErrHandler:
                 Else
                     strHostName = Mid(itmreportKey, 2)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Status rows store the source as a UNC host, for example "\\srv01".
                     strSQL = "Select * from [" & "tblStatus] where " & "[Src]" & " = " & Quotes("\\" & strHostName) & "  And " & "[" & "ReportName" & "]" & " = " & Quotes(strTableName)
                 Else

@@ -196,13 +196,13 @@ Public Class frmCAPHistory
         ExportToDate = ToDatePicker.Value
         ReportToDate = ExportToDate.ToShortDateString
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             dbflag = True
         End If
 
         ' The back end is forced to the local database while a button is handled. dbflag restores
         ' the value 1 on the normal path and again after Err_Handler.
-        ADConnectionManager.BackEndDatabase = 0
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         If mGlob.gFennodexEvalType = mGlob.FENNODEXEvalType.Evaluation Then Isvssevaluationmode = True Else Isvssevaluationmode = False
 
         Select Case data.Name
@@ -258,10 +258,10 @@ Public Class frmCAPHistory
 
         End Select
 
-        If dbflag Then ADConnectionManager.BackEndDatabase = 1
+        If dbflag Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
 Cleanup:
         data = Nothing
-        If dbflag Then ADConnectionManager.BackEndDatabase = 1
+        If dbflag Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         Exit Sub
 Err_Handler:
         Call WriteToLog(Err.Number, Err.Description, "frmEvents", "tbrTools_ButtonClick")

@@ -322,7 +322,7 @@ Public Class frmCompareReports
         ' Backend 1 takes the SQL path: SingleSQLDbName, FillDGridSQL and a "CR" table timestamp.
         ' Backend 0 takes DbName and FillDGrid. For any other value no fill call is made, so the
         ' strDBName variable stays empty.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "CR"
         End If
         rptCollector.GObj_DataHandler = GObj_DataHandler
@@ -371,18 +371,18 @@ Public Class frmCompareReports
             txtStatus.Text = "Loading data..."
             NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32())
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strDBName = GObj_DataHandler.DbName("Comparison")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strDBName = GObj_DataHandler.SingleSQLDbName("Comparison")
             End If
 
             blnOK = True
             strSelectedText = rptCollector.Query
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 FillDGrid(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 FillDGridSQL(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
             End If
 
@@ -413,18 +413,18 @@ Public Class frmCompareReports
             NtfsSecurityReports.ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32())
 
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strDBName = GObj_DataHandler.DbName("Comparison")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strDBName = GObj_DataHandler.SingleSQLDbName("Comparison")
             End If
 
             blnOK = True
             strSelectedText = rptCollector.Query
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 FillDGrid(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 FillDGridSQL(GObj_DataHandler.GGrid, strSelectedText, strDBName, rptCollector.GetGridHeader, False, blnOK)
             End If
 
@@ -777,7 +777,7 @@ Public Class frmCompareReports
 
                 ' With backend 1, the database name comes from the connection manager rather than
                 ' from ReportDBName.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' The only difference between the two export calls is the fifth argument,
                     ' which is True only for Report258, the exported-file comparison.
                     If CRSelectionInfo.ReportKey = "Report258" Then
@@ -804,7 +804,7 @@ Public Class frmCompareReports
                 expinputs.ApplicationDirectoryPath = CurrentPath("", True)
                 expinputs.SourceName = Me.ComparedFiles
                 expinputs.SQLQueryListExpEmail.Add(ReportViewerSQLQuery)
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' As with export, the last argument is True only for Report258.
                     If CRSelectionInfo.ReportKey = "Report258" Then
                         EmailReportViewerDataExForComparedData(expinputs.SQLQueryListExpEmail, expinputs, Me, ADConnectionManager.GetSQLDBName, gstrCurrentModuleName, gstrCurrentModuleShortName, gstrCurrentModuleVersion, "", "Nothing", "Nothing", False, False, expinputs.ReportGenerateDate, True, True)

@@ -42,7 +42,7 @@ Partial Public Class frmCompareShares
         ' Redraw is suspended while many nodes change; the call with 0 at the end releases it.
         Call LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             pCn = CreateObject("ADODB.Connection")
             IsOk = OpenConnection(pCn, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -55,7 +55,7 @@ Partial Public Class frmCompareShares
             ' for TempScheduleInfo.
             Sql_prg = "Select * from [" & GetSQLTablesName() & sSource & "tblSchedules] where [STab] = " & Quotes(scheduleTab)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 pRs_STab = CreateObject("ADODB.Recordset")
                 IsOk_STab = OpenRecordSet(pRs_STab, Sql_prg, pCn, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
             Else
@@ -73,7 +73,7 @@ Partial Public Class frmCompareShares
                             If g = 0 Then
                                 Call ExpandNodeByText(pRs_STab("Src Name").value, True)
                             Else
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     pRs_cn = CreateObject("ADODB.Recordset")
                                     IsOk_cn = OpenRecordSet(pRs_cn, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & Quotes(pRs_STab("Src Name").value), pCn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                                 Else
@@ -102,7 +102,7 @@ Partial Public Class frmCompareShares
                                         HandleNodeMouseClick2(tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(tvwEnterprise.Nodes.Find(nKey, True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                                         pRs_cn.MoveNext()
                                     Loop
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         CloseRecordset(pRs_cn, True)
                                     Else
                                         CloseRecordsetEx(pRs_cn)
@@ -119,13 +119,13 @@ Partial Public Class frmCompareShares
                         Loop
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(pRs_STab, True)
                 Else
                     CloseRecordsetEx(pRs_STab)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseConnection(pCn)
             Else
                 Call CloseDBConnectionEx(pCn)
@@ -156,7 +156,7 @@ Partial Public Class frmCompareShares
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Call LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             pCn = CreateObject("ADODB.Connection")
             IsOk = OpenConnection(pCn, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
@@ -167,7 +167,7 @@ Partial Public Class frmCompareShares
         If IsOk Then
             Sql_prg = "Select * from [" & GetSQLTablesName() & sSource & "tblSchedules] where [STab] = " & Quotes(scheduleTab)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 pRs_cn = CreateObject("ADODB.Recordset")
                 IsOk_rs = OpenRecordSet(pRs_cn, Sql_prg, pCn, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
             Else
@@ -194,13 +194,13 @@ Partial Public Class frmCompareShares
                         pRs_cn.MoveNext()
                     Loop
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(pRs_cn, True)
                 Else
                     CloseRecordsetEx(pRs_cn)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseConnection(pCn)
             Else
                 Call CloseDBConnectionEx(pCn)

@@ -199,7 +199,7 @@ ErrorHandler:
             If Not blnIsRefresh Then
                 ' BackEndDatabase 0 uses DbName, and any other value uses SingleSQLDbName. ResName
                 ' is then cleared inside AnyShareMissingStatus for backend 0.
-                If AnyShareMissingStatus(lstServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If AnyShareMissingStatus(lstServerList, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareFolders(lstServerList, False)
                 End If
             Else
@@ -207,7 +207,7 @@ ErrorHandler:
             End If
             'Boolean to check scanning to happen at share folder level
 
-            Call LoadSharesToTreeView(lstServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
+            Call LoadSharesToTreeView(lstServerList, ReferenceNode, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator"), True, ISProfile)
             'Enable OK button if shared folders are selected in treeview
             cmdOK.Enabled = NtfsSecurityReports.ReportHelpers.IsAnySharedFolderSelectedInTreeview(tvwEnterprise)
             Cursor.Current = Cursors.Default
@@ -223,7 +223,7 @@ ErrorHandler:
         Dim strReportName As String = Mid(strTabName, InStr(strTabName, "-") + 1)
 
         If ServerList.Count > 0 Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ResName = String.Empty
             End If
             For Each sServerItem As String In ServerList
@@ -322,9 +322,9 @@ ErrorHandler:
 
                 ' The Enumerator database or tables are prepared only for backend 0 or 1. Any
                 ' other value goes straight to collection.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
                 'Start collecting shares that are selected

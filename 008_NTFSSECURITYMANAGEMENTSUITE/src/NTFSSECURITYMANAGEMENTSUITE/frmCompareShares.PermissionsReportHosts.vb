@@ -37,10 +37,10 @@ Partial Public Class frmCompareShares
         Try
             ' 0 selects the ADODB connection and 1 the SQL connection. For 1, the table name also
             ' gets the prefix from GetTableResName.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 blnConnected = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnected = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strTableRes = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
@@ -53,13 +53,13 @@ Partial Public Class frmCompareShares
                     ' rather than add to them. The delete runs even when the recordset then fails
                     ' to open, which leaves the report with no hosts. Option 128 is ADO's
                     ' adExecuteNoRecords, so no recordset is built for the delete.
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objRs = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter returns no rows; the empty recordset serves only for
                         ' AddNew.
                         blnRsOpened = ReportHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnRsOpened = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where 1=2")
                     End If
                     If blnRsOpened Then
@@ -74,7 +74,7 @@ Partial Public Class frmCompareShares
                             objRs("Enum Object Type") = strEnumObjectType
                             objRs.Update()
                         Next
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ' The recordset is closed here and opened again for the next report.
                             ReportHelpers.CloseRecordset(objRs, True)
                         Else
@@ -83,7 +83,7 @@ Partial Public Class frmCompareShares
                         blnRsOpened = False
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -97,14 +97,14 @@ Partial Public Class frmCompareShares
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB")
             If blnRsOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
             If blnConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -129,21 +129,21 @@ Partial Public Class frmCompareShares
         Dim strTableRes As String = String.Empty
         Dim strServerName, strHostItem As String
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 blnConnected = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnected = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 strTableRes = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
             If blnConnected Then
                 For intReport = 0 To objReportTree.Nodes.Count - 1
                     strReportName = objReportTree.Nodes(intReport).name
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         objRs = CreateObject("ADODB.Recordset")
                         blnRsOpened = ReportHelpers.OpenRecordSet(objRs, "Select * from tblHostsListForObjectEnum where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnRsOpened = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where 1=2")
                     End If
                     If blnRsOpened Then
@@ -159,7 +159,7 @@ Partial Public Class frmCompareShares
                             objRs("Enum Object Type") = strEnumObjectType
                             objRs.Update()
                         Next
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(objRs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(objRs)
@@ -167,7 +167,7 @@ Partial Public Class frmCompareShares
                         blnRsOpened = False
                     End If
                 Next
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -177,14 +177,14 @@ Partial Public Class frmCompareShares
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForPermissionsReportsInDB_ScanProfile")
             If blnRsOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
             If blnConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -255,7 +255,7 @@ L1:
         Dim strTableRes As String = String.Empty
         Dim strServerName As String
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 ' Search reports use the Power Search database; all other reports use Reports.
                 If Not gobjReportInfo.IsSearchReport Then
@@ -263,7 +263,7 @@ L1:
                 Else
                     blnConnected = ReportHelpers.OpenConnection(objConn, StartupModule.GObj_DataHandler.DbName("Power Search"))
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not gobjReportInfo.IsSearchReport Then
                     blnConnected = ReportHelpers.OpenDBConnectionEx(objConn, StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"))
                     strTableRes = StartupModule.GObj_DataHandler.GetTableResName("Reports")
@@ -277,14 +277,14 @@ L1:
                 ' Search reports' rows are keyed by TaskName (TempReportName) rather than Report
                 ' Name. The delete here and the TaskName column set below must use the same key.
                 If Not gobjReportInfo.IsSearchReport Then
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
                 Else
-                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , CShort(128))
+                    objConn.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(gobjReportInfo.TempReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRs = CreateObject("ADODB.Recordset")
                     blnRsOpened = ReportHelpers.OpenRecordSet(objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where 1=2", objConn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnRsOpened = mGlob.OpenRecordsetEx(objConn, objRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableRes & "tblHostsListForObjectEnum] where 1=2")
                 End If
                 If blnRsOpened Then
@@ -302,7 +302,7 @@ L1:
                         objRs("Enum Object Type") = strEnumObjectType
                         objRs.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Closed once here, since this method writes a single report.
                         ReportHelpers.CloseRecordset(objRs, True)
                     Else
@@ -310,7 +310,7 @@ L1:
                     End If
                     blnRsOpened = False
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)
@@ -323,14 +323,14 @@ L1:
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddServerForPermissreportindb_interactive")
             If blnRsOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
             If blnConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConn)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConn)

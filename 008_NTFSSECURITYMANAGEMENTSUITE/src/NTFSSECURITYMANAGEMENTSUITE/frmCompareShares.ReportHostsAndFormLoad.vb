@@ -25,10 +25,10 @@ Partial Public Class frmCompareShares
             domainTrustVisible = Me.CheckTrustedDomains(Me.tvwApplyToReports, gobjReportInfo.IsDomainReport)
             ' Only back end values 0 and 1 are handled. Any other value leaves isConnected False,
             ' so nothing is deleted or written.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 tempDb = CreateObject("ADODB.Connection")
                 isConnected = NtfsSecurityReports.ReportHelpers.OpenConnection(tempDb, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 isConnected = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(tempDb, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 tableResName = NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
@@ -49,7 +49,7 @@ Partial Public Class frmCompareShares
                         ' Old rows for this tab are removed first, so a rerun replaces them rather
                         ' than adding duplicates. 128 is ADO's adExecuteNoRecords, so no recordset
                         ' is built for the delete.
-                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
+                        tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , adExecuteNoRecords)
                     End If
                     Dim noOption As String = Nothing
                     Dim TVSelected As Boolean = True
@@ -58,14 +58,14 @@ Partial Public Class frmCompareShares
                     NtfsSecurityReports.ReportHelpers.SaveReportHostInputOption(subCategoryName, noOption, TVSelected, inputOption, reportType, reportSubType)
 
                     Dim isOpenedRecSet As Boolean = False
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         tempRecordSet = CreateObject("ADODB.Recordset")
 
                         ' "where 1=2" returns no rows. The recordset only supplies the table's
                         ' columns for AddNew.
                         isOpenedRecSet = NtfsSecurityReports.ReportHelpers.OpenRecordSet(tempRecordSet, "Select * from tblSchedules where 1=2", tempDb, _
                             NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         isOpenedRecSet = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(tempDb, tempRecordSet, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where 1=2")
 
                     End If
@@ -117,7 +117,7 @@ Partial Public Class frmCompareShares
 
                         ' Each tab opens and closes its own recordset. The connection stays open
                         ' across all tabs.
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
                         Else
                             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
@@ -128,7 +128,7 @@ Partial Public Class frmCompareShares
 
                 Next
 
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)
@@ -139,14 +139,14 @@ Partial Public Class frmCompareShares
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForDomainReportsInDB")
             If tempRecordSet IsNot Nothing Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
                 End If
             End If
             If isConnected Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)
@@ -169,10 +169,10 @@ Partial Public Class frmCompareShares
 
         Dim tableResName As String = String.Empty
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 tempDb = CreateObject("ADODB.Connection")
                 isConnected = NtfsSecurityReports.ReportHelpers.OpenConnection(tempDb, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 isConnected = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(tempDb, NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 tableResName = NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
@@ -184,18 +184,18 @@ Partial Public Class frmCompareShares
                     Dim host As String = Nothing
                     subCategoryName = cTV.Nodes(nodeIndex).Name
                     ' Runs for every tab, unlike the domain version.
-                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , 128S)
+                    tempDb.Execute("Delete from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(subCategoryName), , adExecuteNoRecords)
 
                     NtfsSecurityReports.ReportHelpers.SaveReportHostInputOption(subCategoryName, host, True, inputOption, reportType, reportSubType)
 
                     Dim isOpenedRecSet As Boolean = False
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         tempRecordSet = CreateObject("ADODB.Recordset")
 
                         ' The empty result only provides the column layout for AddNew.
                         isOpenedRecSet = NtfsSecurityReports.ReportHelpers.OpenRecordSet(tempRecordSet, "Select * from tblSchedules where 1=2", tempDb, _
                             NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                         isOpenedRecSet = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(tempDb, tempRecordSet, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & tableResName & "tblSchedules] where 1=2")
 
@@ -226,7 +226,7 @@ Partial Public Class frmCompareShares
                                 tempRecordSet.Update()
                             End If
                         Next
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
                         Else
                             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
@@ -236,7 +236,7 @@ Partial Public Class frmCompareShares
 
                     End If
                 Next
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)
@@ -247,14 +247,14 @@ Partial Public Class frmCompareShares
         Catch ex As Exception
             NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-frmEnterpriseWithShare", "AddHostsForServerReportsInDB")
             If tempRecordSet IsNot Nothing Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call NtfsSecurityReports.ReportHelpers.CloseRecordset(tempRecordSet, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(tempRecordSet)
                 End If
             End If
             If isConnected Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(tempDb)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(tempDb)

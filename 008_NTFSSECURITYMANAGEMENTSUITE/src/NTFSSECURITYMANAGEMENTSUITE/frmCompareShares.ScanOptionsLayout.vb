@@ -182,7 +182,7 @@ Partial Public Class frmCompareShares
         Dim strtime As String = String.Empty
         adocn = Nothing
         adoRs = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             adocn = CreateObject("ADODB.Connection")
             blnOk = ReportHelpers.OpenConnection(adocn, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
             If blnOk = True Then
@@ -191,7 +191,7 @@ Partial Public Class frmCompareShares
                 blnOk1 = ReportHelpers.OpenRecordSet(adoRs, "Select * from tblDomainSummaryHostsList where 1=2", adocn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOk = ReportHelpers.OpenDBConnectionEx(adocn, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strtime = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If blnOk = True Then
@@ -212,14 +212,14 @@ Partial Public Class frmCompareShares
                     adoRs.Update()
                     coll.Remove(1)
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(adoRs, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(adoRs)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(adocn)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(adocn)

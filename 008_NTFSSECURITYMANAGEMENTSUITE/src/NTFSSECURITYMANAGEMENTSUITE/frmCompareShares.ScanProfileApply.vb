@@ -86,7 +86,7 @@ Partial Public Class frmCompareShares
                 'find the reporttype given 
                 strReportType = strReportInstanceName
                 'Remove the deferred portion
-                cConn.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , CShort(128))
+                cConn.Execute("Delete from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , mGlob.adExecuteNoRecords)
 
                 ReportHelpers.SetReportHostInputOption(strReportType, Nothing, True, iOption, strScanProfileName, lResultant)
 

@@ -61,7 +61,7 @@ Partial Public Class frmCompareShares
                 colSharedFoldersInfo = New Collection()
                 ' 0 reads the local ADODB database and 1 reads SQL Server, whose table name
                 ' carries the SQL tables name and strTablePrefix. Any other value loads nothing.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objConnection = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(objConnection, strDatabasePath) Then
                         objRecordset = CreateObject("ADODB.Recordset")
@@ -75,7 +75,7 @@ Partial Public Class frmCompareShares
                         ' The connection is closed even when the recordset failed to open.
                         ReportHelpers.CloseConnection(objConnection)
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = 1 AndAlso ReportHelpers.OpenDBConnectionEx(objConnection, strDatabasePath) Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso ReportHelpers.OpenDBConnectionEx(objConnection, strDatabasePath) Then
                     If mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTablePrefix & "tblShares] where [ServerName] in (" & strServerList & ")") Then
                         Do While Not objRecordset.EOF
                             AddShareToDomainNode(CStr(objRecordset("DomainName").Value), CStr(objRecordset("ServerName").Value), CStr(objRecordset("Share Path").Value), objParentNode, blnCheckState, blnIsScan)
@@ -327,7 +327,7 @@ Partial Public Class frmCompareShares
             objUserProfileInfoObject.AppPath = mGlob.CurrentPath("", False)
             ' DatabasePath follows the backend, while MDBDatabasePath always points at the local
             ' SavedShareProfile.dat.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objUserProfileInfoObject.DatabasePath = System.IO.Path.Combine(mGlob.CurrentPath("", False), "SavedShareProfile.dat")
             Else
                 objUserProfileInfoObject.DatabasePath = ADConnectionManager.GetSQLDBName()

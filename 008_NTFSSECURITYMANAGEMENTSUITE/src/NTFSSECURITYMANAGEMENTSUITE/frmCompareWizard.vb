@@ -96,9 +96,9 @@ Public Class frmCompareWizard
             mintTotalPages = 2
             ' 0 and 1 choose the Access or the SQL back end; any other value skips the table
             ' check.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Comparison")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Comparison")
             End If
 
@@ -458,12 +458,12 @@ Public Class frmCompareWizard
                 End If
                 ' The folder-level rows and the per-report flags must be saved before
                 ' PrepareFolderPermissionsReport, because that call closes the form.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SaveFolderOptions(objListView, mobjRSInfo.ReportKey, objExistingInfo, CompareUptoNlevel, CompareonNlevel, CompareafterNlevel, CompareLeafNodes, Subfolderlevel, CompareSuffix, GObj_DataHandler.DbName("Comparison"))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Me.SaveFolderOptionsSQL(objListView, mobjRSInfo.ReportKey, objExistingInfo, CompareUptoNlevel, CompareonNlevel, CompareafterNlevel, CompareLeafNodes, Subfolderlevel, CompareSuffix, ADConnectionManager.GetSQLDBName())
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Report257 saves the check boxes of the two-folder page and Report258 those
                     ' of the export page. In this Access branch any other key saves nothing; the
                     ' SQL branch below saves the export-page boxes for any key other than
@@ -473,7 +473,7 @@ Public Class frmCompareWizard
                     ElseIf mobjRSInfo.ReportKey = "Report258" Then
                         SaveFolderPermLevelOption(GObj_DataHandler.DbName("Comparison"), mobjRSInfo.ReportKey, GObj_DataHandler.GetTableResName("Comparison"), ExcludeInheritanceExportCheck.CheckState = CheckState.Checked, IncludeSubExportCheck.CheckState = CheckState.Checked)
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If mobjRSInfo.ReportKey = "Report257" Then
                         Me.SaveFolderPermLevelOptionSQL(ADConnectionManager.GetSQLDBName(), mobjRSInfo.ReportKey, GObj_DataHandler.GetTableResName("Comparison"), chkExclude.CheckState = CheckState.Checked, chkSubFolders.CheckState = CheckState.Checked)
                     Else
@@ -1037,7 +1037,7 @@ ErrorHandler_Err:
 
         ' An empty database name or report ID writes nothing.
         If Not ISEmpty(strDb) And Not ISEmpty(strReportID) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ''delete all records with report id = strReportID
                 DeleteTableRows("[tblFolderPermReportLevelOptions]", strDb, "[ReportID] = " & Quotes(strReportID))
 
@@ -1050,7 +1050,7 @@ ErrorHandler_Err:
             End If
 
             If bResult Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsAccess = CreateObject("ADODB.Recordset")
                     bITemp = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rsAccess, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conAccess, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -1066,14 +1066,14 @@ ErrorHandler_Err:
                     rsAccess("ExcludeInheritance") = strExculde
                     rsAccess("Include Sub-Folders") = strIncludeSub
                     rsAccess.Update()
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         NtfsSecurityReports.ReportHelpers.CloseRecordset(rsAccess, True)
                     Else
                         NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsAccess)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(conAccess)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conAccess)
@@ -1084,14 +1084,14 @@ ErrorHandler_Err:
 ' Reached after success and after errors alike, so the close helpers may run a second time.
 ErrorHandler:
         If rsAccess IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseRecordset(rsAccess, True)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rsAccess)
             End If
         End If
         If conAccess IsNot Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(conAccess)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(conAccess)

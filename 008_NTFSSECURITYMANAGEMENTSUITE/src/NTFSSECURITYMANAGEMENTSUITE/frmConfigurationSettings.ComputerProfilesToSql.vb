@@ -55,7 +55,7 @@ Partial Public Class frmConfigurationSettings
 
             ' Nothing is read or deleted unless BackEndDatabase is 1; any other value leaves both
             ' stores untouched.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 SQLDBName = ADConnectionManager.GetSQLDBName()
                 str_Path = mGlob.CurrentPath("SavedProfiles.dat", True)
 
@@ -151,7 +151,7 @@ Partial Public Class frmConfigurationSettings
             dtProfile.Columns.Add(dcVersion)
             dtProfile.Columns.Add(dcObsolete)
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 SQLDBName = ADConnectionManager.GetSQLDBName()
                 str_Path = mGlob.CurrentPath("SavedProfiles.dat", True)

@@ -91,13 +91,13 @@ Partial Class frmConfigurationSettings
                 SetDataBaseOptions()
                 ' If neither storage radio is checked, BackEndDatabase keeps its previous value.
                 If AllowRadio.Checked Then
-                    ADConnectionManager.BackEndDatabase = 0
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 ElseIf DenyRadio.Checked Then
-                    ADConnectionManager.BackEndDatabase = 1
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                 End If
                 ' Preliminary SQL databases are created only when SQL is chosen and _isInitialized
                 ' is False.
-                If ADConnectionManager.BackEndDatabase = 1 AndAlso Not _isInitialized Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer AndAlso Not _isInitialized Then
                     CreatePreliminarySQLDatabases()
                 End If
                 ' The saved-profile copies run on every successful OK, whether or not the backend
@@ -153,7 +153,7 @@ Partial Class frmConfigurationSettings
             ' BackEndDatabase 0 is stored as "MDB" and any other value as "SQL". DisplayModules 0
             ' is stored as "ShowAll" and anything else as "LicensedOnly". CurrentAuthMode 0 is
             ' passed as True, and any nonzero SQLDatabaseCreation as True.
-            mGlob.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), CStr(IIf(ADConnectionManager.BackEndDatabase = 0, "MDB", "SQL")), CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CBool(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = 0, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
+            mGlob.CheckandCreateDatabaseSettings(System.IO.Path.Combine(mGlob.CurrentPath("Settings", True), "SQLServerDetails.xml"), CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "MDB", "SQL")), CBool(IIf(ADConnectionManager.CurrentAuthMode = 0, True, False)), ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, ADConnectionManager.EnumerationMode, CBool(ADConnectionManager.SQLDatabaseCreation), ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, CStr(IIf(ADConnectionManager.DisplayModules = 0, "ShowAll", "LicensedOnly")), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "SetDisplaySettings")
         End Try
@@ -176,10 +176,10 @@ Partial Class frmConfigurationSettings
                         UpdateCredentialFieldsState(New Object(), New EventArgs())
                     End If
                     If AllowRadio.Checked Then
-                        ADConnectionManager.BackEndDatabase = 0
+                        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                     ElseIf DenyRadio.Checked Then
-                        ADConnectionManager.BackEndDatabase = 1
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             ' Restore the auth radios from the stored mode. Any nonzero mode
                             ' selects the user-name option and shows the stored SQL user.
                             If ADConnectionManager.CurrentAuthMode <> 0 Then
@@ -287,7 +287,7 @@ Partial Class frmConfigurationSettings
             End If
             ' SQL storage re-applies the auth radios. Auth modes other than 0 or 1 keep the choice
             ' made above.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 DenyRadio.Checked = True
                 If ADConnectionManager.CurrentAuthMode = 0 Then
                     NoInheritRadio.Checked = True

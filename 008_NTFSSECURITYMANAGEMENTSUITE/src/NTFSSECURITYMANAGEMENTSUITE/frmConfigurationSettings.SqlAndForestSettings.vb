@@ -62,7 +62,7 @@ Partial Public Class frmConfigurationSettings
                                     ADConnectionManager.CurrentAuthMode = 1
                                     ' BackEndDatabase 1 means SQL Server and 0 the local database;
                                     ' RefreshDatabaseOptions reads it with that meaning.
-                                    ADConnectionManager.BackEndDatabase = 1
+                                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                                     ValidateSQLSettings = True
                                     DialogResult = DialogResult.OK
                                     Close()
@@ -83,7 +83,7 @@ Partial Public Class frmConfigurationSettings
                             Call CheckandCreateDatabaseSettings(strValue, "SQL", IsNTAUTH, strServer, strUserName, ADConnectionManager.EnumerationMode, IsCreateNewDB, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, IIf(ADConnectionManager.DisplayModules = 0, "ShowAll", "LicensedOnly"), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
                             ADConnectionManager.SQLServerName = strServer
                             ADConnectionManager.CurrentAuthMode = 0
-                            ADConnectionManager.BackEndDatabase = 1
+                            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
 
                             ValidateSQLSettings = True
                             DialogResult = DialogResult.OK
@@ -115,7 +115,7 @@ Partial Public Class frmConfigurationSettings
                 ' The local database path runs no connection check and succeeds unless this write
                 ' throws. Server and user name are still passed as typed.
                 Call CheckandCreateDatabaseSettings(strValue, "MDB", IsNTAUTH, strServer, strUserName, ADConnectionManager.EnumerationMode, IsCreateNewDB, ADConnectionManager.LastlogonFilterDate, ADConnectionManager.IncludeLastlogonFilterDate, IIf(ADConnectionManager.DisplayModules = 0, "ShowAll", "LicensedOnly"), ADConnectionManager.IsADDomainControllers, ADConnectionManager.IsADServers, ADConnectionManager.IsADWorkstations, False)
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 DialogResult = DialogResult.OK
                 ValidateSQLSettings = True
                 Close()
@@ -208,7 +208,7 @@ Partial Public Class frmConfigurationSettings
                                 ' The saved sign-in choice is restored only when SQL Server is
                                 ' already the stored back end. Setting InheritRadio also runs
                                 ' UpdateCredentialFieldsState through its own handler.
-                                If ADConnectionManager.BackEndDatabase = 1 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     If Not ADConnectionManager.CurrentAuthMode = 0 Then
                                         InheritRadio.Checked = True
                                         PrincipalComboBox.Text = ADConnectionManager.SQLServerUserName

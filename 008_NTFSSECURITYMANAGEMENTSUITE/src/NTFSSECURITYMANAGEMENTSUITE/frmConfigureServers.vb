@@ -666,10 +666,10 @@ Public Class frmConfigureServers
         Dim tablePrefix As String = String.Empty
         ' BackEndDatabase 0 opens an ADODB connection to the local database file. 1 opens the SQL
         ' connection, where table names also take the prefix from GetTableResName.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             connected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             connected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -677,14 +677,14 @@ Public Class frmConfigureServers
             For Each reportEntry As KeyValuePair(Of String, String) In DReportName
                 reportTab = reportEntry.Value
                 ' 128 is the ADO adExecuteNoRecords option: the delete returns no recordset.
-                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab), , CShort(128))
+                connection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab), , adExecuteNoRecords)
                 ReportHelpers.SaveReportHostInputOption(reportTab, Nothing, True, hostInputOption, domainName, computerType)
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     recordset = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" filter opens an empty recordset that is used only for
                     ' AddNew.
                     recordsetOpened = ReportHelpers.OpenRecordSet(recordset, "Select * from tblSchedules where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     recordsetOpened = mGlob.OpenRecordsetEx(connection, recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tablePrefix & "tblSchedules] where 1=2")
                 End If
                 If recordsetOpened Then
@@ -704,14 +704,14 @@ Public Class frmConfigureServers
                             recordset.Update()
                         End If
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
             Next
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(connection)
             Else
                 ReportHelpers.CloseDBConnectionEx(connection)
@@ -754,7 +754,7 @@ Public Class frmConfigureServers
         Dim sql, hostKey, hostName As String
         Try
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 sql = "Select * from tblSchedules where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab)
                 connected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -762,7 +762,7 @@ Public Class frmConfigureServers
                     recordset = CreateObject("ADODB.Recordset")
                     recordsetOpened = ReportHelpers.OpenRecordSet(recordset, sql, connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 connected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 sql = "Select * from [" & ADConnectionManager.GetSQLTablesName() & StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo") & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(reportTab)
                 If connected Then
@@ -783,13 +783,13 @@ Public Class frmConfigureServers
                         End If
                         recordset.MoveNext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(connection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(connection)

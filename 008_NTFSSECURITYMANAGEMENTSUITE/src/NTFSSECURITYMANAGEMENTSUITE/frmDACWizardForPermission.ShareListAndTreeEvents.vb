@@ -86,10 +86,10 @@ Partial Public Class frmDACWizardForPermission
                 lstAuthenticationInfo.Add(objAuth)
             Next
             ' Any other backend value skips the table check and goes straight to enumeration.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'MS ACCESS
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'SQL
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
@@ -149,10 +149,10 @@ Partial Public Class frmDACWizardForPermission
                 lstAuthenticationInfo.Add(objAuth)
                 intCount = intCount + 1
             Loop
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'MS ACCESS
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'SQL
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If

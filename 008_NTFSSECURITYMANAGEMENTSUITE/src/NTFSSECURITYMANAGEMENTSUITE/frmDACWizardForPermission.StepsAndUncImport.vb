@@ -41,7 +41,7 @@ Partial Public Class frmDACWizardForPermission
                 InitializeEnumeration()
                 ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called
                 ' whatever the back end is. A value of 0 picks the first.
-                BuildAccountTypeFilter(lvwAccountsList, strDomainName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+                BuildAccountTypeFilter(lvwAccountsList, strDomainName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
             End If
         ElseIf RadioOptionOne.Checked = True Then
             ' The placeholder entry means no profile was chosen. SelectedItem must not be Nothing
@@ -49,7 +49,7 @@ Partial Public Class frmDACWizardForPermission
             If Me.CmbSharePermission.SelectedItem.ToString() <> "--Select a Profile--" Then
                 ReportHelpers.GetComputerListView(Me.CmbSharePermission.SelectedItem.ToString, ListComputers)
                 Dim HostsColl As New List(Of String)
-                FindMissingStatusHosts(ListComputers, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), HostsColl)
+                FindMissingStatusHosts(ListComputers, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), HostsColl)
                 ' Enumeration is prepared only for hosts collected in HostsColl. An empty list
                 ' skips it.
                 If HostsColl.Count > 0 Then
@@ -60,9 +60,9 @@ Partial Public Class frmDACWizardForPermission
 
         If RadioOptionTwo.Checked = True Then
             ' This also runs when the dc node has no children, with an empty domain name.
-            BuildAccountTypeFilter(lvwAccountsList, strDomainName, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountTypeFilter(lvwAccountsList, strDomainName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         Else
-            BuildAccountTypeFilter(lvwAccountsList, ListComputers, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
+            BuildAccountTypeFilter(lvwAccountsList, ListComputers, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
         End If
     End Sub
 
@@ -477,21 +477,21 @@ EventHandlerForm_Error:
         Dim strSQLTableName As String = String.Empty
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cn = CreateObject("ADODB.Connection")
             blnDBConnection = ReportHelpers.OpenConnection(cn, GObj_DataHandler.DbName("Reports"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnDBConnection = ReportHelpers.OpenDBConnectionEx(cn, GObj_DataHandler.SingleSQLDbName("Reports"))
             strSQLTableName = GObj_DataHandler.GetTableResName("Reports")
         End If
 
         If blnDBConnection Then
             Dim strHostName As String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rs = CreateObject("ADODB.Recordset")
                 blnIsRsOpen = ReportHelpers.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strRepName), cn, ReportHelpers.CursorTypes.adOpenForwardOnly,
                 ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsRsOpen = OpenRecordsetEx(cn, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strSQLTableName & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strRepName))
             End If
             If blnIsRsOpen Then
@@ -507,13 +507,13 @@ EventHandlerForm_Error:
                 End While
                 ' The recordset and connection are closed with the helper that matches the back
                 ' end that opened them.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cn)
             Else
                 ReportHelpers.CloseDBConnectionEx(cn)
@@ -543,7 +543,7 @@ EventHandlerForm_Error:
                     ComputerName = Mid(Computer, 2)
                 End If
                 '
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' The local back end reads tblStatus, while the SQL back end reads BRtblStatus
                     ' under the shared table prefix.
                     TempString = "Select * from [" & "tblStatus" & "] where [Src]" & " = " & _

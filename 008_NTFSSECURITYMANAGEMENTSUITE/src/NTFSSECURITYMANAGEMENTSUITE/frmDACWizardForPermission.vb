@@ -128,7 +128,7 @@ Partial Public Class frmDACWizardForPermission
         Dim reportNumber As Integer
         ' Only with back-end 0 and enumeration mode 0 are the domain and server tables emptied on
         ' every load. In the other modes earlier enumeration results are kept.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode = 0 Then
                 NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblDomains", NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), "")
                 NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblServers", NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), "")
@@ -143,9 +143,9 @@ Partial Public Class frmDACWizardForPermission
         _currentStep = 1
         _selectedServerIndex = 2
         _isCancelled = False
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Reports")
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Reports")
         End If
         If IsInputFromActionPane Then
@@ -185,9 +185,9 @@ Partial Public Class frmDACWizardForPermission
         cmdCancel.Text = "&Next"
         cmdOK.Enabled = False
         cmdCancel.Enabled = False
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
         tvwUserListServers.HideSelection = False

@@ -72,11 +72,11 @@ Partial Public Class frmDACWizardForPermission
 
             ' 0 selects the Access store and 1 the SQL Server store. Any other value deletes
             ' nothing.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' Rows with a null TaskName are settings not yet assigned to a task.
                 NtfsSecurityReports.ReportHelpers.DeleteTableRows("tblReportConfig", NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Reports"), "[TaskName] is null")
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The SQL table name is the tables prefix, then the resource name for "Reports",
                 ' then tblReportConfig, all inside one pair of brackets.
                 NtfsSecurityReports.ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Reports") & "tblReportConfig]", NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"), "[TaskName] is null")
@@ -103,12 +103,12 @@ Partial Public Class frmDACWizardForPermission
         Dim ConObj As Boolean = False
         ' If neither back end matches or the open fails, ConObj stays False and no rows are
         ' written.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             con = CreateObject("ADODB.Connection")
             ConObj = NtfsSecurityReports.ReportHelpers.OpenConnection(con, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Reports"))
 
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(con, ADConnectionManager.GetSQLDBName) Then
                 ConObj = True
@@ -118,11 +118,11 @@ Partial Public Class frmDACWizardForPermission
 
         If ConObj Then
             Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rst = CreateObject("ADODB.Recordset")
                 NtfsSecurityReports.ReportHelpers.OpenRecordSet(rst, "select * from tblReportConfig", con, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenDynamic, NtfsSecurityReports.ReportHelpers.LockTypes.adLockPessimistic)
             Else
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ' The SQL Server table uses the BR prefix on top of the tables prefix.
                     OpenRecordsetEx(con, rst, "select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblReportConfig]")
                 End If
@@ -212,12 +212,12 @@ Partial Public Class frmDACWizardForPermission
             End If
             Finally
             ' The close calls must match the back end that opened the connection.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseRecordset(rst, True)
                 NtfsSecurityReports.ReportHelpers.CloseConnection(con)
 
             Else
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rst)
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(con)
                 End If
@@ -375,11 +375,11 @@ Partial Public Class frmDACWizardForPermission
                     strReportUser = Mid(textString.Text, 2)
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Src holds the server with a "\\" prefix, so the prefix is added back before
                     ' comparing.
                     SelectString = "Select * from tblStatus where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     SelectString = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus] where [Src] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strReportUser) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
 
                 End If
@@ -433,9 +433,9 @@ Partial Public Class frmDACWizardForPermission
                 iCount = iCount + 1
             Loop
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

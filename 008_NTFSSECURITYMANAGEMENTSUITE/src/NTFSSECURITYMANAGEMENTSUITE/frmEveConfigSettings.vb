@@ -117,7 +117,7 @@ Public Class frmEveConfigSettings
         End If
 
         ' Zero takes the Access backend branch below; any other value opens the SQL database.
-        If ADConnectionManager.BackEndDatabase <> 0 Then
+        If ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
 
             Dim strDBName As String
 

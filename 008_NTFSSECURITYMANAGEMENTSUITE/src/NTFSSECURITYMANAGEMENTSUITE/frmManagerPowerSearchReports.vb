@@ -258,7 +258,7 @@ Public Class frmManagerPowerSearchReports
             Dim strServerList As String = String.Empty
             Dim strGroupsList As String = String.Empty
             Dim DBName As String
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' With backend 1 the data handler is pointed at the ManagerPowerSearch tables
                 ' before any query is built.
                 Gobj_Manager_DataHandler.GStr_TableTimeStamp = "ManagerPowerSearch"
@@ -348,9 +348,9 @@ Public Class frmManagerPowerSearchReports
                 Dim strReportDBName As String = String.Empty
                 ' Backend 0 reads from a local file path, and backend 1 reads from a database
                 ' name. Any other backend value leaves the name empty.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strReportDBName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("ManagerPowerSearch.dat", True)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strReportDBName = NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name
                 End If
 
@@ -365,9 +365,9 @@ Public Class frmManagerPowerSearchReports
                             objReports.PutUNCFolderPathName(mobjBRSelectionInfo.SharedFolderList(i))
                             SqlQuery = objReports.Query
 
-                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 FillDGrid(Grd1, SqlQuery, strReportDBName, objReports.GetGridHeader, False, blnServerLvel)
-                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 FillDGridSQL(Grd1, SqlQuery, strReportDBName, objReports.GetGridHeader, False, blnServerLvel)
                             End If
 
@@ -391,9 +391,9 @@ Public Class frmManagerPowerSearchReports
                         If Not ISEmpty(Trim(objsharedFolder.ShareName)) Then
                             objReports.PutUNCFolderPathName(objsharedFolder.ShareName)
                             SqlQuery = objReports.Query
-                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 FillDGrid(Grd1, SqlQuery, strReportDBName, objReports.GetGridHeader, False, blnServerLvel)
-                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 FillDGridSQL(Grd1, SqlQuery, strReportDBName, objReports.GetGridHeader, False, blnServerLvel)
                             End If
                             Me.ReportViewerSQLQuery = SqlQuery
@@ -434,9 +434,9 @@ Public Class frmManagerPowerSearchReports
                         objReports.Collect(mobjBRSelectionInfo.ReportKey, Me.Handle.ToInt32, blnRefresh, , mobjBRSelectionInfo.ServerList, mobjBRSelectionInfo.GroupsList, , , , False)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     FillDGrid(Grd1, objReports.Query(), Gobj_Manager_DataHandler.DbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     FillDGridSQL(Grd1, objReports.Query, Gobj_Manager_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
                 End If
                 Me.ReportViewerSQLQuery = objReports.Query
@@ -472,10 +472,10 @@ Public Class frmManagerPowerSearchReports
                         Dim strFolderSettingsName As String = ""
                         Dim strFolderPermBasicOrAdvOptn As String = String.Empty
 
-                        GetFolderPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludehiddenitems, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
+                        GetFolderPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludehiddenitems, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
 
                         Dim mobjfolderoption As Object = mobjBRSelectionInfo.SharedFolderList
-                        GetFolderOptionsForSharedFolder(mobjfolderoption(0), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludeSubFolders, intsubfolderLevel, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
+                        GetFolderOptionsForSharedFolder(mobjfolderoption(0), IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludeSubFolders, intsubfolderLevel, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
 
                         ' The settings key joins the folder, flags and level with "|". Booleans
                         ' print as True/False. For example, "\\server\share", subfolders on, level
@@ -483,7 +483,7 @@ Public Class frmManagerPowerSearchReports
                         ' first folder's settings are used to look up the run status.
                         strFolderSettingsName = mobjBRSelectionInfo.SharedFolderList(0) & "|" & blnIncludeSubFolders & "|" & intsubfolderLevel & "|" & blnIncludehiddenitems
 
-                        GetBuiltinReportStatus(strFolderSettingsName, mobjBRSelectionInfo.SearchReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), returnCode, Gobj_Manager_DataHandler.GetTableResName("Power Search"), mstrReportDate)
+                        GetBuiltinReportStatus(strFolderSettingsName, mobjBRSelectionInfo.SearchReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), returnCode, Gobj_Manager_DataHandler.GetTableResName("Power Search"), mstrReportDate)
                     End If
                 End If
 
@@ -496,16 +496,16 @@ Public Class frmManagerPowerSearchReports
                         Dim strFolderSettingsName As String = ""
                         Dim strFolderPermBasicOrAdvOptn As String = String.Empty
 
-                        GetFolderPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludehiddenitems, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
+                        GetFolderPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludehiddenitems, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
 
-                        GetFolderOptionsForSharedFolder(ASACLInfo.ShareWrapper(0).ShareName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludeSubFolders, intsubfolderLevel, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
+                        GetFolderOptionsForSharedFolder(ASACLInfo.ShareWrapper(0).ShareName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), mobjBRSelectionInfo.ReportKey, blnIncludeSubFolders, intsubfolderLevel, Gobj_Manager_DataHandler.GetTableResName("Power Search"))
 
 
                         ' Same "|" key as the permission search, built from the first audit share
                         ' only.
                         strFolderSettingsName = ASACLInfo.ShareWrapper(0).ShareName & "|" & blnIncludeSubFolders & "|" & intsubfolderLevel & "|" & blnIncludehiddenitems
 
-                        GetBuiltinReportStatus(strFolderSettingsName, mobjBRSelectionInfo.SearchReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), returnCode, Gobj_Manager_DataHandler.GetTableResName("Power Search"), mstrReportDate)
+                        GetBuiltinReportStatus(strFolderSettingsName, mobjBRSelectionInfo.SearchReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, Gobj_Manager_DataHandler.DbName("Power Search"), Gobj_Manager_DataHandler.SingleSQLDbName("Power Search")), returnCode, Gobj_Manager_DataHandler.GetTableResName("Power Search"), mstrReportDate)
                     End If
                 End If
             End If
@@ -550,14 +550,14 @@ Public Class frmManagerPowerSearchReports
         Dim objexportsettingsinfo As NTFSSecurityManagementSuiteCommon.ExportSettingsInfo = New NTFSSecurityManagementSuiteCommon.ExportSettingsInfo()
         Dim bool_Temp As Boolean
         Dim varRange As Object
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             bool_Temp = True
         End If
         ' The backend selector is global and is forced to 0 for the whole handler, so every export
         ' and e-mail call below runs against the file backend. bool_Temp records whether it was 1
         ' so Cleanup can put it back. Both the normal path and ErrHandle reach Cleanup. Any new
         ' exit from this handler must go through Cleanup, or other windows are left on backend 0.
-        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
         NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleName = "NTFS Security Manager"
         NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleShortName = "NTFSSecurityManager"
         NTFSSecurityManagementSuiteCommon.mVariables.gstrCurrentModuleVersion = "3.1.0"
@@ -617,12 +617,12 @@ Public Class frmManagerPowerSearchReports
 
         End Select
         If bool_Temp Then
-            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1
+            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End If
 Cleanup:
         varRange = Nothing
         If bool_Temp Then
-            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1
+            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End If
         Exit Sub
 ErrHandle:
@@ -764,7 +764,7 @@ ErrHandle:
                 ObjRec = CreateObject("ADODB.RecordSet")
                 If OpenConnection(objConnection, strPath) Then
                     ' 128 is the ADO option for running a command that returns no records.
-                    objConnection.execute(strCreateTables, , 128S)
+                    objConnection.execute(strCreateTables, , adExecuteNoRecords)
                     ' The "WHERE 1=2" clause opens an empty recordset that still carries the table
                     ' schema, which is needed for AddNew.
                     If OpenRecordSet(ObjRec, "SELECT * FROM [tblPermissions] WHERE 1=2", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic) Then
@@ -912,7 +912,7 @@ createerr:
         Dim objRecordset As Object = Nothing
         Dim strSqlstring As String
         Dim strDBName As String
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             strStatus = ""
             ' Backend 0 reads tblStatus in the local ManagerPowerSearch.dat file. Backend 1 reads
             ' ManagerPowerSearchtblStatus in the database named NTFS_AUDITOR plus "-" plus the
@@ -930,7 +930,7 @@ createerr:
                 CloseRecordset(objRecordset)
             End If
             CloseConnection(objConnection)
-        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
             If OpenDBConnectionEx(objConnection, NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR & "-" & My.Computer.Name) Then
                 strStatus = String.Empty
 
@@ -948,7 +948,7 @@ createerr:
 End_GetStatus:
         ' Only backend 0 releases the objects here. The error path resumes to this label, so for
         ' backend 1 an error leaves cleanup to the calls above.
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
             If Not (objConnection Is Nothing) Then
                 CloseConnection(objConnection)
             End If

@@ -538,18 +538,18 @@ ErrorHandler:
         ' Back end 0 opens through ADODB with plain table names, and back end 1 uses the Ex
         ' helpers with a table prefix. Any other value opens nothing and leaves the list
         ' unchanged.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             blnConnected = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnConnected = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             strTablePrefix = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
         End If
         If blnConnected Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRecordset = CreateObject("ADODB.Recordset")
                 blnRecordsetOpened = ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRecordsetOpened = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & strTablePrefix & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
             End If
             If blnRecordsetOpened Then
@@ -565,13 +565,13 @@ ErrorHandler:
                 Loop
                 ' The recordset is closed only if it opened, but the connection is closed whenever
                 ' it connected.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -594,7 +594,7 @@ ErrorHandler:
         If lstHosts.Count > 0 Then
             ' Only back end 1 uses a table prefix, so any prefix passed in is discarded for back
             ' end 0.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strTablePrefix = String.Empty
             End If
             For Each strEntry As String In lstHosts

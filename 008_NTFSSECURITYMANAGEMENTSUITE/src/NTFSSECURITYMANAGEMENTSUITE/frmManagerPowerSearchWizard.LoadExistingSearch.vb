@@ -52,11 +52,11 @@ Partial Public Class frmManagerPowerSearchWizard
                 SelectedUserEnumMode = GetPrincipalSelectionInputs(strReportName)
                 ' IIf evaluates both arguments, so both the Access and SQL Server database names
                 ' are resolved before one is chosen.
-                Call LoadAccountsIntoGrid(Me.SummaryGrid, strReportName, IIf(BackEndDatabase = 0, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")))
+                Call LoadAccountsIntoGrid(Me.SummaryGrid, strReportName, IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")))
             End If
 
             chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked
-            Call GetSearchPermReportLevelOptions(IIf(BackEndDatabase = 0, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), strReportName, blnHideIdenticalPermissions, blnIncludeFiles, blnExactpermissions)
+            Call GetSearchPermReportLevelOptions(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search")), strReportName, blnHideIdenticalPermissions, blnIncludeFiles, blnExactpermissions)
             chkHideIdenticalPermissions.Checked = blnHideIdenticalPermissions
             ShowAdvancedCheckBox.Checked = blnIncludeFiles
             ListAllCheckBox.Checked = blnExactpermissions
@@ -66,7 +66,7 @@ Partial Public Class frmManagerPowerSearchWizard
             If _sharedFolderCollection Is Nothing Then _sharedFolderCollection = New Microsoft.VisualBasic.Collection
 
             ' Load SelectedFolders 
-            If (AnyHostMissingStatus(strReportName, "Reports-Enumeration-Shares", IIf(BackEndDatabase = 0, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))) Then
+            If (AnyHostMissingStatus(strReportName, "Reports-Enumeration-Shares", IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))) Then
                 Call LoadHostCredentials(strReportName)
             End If
 
@@ -127,7 +127,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         ' Back end 0 reads the Access table; back end 1 reads the SQL Server table with the same
         ' columns under a prefixed name.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             RsTab = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objConnection, strDBFullPath) = True Then
@@ -143,7 +143,7 @@ Partial Public Class frmManagerPowerSearchWizard
                 End If
                 ReportHelpers.CloseConnection(objConnection)
             End If
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(objConnection, strDBFullPath) = True Then
                 If (mGlob.OpenRecordsetEx(objConnection, RsTab, ("SELECT * FROM [ManagerPowerSearchtblFolderPermReportLevelOptions] WHERE [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportID))) = True) Then
                     If Not RsTab.EOF Then
@@ -163,7 +163,7 @@ Partial Public Class frmManagerPowerSearchWizard
 ErrorHandler:
         mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "GetSearchPermReportLevelOptions")
 LineExit:
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If RsTab IsNot Nothing Then
                 ' A nonzero State means the object is still open and must be closed before it is
                 ' released.
@@ -178,7 +178,7 @@ LineExit:
             End If
             objConnection = Nothing
             RsTab = Nothing
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ReportHelpers.CloseRecordsetEx(RsTab)
             ReportHelpers.CloseDBConnectionEx(objConnection)
             objSQLCMD = Nothing
@@ -208,10 +208,10 @@ LineExit:
         ' LockWindowUpdate(0) before the method ends.
         Call ReportHelpers.LockWindowUpdate(lstFolderlist.Handle.ToInt32)
 
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             blnSearchStartString = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnSearchStartString = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             TMp_Manager_Report = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
         End If
@@ -220,10 +220,10 @@ LineExit:
         ' Access it stays empty.
         strSQLQuery = "Select * from [" & TMp_Manager_Report & "tblSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
         If blnSearchStartString = True Then
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RsTab = CreateObject("ADODB.Recordset")
                 blnEndStringExists = ReportHelpers.OpenRecordSet(RsTab, strSQLQuery, objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf BackEndDatabase = 1 Then
+            ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnEndStringExists = mGlob.OpenRecordsetEx(objConnection, RsTab, strSQLQuery)
             End If
 
@@ -282,14 +282,14 @@ LineExit:
                     RsTab.MoveNext()
                 End While
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(RsTab, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(RsTab)
                 End If
             End If
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objConnection)

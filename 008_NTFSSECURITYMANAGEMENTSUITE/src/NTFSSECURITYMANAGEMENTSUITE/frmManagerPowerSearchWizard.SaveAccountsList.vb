@@ -157,7 +157,7 @@ L1:
         Dim blnOpenDB As Boolean = False
         Dim blnOpenRS As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
             objDBX = CreateObject("ADODB.Connection")
             blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenConnection(objDBX, strDBName)
@@ -167,7 +167,7 @@ L1:
         End If
 
         If blnOpenDB = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRs = CreateObject("ADODB.Recordset")
                 blnOpenRS = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRs, "Select * from [tblAccountsList] where 1=2", objDBX, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -193,13 +193,13 @@ L1:
                     objRs("ReportID").Value = strReportID
                     objRs.Update()
                 Next
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.ReportHelpers.CloseConnection(objDBX)
             Else
                 NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBX)
@@ -208,12 +208,12 @@ L1:
         End If
         ' Runs whether or not the connection or recordset opened, so the Close helpers are also
         ' called when nothing was opened.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseRecordset(objRs, True)
         Else
             NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(objRs)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             NtfsSecurityReports.ReportHelpers.CloseConnection(objDBX)
         Else
             NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(objDBX)
@@ -341,10 +341,10 @@ L1:
         Try
             ' A BackEndDatabase value other than 0 or 1 opens nothing, so the method writes
             ' nothing.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 dbs = CreateObject("ADODB.Connection")
                 blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenConnection(dbs, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpenDB = NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(dbs, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
             End If
 
@@ -352,13 +352,13 @@ L1:
 
                 ' The report name stored is always the task name.
                 strReportName = strTaskName
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Option 128 is ADO's adExecuteNoRecords, so the DELETE returns no recordset.
-                    dbs.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , CShort(128))
+                    dbs.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , mGlob.adExecuteNoRecords)
                     rs = CreateObject("ADODB.Recordset")
                     blnOpenRS = NtfsSecurityReports.ReportHelpers.OpenRecordSet(rs, "Select * from tblHostsListForObjectEnum where 1=2", dbs, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    dbs.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , CShort(128))
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    dbs.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strEnumType), , mGlob.adExecuteNoRecords)
                     blnOpenRS = OpenRecordsetEx(dbs, rs, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -378,14 +378,14 @@ L1:
                         rs("ProfileName") = strProfileName
                         rs.Update()
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         NtfsSecurityReports.ReportHelpers.CloseRecordset(rs, True)
                     Else
                         NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rs)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     NtfsSecurityReports.ReportHelpers.CloseConnection(dbs)
                 Else
                     NtfsSecurityReports.ReportHelpers.CloseDBConnectionEx(dbs)

@@ -43,14 +43,14 @@ Partial Public Class frmManagerPowerSearchWizard
                 ' profile again replaces its row instead of adding a duplicate.
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                     objRSTmp = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter opens an empty recordset that still carries the table's
                     ' columns, so it is used only for AddNew.
                     bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                     bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -130,12 +130,12 @@ Partial Public Class frmManagerPowerSearchWizard
 
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                     objRSTmp = CreateObject("ADODB.Recordset")
                     bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     'Delete the existing profile from the table... in case the record already exists
-                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                    objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objScanProfileFullName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                     bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -311,12 +311,12 @@ Partial Public Class frmManagerPowerSearchWizard
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Delete the existing profile from the table... in case the record already exists
-                objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                 objRSTmp = CreateObject("ADODB.Recordset")
                 bRSOpened = ReportHelpers.OpenRecordSet(objRSTmp, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'Delete the existing profile from the table... in case the record already exists
-                objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , CShort(128))
+                objConnection.Execute("Delete from [ManagerPowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strscanprofilename) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(objEnumType), , mGlob.adExecuteNoRecords)
                 bRSOpened = mGlob.OpenRecordsetEx(objConnection, objRSTmp, "Select * from [ManagerPowerSearchtblHostsListForObjectEnum] where 1=2")
             End If
 

@@ -19,10 +19,10 @@ Partial Public Class frmManagerPowerSearchWizard
         Try
 
             Cursor.Current = Cursors.WaitCursor
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnnManagerDB = CreateObject("ADODB.Connection")
                 dbOpen = ReportHelpers.OpenConnection(cnnManagerDB, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 dbOpen = ReportHelpers.OpenDBConnectionEx(cnnManagerDB, StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Manager Power Search"))
                 strTableprefixname = StartupModule.Gobj_Manager_DataHandler.GetTableResName("Manager Power Search")
             End If
@@ -31,10 +31,10 @@ Partial Public Class frmManagerPowerSearchWizard
             ' there.
             strQuery = "Select distinct * from [" & strTableprefixname & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObject)
             If dbOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rstHostsList = CreateObject("ADODB.Recordset")
                     blnFlg = ReportHelpers.OpenRecordSet(rstHostsList, strQuery, cnnManagerDB, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     blnFlg = mGlob.OpenRecordsetEx(cnnManagerDB, rstHostsList, strQuery)
                 End If
 
@@ -71,14 +71,14 @@ Partial Public Class frmManagerPowerSearchWizard
                         rstHostsList.MoveNext()
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rstHostsList, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rstHostsList)
                     End If
                 End If
                 ' Reached only after a successful open; a failed open leaves nothing to close.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnnManagerDB)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
@@ -94,14 +94,14 @@ Partial Public Class frmManagerPowerSearchWizard
         Catch excp As Exception
             mGlob.WriteToLog(VB.Err.Number, VB.Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "LoadSelectedProfileForObjectEnum")
             If blnFlg Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rstHostsList, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rstHostsList)
                 End If
             End If
             If dbOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnnManagerDB)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
@@ -149,7 +149,7 @@ Partial Public Class frmManagerPowerSearchWizard
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnnManagerDB = CreateObject("ADODB.Connection")
                 dbOpen = ReportHelpers.OpenConnection(cnnManagerDB, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
             Else
@@ -170,12 +170,12 @@ Partial Public Class frmManagerPowerSearchWizard
                         mblnFlg = False
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rstReport, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rstReport)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnnManagerDB)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
@@ -186,14 +186,14 @@ Partial Public Class frmManagerPowerSearchWizard
         Catch excp As Exception
             mGlob.WriteToLog(VB.Err.Number, VB.Err.Description, "NTFSMANAGER-Main-frmPowerSearchWizard", "IsValidSearchReport")
             If rstReport IsNot Nothing AndAlso rstReport.state Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rstReport, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rstReport)
                 End If
             End If
             If dbOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(cnnManagerDB)
                 Else
                     ReportHelpers.CloseDBConnectionEx(cnnManagerDB)
@@ -225,11 +225,11 @@ Partial Public Class frmManagerPowerSearchWizard
             objEnumrator.ConnectionMGRObject = NTFSSecurityManagementSuiteCommon.mVariables.gobjConnectionMGR
             ' The enumerator receives this form's window handle as a 32-bit integer.
             objEnumrator.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32()
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The enumerator tables are checked for the active backend before any accounts are
                 ' written to them.
                 StartupModule.Gobj_Manager_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.Gobj_Manager_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -252,11 +252,11 @@ Partial Public Class frmManagerPowerSearchWizard
         On Error Resume Next
 
         Dim strquery As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Server names are matched with a leading "\\", so a bare name such as SRV01 is
             ' queried as \\SRV01.
             strquery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' On the SQL backend the table is qualified with the database name and dbo schema,
             ' because the connection is opened without naming a database.
             strquery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
@@ -272,7 +272,7 @@ Partial Public Class frmManagerPowerSearchWizard
         ' server's accounts if the load below fails under On Error Resume Next.
         objgrdview.DataSource = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             If ReportHelpers.OpenOLEDBConnection(cnnSQLServerInstance, strDBName) Then
 
@@ -284,7 +284,7 @@ Partial Public Class frmManagerPowerSearchWizard
             End If
 
             ReportHelpers.CloseOLEDBConnection(cnnSQLServerInstance)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(objConnection, "") Then
 
                 Adapter = New System.Data.SqlClient.SqlDataAdapter(strquery, objConnection)
@@ -328,10 +328,10 @@ Partial Public Class frmManagerPowerSearchWizard
                     For Each strDCName In SelectedDC.Keys
                         ' IIf evaluates both database-name calls on every pass; only the one
                         ' matching the backend is used.
-                        AddDCAllAccountsListToListView(strDCName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(strDCName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each strWkName In SelectedWk.Keys
-                        AddAllWksAccountsListToListView(strWkName, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(strWkName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.Gobj_Manager_DataHandler.DbName("Enumerator"), StartupModule.Gobj_Manager_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                 Case "AddProfileShares"
                     AddSharesFromProfile(ResultsGrid, _shareDomains)

@@ -199,19 +199,19 @@ Public Class frmManagerReport
         ' BackEndDatabase 0 is a local .dat file and 1 is the SQL Server database named
         ' NTFS_AUDITOR-<computer name>. Any other value leaves the name and query empty and fills
         ' nothing.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBName = CurrentPath("PermissionManager.dat")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strDBName = NTFS_AUDITOR & "-" & My.Computer.Name
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             strQuery = "Select [Folder/File Path],[CAP Name] from [tblManagerCAPReports]"
 
             FillDGrid(Grd1, strQuery, strDBName, , , blnSetColumnWidth)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             ' On SQL Server the table is qualified with the bracketed database name, because the
             ' connection is not assumed to be in that database.
@@ -229,13 +229,13 @@ Public Class frmManagerReport
         Dim strDBName As String = String.Empty
         Dim blnSetColumnWidth As Boolean = True
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBName = CurrentPath("SharePermissionManager.dat")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strDBName = NTFS_AUDITOR & "-" & My.Computer.Name
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             ' strCondition is appended with no separator, so it must begin with a space, as in "
             ' WHERE ...", or be empty.
@@ -243,7 +243,7 @@ Public Class frmManagerReport
 
             FillDGrid(Grd1, strQuery, strDBName, , , blnSetColumnWidth)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             strQuery = "Select [Folder/File Path],[Permissions],[Access control Type],[Inherited],[ApplyTo],[User/Group Name] from [" & strDBName & "].dbo.[tblManagerReports]"
 
@@ -259,19 +259,19 @@ Public Class frmManagerReport
         Dim strDBName As String = String.Empty
         Dim blnSetColumnWidth As Boolean = True
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBName = CurrentPath("PermissionManager.dat")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strDBName = NTFS_AUDITOR & "-" & My.Computer.Name
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             strQuery = "Select [Folder/File Path],[Permissions],[Access control Type],[Inherited],[ApplyTo],[User/Group Name] from [tblManagerReports]"
 
             FillDGrid(Grd1, strQuery, strDBName, , , blnSetColumnWidth)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             strQuery = "Select [Folder/File Path],[Permissions],[Access control Type],[Inherited],[ApplyTo],[User/Group Name] from [" & strDBName & "].dbo.[tblManagerReports]"
 
@@ -302,7 +302,7 @@ Public Class frmManagerReport
         objReports = New NTFSAuditorManager.Reports
 
         ' On SQL Server the collector's tables are stamped "PowerSearch".
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
 
@@ -396,10 +396,10 @@ Public Class frmManagerReport
             ' the LockWindowUpdate(0) call near the end of this method, so any new exit between
             ' here and there leaves the window frozen.
             ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'get database name here
                 strDBName = GObj_DataHandler.DbName("Reports")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strDBName = NTFS_AUDITOR & "-" & My.Computer.Name
             End If
             ' Fills the grid once per non-blank shared folder. blnFirst is True only for index 0,
@@ -414,11 +414,11 @@ Public Class frmManagerReport
                     objReports.PutUNCFolderPathName(mBRSelectionInfoObject.SharedFolderList(iCntr))
                     strQuery = objReports.Query
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                         FillDGrid(Grd1, strQuery, strDBName, objReports.GetGridHeader, , blnFirst)
 
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                         FillDGridSQL(Grd1, strQuery, strDBName, objReports.GetGridHeader, , blnFirst)
 
@@ -471,11 +471,11 @@ Public Class frmManagerReport
                 ' A built-in permission report collects the shared folders its wizard chose.
                 objReports.Collect(mBRSelectionInfoObject.ReportKey, objProcessingDlg.GetCancelDialogHWND, blnRefresh, , , , mBRSelectionInfoObject.SharedFolderList)
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 FillDGrid(Grd1, objReports.Query, GObj_DataHandler.DbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 FillDGridSQL(Grd1, objReports.Query, GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
 
@@ -520,15 +520,15 @@ Public Class frmManagerReport
             Dim blnScanSubFolders As Boolean = Nothing
             strScanOption = ""
             Dim strFolderScanOptions As String = String.Empty
-            ReportHelpers.GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBRSelectionInfoObject.ReportKey, blnScanSubFolders, GObj_DataHandler.GetTableResName("Power Search"))
-            ReportHelpers.GetFolderOptionsForSharedFolder(mBRSelectionInfoObject.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBRSelectionInfoObject.ReportKey, blnScanFiles, intFileScanDepth, GObj_DataHandler.GetTableResName("Power Search"))
+            ReportHelpers.GetFolderPermReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBRSelectionInfoObject.ReportKey, blnScanSubFolders, GObj_DataHandler.GetTableResName("Power Search"))
+            ReportHelpers.GetFolderOptionsForSharedFolder(mBRSelectionInfoObject.SharedFolderList(0), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), mBRSelectionInfoObject.ReportKey, blnScanFiles, intFileScanDepth, GObj_DataHandler.GetTableResName("Power Search"))
             ' Builds the key GetBuiltinReportStatus looks up. Booleans and the Short concatenate
             ' as text, so a share with files scanned to depth 2 and no sub-folders gives
             ' "\\srv\share|True|2|False".
             strFolderScanOptions = mBRSelectionInfoObject.SharedFolderList(0) & "|" & blnScanFiles & "|" & intFileScanDepth & "|" & blnScanSubFolders
             ' Fills strScanOption and ReportDate from the stored status row. "C" means the scan
             ' was canceled.
-            ReportHelpers.GetBuiltinReportStatus(strFolderScanOptions, mBRSelectionInfoObject.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strScanOption, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
+            ReportHelpers.GetBuiltinReportStatus(strFolderScanOptions, mBRSelectionInfoObject.SearchReportName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Power Search"), GObj_DataHandler.SingleSQLDbName("Power Search")), strScanOption, GObj_DataHandler.GetTableResName("Power Search"), ReportDate)
         End If
         ' Any stored value other than "C", including an empty one, is reported as Success.
         If strScanOption = "C" Then
@@ -783,7 +783,7 @@ Err_Here:
                 If OpenConnection(objAccess, strDBPath) = True Then
                     ' 128 is ADO's adExecuteNoRecords, so the DDL runs without building a
                     ' recordset.
-                    objAccess.execute(strStatement, , 128S)
+                    objAccess.execute(strStatement, , adExecuteNoRecords)
                     ' WHERE 1=2 opens an empty recordset whose only use is to take AddNew rows
                     ' with the table's field layout.
                     If OpenRecordSet(objRs, "SELECT * FROM [tblPermissions] WHERE 1=2", objAccess, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic) = True Then
@@ -935,7 +935,7 @@ Err_Here:
         Dim cnt As Object = Nothing
         Dim rs As Object = Nothing
         Dim strQuery As String
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strStatus = ""
             ' The handle is compared as a quoted string, so it must be passed in the same text
             ' form it was stored in.
@@ -955,7 +955,7 @@ Err_Here:
                 CloseRecordset(rs)
             End If
             CloseConnection(cnt)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(cnt, NTFS_AUDITOR & "-" & My.Computer.Name) Then
                 strStatus = String.Empty
                 strQuery = "Select [ReportStatus] from [PowerSearchtblStatus] where [CurrentWindowHandle]=" & Quotes(windowhandle)
@@ -971,7 +971,7 @@ Err_Here:
 ' Normal completion also falls through here, so the local connection and recordset are closed a
 ' second time. CloseConnection and CloseRecordset must accept already-closed objects.
 Exit_Here:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If cnt IsNot Nothing Then
                 CloseConnection(cnt)
             End If
@@ -1022,9 +1022,9 @@ Err_Here:
         Dim objReports As New NTFSAuditorManager.Reports
         objReports.GObj_DataHandler = GObj_DataHandler
         ReportViewerSQLQuery = objReports.Query
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             FillDGrid(Grd1, ReportViewerSQLQuery, ReportDBName, objReports.GetGridHeader, gblnSortColumn2, True)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             FillDGridSQL(Grd1, ReportViewerSQLQuery, GObj_DataHandler.SingleSQLDbName("Reports"), objReports.GetGridHeader, gblnSortColumn2, True)
         End If
     End Sub

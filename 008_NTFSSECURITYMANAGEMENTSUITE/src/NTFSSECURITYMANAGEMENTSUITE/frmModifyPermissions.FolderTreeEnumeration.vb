@@ -180,10 +180,10 @@ Partial Public Class frmModifyPermissions
         Try
             ' The backend setting is forced to 0 for the whole handler. Finally puts 1 back on
             ' every exit path, including the Exit Sub branches, but only if it was 1 on entry.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnConnectedtoSQlServer = True
             End If
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
             ' Every action button is disabled first, so any failed lookup below leaves them all
             ' off without a message.
@@ -522,13 +522,13 @@ Partial Public Class frmModifyPermissions
             End If
             MainPanel.Refresh()
 
-            If blnConnectedtoSQlServer Then ADConnectionManager.BackEndDatabase = 1
+            If blnConnectedtoSQlServer Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
 
         Catch pErr As Exception
 
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "AfterNodeSelect")
         Finally
-            If blnConnectedtoSQlServer Then ADConnectionManager.BackEndDatabase = 1
+            If blnConnectedtoSQlServer Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 

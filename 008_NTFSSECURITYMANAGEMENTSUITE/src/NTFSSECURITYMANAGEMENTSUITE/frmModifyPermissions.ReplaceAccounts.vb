@@ -8,13 +8,13 @@ Partial Public Class frmModifyPermissions
     Private Sub OnReplaceBasicAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TwelfthActionButton.Click
         Dim BackupDatabase As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 BackupDatabase = True
             End If
 
             ' BackEndDatabase is held at 0 for the whole replace. Its earlier value is captured
             ' first so the Finally block can restore it.
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             Dim ReplaceAccountinshare As String = String.Empty
             Dim Description As String = String.Empty
             Dim AppliedPermissionStr As String = String.Empty
@@ -244,7 +244,7 @@ NextReplace:
             selectedIndexFrmReplace = Nothing
             PermissionChangeinfo = Nothing
             If BackupDatabase = True Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, Me.MODULE_NAME, "btnReplaceBasicAccount_Click")
@@ -254,7 +254,7 @@ NextReplace:
             ' every path out of this handler. Only a prior value of 1 is restored; any other prior
             ' value is left at 0.
             If BackupDatabase = True Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
     End Sub
@@ -262,11 +262,11 @@ NextReplace:
     Private Sub OnReplaceAdvancedAccountClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ThirteenthActionButton.Click
         Dim BackupDatabase As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 BackupDatabase = True
             End If
 
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             Dim gridAccountName As String = String.Empty
             Dim ReplaceAccountinshare As String = String.Empty
             Dim Description As String = String.Empty
@@ -478,7 +478,7 @@ NextReplace:
             selectedIndexFrmReplace = Nothing
             PermissionChangeinfo = Nothing
             If BackupDatabase = True Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, Me.MODULE_NAME, "btnReplaceAdvancedAccount_Click")
@@ -487,7 +487,7 @@ NextReplace:
             ' Finally also runs on the Exit Sub paths, so BackEndDatabase is restored whether the
             ' handler completes, exits early or throws.
             If BackupDatabase = True Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
 
         End Try

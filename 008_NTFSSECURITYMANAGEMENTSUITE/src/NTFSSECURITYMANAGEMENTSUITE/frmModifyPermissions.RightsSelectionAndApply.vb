@@ -14,10 +14,10 @@ Partial Public Class frmModifyPermissions
             ' BackEndDatabase is forced to 0 while the selection is handled. A prior value of 1 is
             ' put back both at the end of the Try and in Finally, so it comes back even when the
             ' handling throws.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 boolChangeNecessary = True
             End If
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             ' The row worked on is the one the arrow leads to, the current row plus or minus one,
             ' not the current row.
             If (e.KeyCode = Keys.Down Or e.KeyCode = Keys.Up) And GroupsGrid.RowCount > 0 Then
@@ -54,23 +54,23 @@ Partial Public Class frmModifyPermissions
                     DomainsGrid.CurrentCell.Selected = False
                 End If
             End If
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         Catch exp As Exception
             ' Failures are logged with Err.Number and Err.Description and are not shown to the
             ' user. The Finally block still restores BackEndDatabase.
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "grdAdvancedAccounts_KeyDown")
         Finally
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
     Private Sub HandleAdvancedAccountClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles GroupsGrid.CellClick
         Dim boolChangeNecessary As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 boolChangeNecessary = True
             End If
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             If e.RowIndex >= 0 Then
                 UsersGrid.CurrentCell.Selected = False
                 OptionsPanel.Enabled = True
@@ -99,21 +99,21 @@ Partial Public Class frmModifyPermissions
                     DomainsGrid.CurrentCell.Selected = False
                 End If
             End If
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         Catch exp As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "grdAdvancedAccounts_CellClick")
         Finally
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
     Private Sub HandleBasicAccountKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles UsersGrid.KeyDown
         Dim boolChangeNecessary As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 boolChangeNecessary = True
             End If
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             If (e.KeyCode = Keys.Down Or e.KeyCode = Keys.Up) And UsersGrid.RowCount > 0 Then
                 GroupsGrid.CurrentCell.Selected = False
                 If Not (UsersGrid.CurrentCell.RowIndex = 0 And e.KeyCode = Keys.Up Or UsersGrid.CurrentCell.RowIndex = UsersGrid.Rows.Count - 1 And e.KeyCode = Keys.Down) Then
@@ -145,11 +145,11 @@ Partial Public Class frmModifyPermissions
                     Me.PermissionsGrid.CurrentCell.Selected = False
                 End If
             End If
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         Catch exp As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "grdBasicAccounts_KeyDown")
         Finally
-            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = 1
+            If boolChangeNecessary Then ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Try
     End Sub
 
@@ -442,10 +442,10 @@ Partial Public Class frmModifyPermissions
     Private Sub HandleBasicAccountClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles UsersGrid.CellClick
         Dim ChangeNecessary As Boolean
         Try
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ChangeNecessary = True
             End If
-            ADConnectionManager.BackEndDatabase = 0
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             If e.RowIndex >= 0 Then
                 GroupsGrid.CurrentCell.Selected = False
                 Dim line As String = String.Empty
@@ -465,13 +465,13 @@ Partial Public Class frmModifyPermissions
                 Me.PermissionsGrid.CurrentCell.Selected = False
             End If
             If ChangeNecessary Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         Catch exp As Exception
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "grdBasicAccounts_CellClick")
         Finally
             If ChangeNecessary Then
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
             End If
         End Try
     End Sub

@@ -133,7 +133,7 @@ Partial Public Class frmModifyPermissions
 
 			' A BackEndDatabase of 0 keeps profiles in the local file, and any other value uses
 			' the SQL database name. MDBDatabasePath always points to the local file.
-			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+			If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				objUserProfileInfoObject.DatabasePath = System.IO.Path.Combine(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("", False), "SavedShareProfile.dat")
 			Else
 				objUserProfileInfoObject.DatabasePath = NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName()

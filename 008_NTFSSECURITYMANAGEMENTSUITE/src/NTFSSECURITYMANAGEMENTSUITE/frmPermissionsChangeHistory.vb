@@ -171,10 +171,10 @@ Public Class frmPermissionsChangeHistory
 
         ' The back-end setting is forced to 0 for the duration of the click. Only a prior value of
         ' 1 is put back at L1; any other prior value stays 0.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             BlnSessionDecrypted = True
         End If
-        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
 
         If NTFSSecurityManagementSuiteCommon.mGlob.gFennodexEvalType = NTFSSecurityManagementSuiteCommon.mGlob.FENNODEXEvalType.Evaluation Then
             bln1EvaluationMode = True
@@ -236,7 +236,7 @@ Public Class frmPermissionsChangeHistory
         End Select
 L1:
         If BlnSessionDecrypted Then
-            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1
+            NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End If
         Exit Sub
 ' Errors jump here and then resume at L1, so the back-end setting is restored on both the normal

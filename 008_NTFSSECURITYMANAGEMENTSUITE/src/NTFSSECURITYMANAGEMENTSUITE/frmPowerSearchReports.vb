@@ -442,7 +442,7 @@ Partial Public Class frmPowerSearchReports
                     expsetting.IsSQLExportSupported = True
                     ' A BackEndDatabase of 0 builds a per-folder query list; any other value
                     ' builds one UNION ALL query.
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CollectExportQueryforPowerSearch(expsetting)
                     Else
                         CollectSQLExportQueryforPowerSearch(expsetting)
@@ -491,7 +491,7 @@ Partial Public Class frmPowerSearchReports
                     expsetting.ReportGenerateDate = Me.ReportDate
                     expsetting.ApplicationDirectoryPath = CurrentPath("", True)
                     expsetting.ReportName = Me.ReportHeaderName
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         CollectExportQueryforPowerSearch(expsetting)
                     Else
                         CollectSQLExportQueryforPowerSearch(expsetting)
@@ -706,7 +706,7 @@ l_err:
         Dim cn As Object = Nothing
         Dim rs As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strStatus = ""
 
             ' The handle text is wrapped with Quotes before it goes into the statement.
@@ -723,7 +723,7 @@ l_err:
                 Call mGlob.CloseRecordset(rs, True)
             End If
             Call mGlob.CloseConnection(cn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If mGlob.OpenDBConnectionEx(cn, ADConnectionManager.GetSQLDBName()) Then
                 strStatus = String.Empty
                 ' On the SQL back end, the status table name is the configured table prefix
@@ -742,7 +742,7 @@ L_EXIT:
 
         ' This runs after both normal and error exits, so on the normal path the file-database
         ' connection and recordset are closed a second time.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not (cn Is Nothing) Then Call mGlob.CloseConnection(cn)
             If Not (rs Is Nothing) Then Call mGlob.CloseRecordset(rs, True)
         End If
@@ -780,7 +780,7 @@ L_ERR:
         ' The list is cleared first, so repeated exports or e-mails do not pile up queries.
         InputExportSettings.SQLQueryListExpEmail.Clear()
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
 
@@ -896,7 +896,7 @@ L_ERR:
 
         InputExportSettings.SQLQueryListExpEmail.Clear()
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
 
@@ -1014,9 +1014,9 @@ L_ERR:
 
         ' When FormClose is True, nothing at all is done.
         If FormClose = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DBName = GObj_DataHandler.DbName("Power Search")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 DBName = GObj_DataHandler.SingleSQLDbName("Power Search")
             End If
             'Visible all controls for Status Frame
@@ -1027,12 +1027,12 @@ L_ERR:
             CollectFilterQuery(strQueries, True)
             blnAppend = True
             For Each Query In strQueries
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Only the first query is passed True; every later query is passed False.
                     ' Reordering strQueries changes which query gets True.
                     Call FillDGrid(Grd1, Query, DBName, "", False, blnAppend)
                     blnAppend = False
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Call FillDGridSQL(Grd1, Query, DBName, "", False, blnAppend)
                     blnAppend = False
                 End If
@@ -1074,7 +1074,7 @@ L_ERR:
         Dim FilterCondition As String = String.Empty
         Dim ObjNTFSAuditorManager As New NTFSAuditorManager.Reports
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "PowerSearch"
         End If
 

@@ -269,7 +269,7 @@ Partial Public Class frmPowerSearchWizard
                     If Me.ACEOption = "DACL" Then
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called before the BackEndDatabase test picks one.
-                        Me.AddAccountsFromProfile2(Me.GridAccountList, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
+                        Me.AddAccountsFromProfile2(Me.GridAccountList, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
                         If Me.GridAccountList.Rows.Count > 0 Then
                             Me.FinishButton.Enabled = True
                             Me.pnlACLAccountsSelection.Enabled = True
@@ -278,7 +278,7 @@ Partial Public Class frmPowerSearchWizard
                             Me.FinishButton.Enabled = False
                         End If
                     ElseIf Me.ACEOption = "SACL" Then
-                        Me.AddAccountsFromProfile2(Me.GridSearchResults, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
+                        Me.AddAccountsFromProfile2(Me.GridSearchResults, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
                         If Me.GridSearchResults.Rows.Count > 0 Then
                             Me.FinishButton.Enabled = True
                         Else
@@ -305,7 +305,7 @@ Partial Public Class frmPowerSearchWizard
                     Me.SelectedUserEnumMode.Clear()
                     Me.SelectedUserEnumMode = GetPrincipalSelectionInputs(strReportName)
                     'Set the access Entries
-                    Me.AddAccountsFromProfile2(Me.GridSearchResults, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
+                    Me.AddAccountsFromProfile2(Me.GridSearchResults, strReportName, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")))
                     If Me.GridSearchResults.Rows.Count > 0 Then
                         Me.RadioAllPermissions.Checked = True
                         Me.ButtonClearAccounts.Enabled = True
@@ -320,7 +320,7 @@ Partial Public Class frmPowerSearchWizard
             ' options throws.
             Me.chkHideIdenticalPermissions.CheckState = CheckState.Checked
             Dim CustomField As String = String.Empty
-            Me.GetSearchPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), _
+            Me.GetSearchPermReportLevelOptions(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), _
                                                          NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")), strReportName, _
                                                         HideIdentical, HideIdentical_ACL, HideIdentical_SACL, CustomField, SaveCIFlag, HideIdentical_Share)
             Me.chkHideIdenticalPermissions.Checked = HideIdentical
@@ -385,7 +385,7 @@ Partial Public Class frmPowerSearchWizard
 
             ' Shares are reloaded from the database only when AnyHostMissingStatus reports a
             ' missing host.
-            If Me.AnyHostMissingStatus(strReportName, "Reports-Enumeration-Shares", IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
+            If Me.AnyHostMissingStatus(strReportName, "Reports-Enumeration-Shares", IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))) Then
                 Call LoadSharesFromDatabase(strReportName)
             End If
             ' Only the first load on this form instance fills the folder grid. Later calls with

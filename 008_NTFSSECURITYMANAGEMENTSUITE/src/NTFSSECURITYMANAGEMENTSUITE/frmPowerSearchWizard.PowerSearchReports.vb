@@ -40,7 +40,7 @@ Partial Public Class frmPowerSearchWizard
             Exit Sub
         End If
         Dim RsSharedFoldersList As Object = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objMyConn = CreateObject("ADODB.Connection")
             'Zap Table before saving Scope Level information  
             ReportHelpers.DeleteTableRows("tblSharedFoldersList", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
@@ -53,7 +53,7 @@ Partial Public Class frmPowerSearchWizard
             blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(objMyConn, strDBFullPath)
         End If
         If blnIsDBOpened Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 RsSharedFoldersList = CreateObject("ADODB.Recordset")
                 ' "where 1=2" returns no rows. The recordset only supplies the table's columns for
                 ' AddNew, so blnHasRecords means "opened", not "has data".
@@ -135,14 +135,14 @@ Partial Public Class frmPowerSearchWizard
                 Next
                 ' The recordset is closed only when it opened. The connection below is closed
                 ' whenever it opened.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(RsSharedFoldersList, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(RsSharedFoldersList)
                 End If
 
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objMyConn)
             Else
                 ReportHelpers.CloseDBConnectionEx(objMyConn)
@@ -184,7 +184,7 @@ Partial Public Class frmPowerSearchWizard
 
 
         If Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strDBFullPath) And Not NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strReportID) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.DeleteTableRows("[tblFolderPermReportLevelOptions]", strDBFullPath, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, strDBFullPath)
@@ -195,7 +195,7 @@ Partial Public Class frmPowerSearchWizard
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, strDBFullPath)
             End If
             If blnIsDBOpened Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RsMain = CreateObject("ADODB.Recordset")
                     blnHasRecords = ReportHelpers.OpenRecordSet(RsMain, "SELECT * FROM [tblFolderPermReportLevelOptions]" & " WHERE 1=2",
                                                         CnMain,
@@ -222,13 +222,13 @@ Partial Public Class frmPowerSearchWizard
                     RsMain("Not Exact").value = NotExactperm
                     RsMain("CustomFields") = strCustomFields
                     RsMain.Update()
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(RsMain, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(RsMain)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(CnMain)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CnMain)
@@ -240,7 +240,7 @@ Partial Public Class frmPowerSearchWizard
 ' the write still frees the recordset and connection.
 L0:
         If Not RsMain Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(RsMain, True)
             Else
                 ReportHelpers.CloseRecordsetEx(RsMain)
@@ -248,7 +248,7 @@ L0:
         End If
 
         If Not CnMain Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(CnMain)
             Else
                 ReportHelpers.CloseDBConnectionEx(CnMain)
@@ -271,12 +271,12 @@ L1:
             Dim CnMain As Object = Nothing
             Dim strTableName As String = String.Empty
             Dim strSQL As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, StartupModule.GObj_DataHandler.DbName("Power Search"))
                 strSQL = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 ' On SQL Server, the table name is built from the global prefix plus the Power
                 ' Search resource name.
@@ -289,7 +289,7 @@ L1:
                 Try
                     CnMain.Execute(strSQL)
                 Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(CnMain)
                     Else
                         ReportHelpers.CloseDBConnectionEx(CnMain)
@@ -310,12 +310,12 @@ L1:
             Dim CnMain As Object = Nothing
             Dim strTableName As String = String.Empty
             Dim strSQL As String = String.Empty
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CnMain = CreateObject("ADODB.Connection")
                 blnIsDBOpened = ReportHelpers.OpenConnection(CnMain, StartupModule.GObj_DataHandler.DbName("Power Search"))
                 strSQL = "Update [tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnIsDBOpened = ReportHelpers.OpenDBConnectionEx(CnMain, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 strTableName = StartupModule.GObj_DataHandler.GetTableResName("Power Search")
                 strSQL = "Update [" & ADConnectionManager.GetSQLTablesName & strTableName & "tblReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strNewTaskName) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_lastSearchTerm)
@@ -326,7 +326,7 @@ L1:
                 Try
                     CnMain.Execute(strSQL)
                 Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(CnMain)
                     Else
                         ReportHelpers.CloseDBConnectionEx(CnMain)
@@ -352,7 +352,7 @@ L1:
             Dim RsPerm As Object = Nothing
             Dim blnHasRecords As Boolean = False
             Dim Name As String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' The target is always the Power Search store. Only the table varies with
                 ' strTableName.
                 ReportHelpers.DeleteTableRows(strTableName, StartupModule.GObj_DataHandler.DbName("Power Search"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
@@ -366,7 +366,7 @@ L1:
             End If
             If blnIsDBOpened Then
                 Try
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     RsPerm = CreateObject("ADODB.Recordset")
                     blnHasRecords = ReportHelpers.OpenRecordSet(RsPerm, "Select * from [" & strTableName & "] where 1=2",
                                                        CnPerm,
@@ -393,7 +393,7 @@ L1:
                     Next
                     Finally
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(RsPerm, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(RsPerm)
@@ -402,7 +402,7 @@ L1:
 
                 End If
                 Finally
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(CnPerm)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CnPerm)

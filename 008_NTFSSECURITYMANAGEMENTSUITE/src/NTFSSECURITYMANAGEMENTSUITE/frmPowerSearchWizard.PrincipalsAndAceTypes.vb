@@ -50,7 +50,7 @@ Partial Public Class frmPowerSearchWizard
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called whatever BackEndDatabase holds. Only the chosen result is passed
                         ' on.
-                        Call BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                        Call BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 ElseIf dctValue = 1 Then
                     strTaskName = String.Empty
@@ -60,7 +60,7 @@ Partial Public Class frmPowerSearchWizard
                     If strTaskName <> "--Select a Profile--" Then
                         Call GetComputerListView(strTaskName, lstHashListSelectedItems)
                         Dim lstAddedUsersList As New List(Of String)
-                        Call FindServersWithoutStatus(lstHashListSelectedItems, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstAddedUsersList, GObj_DataHandler.GetTableResName("Enumerator"))
+                        Call FindServersWithoutStatus(lstHashListSelectedItems, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), lstAddedUsersList, GObj_DataHandler.GetTableResName("Enumerator"))
                         ' PrepareServerShares runs only when the list holds entries after
                         ' FindServersWithoutStatus has been given it.
                         If lstAddedUsersList.Count > 0 Then
@@ -69,12 +69,12 @@ Partial Public Class frmPowerSearchWizard
                     End If
                 End If
                 If dctValue = 0 Then
-                    BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    BuildObjectTypeFilter(strDCQuery, GridSearchResults, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf dctValue = 1 Then
                     ' lstHashListSelectedItems is filled only by GetComputerListView above, so for
                     ' the placeholder profile it is passed in empty. It is declared outside the
                     ' loop, so its entries carry over between keys.
-                    Call BuildAccountTypeFilter(GridSearchResults, lstHashListSelectedItems, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    Call BuildAccountTypeFilter(GridSearchResults, lstHashListSelectedItems, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 End If
             Next
 
@@ -105,9 +105,9 @@ Partial Public Class frmPowerSearchWizard
             arrColumnValue(strIndex) = strTemp
             ' BackEndDatabase 0 checks the local database and 1 checks the SQL tables. Any other
             ' value leaves both unchecked.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Call GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         Catch ex As Exception
@@ -374,17 +374,17 @@ Partial Public Class frmPowerSearchWizard
         blnOpen = False
         Dim blnOpenTask As Boolean = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             lconn = CreateObject("ADODB.Connection")
             blnOpen = ReportHelpers.OpenConnection(lconn, strDB)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOpen = ReportHelpers.OpenDBConnectionEx(lconn, strDB)
         End If
         If blnOpen Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lrs = CreateObject("ADODB.Recordset")
                 blnOpenTask = ReportHelpers.OpenRecordSet(lrs, "Select * from [tblAccountsList] where [TaskName] = " & Quotes(ReportName), lconn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpenTask = OpenRecordsetEx(lconn, lrs, "Select * from [" & GetSQLTablesName() & "PowerSearchtblAccountsList] where [TaskName] = " & Quotes(ReportName))
             End If
             If blnOpenTask Then
@@ -400,13 +400,13 @@ Partial Public Class frmPowerSearchWizard
                 Loop
                 ' The recordset is closed only when it was opened, and the connection only when it
                 ' was opened.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(lrs)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(lrs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(lconn)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(lconn)

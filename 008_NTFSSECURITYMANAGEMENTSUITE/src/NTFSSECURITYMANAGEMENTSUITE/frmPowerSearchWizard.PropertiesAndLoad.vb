@@ -368,17 +368,17 @@ Partial Public Class frmPowerSearchWizard
             cmdAddFolder.Enabled = False
             ' Backend 0 checks the local database and 1 checks the SQL tables. Any other value
             ' skips the check entirely.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             ' The report key is stored on the shared selection object only after the Enumerator
             ' storage check. The Activated handler compares against this key.
             _reportSelection.ReportKey = _reportKey
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Power Search")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Power Search")
             End If
             Me.InitializeFolderListView(GridFolderList, False)
@@ -388,7 +388,7 @@ Partial Public Class frmPowerSearchWizard
             chkHideIdenticalPermissions.CheckState = CheckState.Checked
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the backend is. Any backend value other than 0 takes the SingleSQLDbName result.
-            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))), levelOptionText, levelOptionFound, NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Power Search"), "")
+            GetFolderPermBuiltinReportLevelOptions(CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Power Search"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))), levelOptionText, levelOptionFound, NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Power Search"), "")
             ' Colons in the time part become dots, so the name never contains a colon.
             ' CStr(TimeOfDay) follows the current culture, so a time shown as "2:05:09 PM" becomes
             ' "2.05.09 PM" after the date.

@@ -329,11 +329,11 @@ Partial Public Class frmPowerSearchWizard
                     ' Only rows for this task and this object type are removed, so other object
                     ' types saved for the same task are kept. The option 128S is ADO's
                     ' adExecuteNoRecords, because the delete returns no rows.
-                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , 128S)
+                    objConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , adExecuteNoRecords)
                     objRecordset = CreateObject("ADODB.Recordset")
                     blnIsRecordSetOpen = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objRecordset, "Select * from tblHostsListForObjectEnum where 1=2", objConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    objConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , 128S)
+                    objConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & Quotes(strTaskName) & " and [Enum Object Type] = " & Quotes(strObjectName), , adExecuteNoRecords)
                     blnIsRecordSetOpen = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
                 If blnIsRecordSetOpen = True Then

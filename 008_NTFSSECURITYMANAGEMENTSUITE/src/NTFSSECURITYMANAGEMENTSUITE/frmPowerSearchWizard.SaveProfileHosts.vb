@@ -36,7 +36,7 @@ Partial Public Class frmPowerSearchWizard
                     ' Option 128 is the ADO flag adExecuteNoRecords, because the delete returns no
                     ' rows. Deleting first means saving the same task and object type again
                     ' replaces its rows instead of adding duplicates.
-                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
+                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , mGlob.adExecuteNoRecords)
                     objSetHostsList = CreateObject("ADODB.Recordset")
                     ' The "where 1=2" filter opens an empty recordset that still has the table's
                     ' columns, so AddNew can add a row without loading existing rows.
@@ -44,7 +44,7 @@ Partial Public Class frmPowerSearchWizard
                 Else
                     ' The SQL Server table name is the configured prefix plus "PowerSearch" plus
                     ' the Access table name.
-                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
+                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , mGlob.adExecuteNoRecords)
                     bRS = OpenRecordsetEx(objDBConnection, objSetHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
                 If bRS Then
@@ -95,11 +95,11 @@ Partial Public Class frmPowerSearchWizard
                 strSum = strTaskName
                 'delete all already existed entries for same selection
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , 128S)
+                    objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , mGlob.adExecuteNoRecords)
                     objSetHostsList = CreateObject("ADODB.Recordset")
                     bRS = ReportHelpers.OpenRecordSet(objSetHostsList, "Select * from tblHostsListForObjectEnum where 1=2", objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , 128S)
+                    objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName), , mGlob.adExecuteNoRecords)
                     bRS = OpenRecordsetEx(objDBConnection, objSetHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
                 End If
                 If bRS Then
@@ -233,11 +233,11 @@ Partial Public Class frmPowerSearchWizard
             'delete all already existed entries for same selection
             Dim strHostName As String = strDomainOptionReportName
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
-                objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
+                objDBConnection.Execute("Delete from [tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , mGlob.adExecuteNoRecords)
                 objSetComputerList = CreateObject("ADODB.Recordset")
                 bRS = ReportHelpers.OpenRecordSet(objSetComputerList, "Select * from tblHostsListForObjectEnum where 1=2", objDBConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , 128S)
+                objDBConnection.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strHostName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportType), , mGlob.adExecuteNoRecords)
                 bRS = OpenRecordsetEx(objDBConnection, objSetComputerList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "PowerSearchtblHostsListForObjectEnum] where 1=2")
             End If
             If bRS Then

@@ -112,9 +112,9 @@ Partial Class frmPowerSearchWizard
                                 End If
                                 ' Only 0 and 1 are handled. Any other backend value saves no
                                 ' account list here.
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     SaveAccountsListForScanProfileSearch(GridSearchResults, strReportName, _reportKey, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                     SaveAccountsListForScanProfileSQLSearch(GridSearchResults, strReportName, _reportKey, ADConnectionManager.GetSQLDBName())
                                 End If
                             ElseIf intEnumMode = 0 Then
@@ -125,19 +125,19 @@ Partial Class frmPowerSearchWizard
                                 AddServersForPermissionsReportsInDBInteractive(strServers, "Reports-Enumeration-UserGroups", strReportName, 0, "")
                                 ValidateProfileAndStoreServers(strReportName)
                                 If ACEOption = "ACL" Or ACEOption = "SACL" Then
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         SaveAccountsListForSearch(GridSearchResults, strReportName, _reportKey, strServers, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                         SaveAccountsListSQLSearch(GridSearchResults, strReportName, _reportKey, strServers, ADConnectionManager.GetSQLDBName())
                                     End If
                                 ElseIf ACEOption = "DACL" Then
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         ' Under DACL, the account list is saved only when neither
                                         ' audit nor deny is checked.
                                         If Not (CheckAuditPermissions.Checked Or CheckDenyPermissions.Checked) Then
                                             SaveAccountsListForSearch(GridAccountList, strReportName, _reportKey, strServers, StartupModule.GObj_DataHandler.DbName("Power Search"))
                                         End If
-                                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                         If Not (CheckAuditPermissions.Checked Or CheckDenyPermissions.Checked) Then
                                             SaveAccountsListSQLSearch(GridAccountList, strReportName, _reportKey, strServers, ADConnectionManager.GetSQLDBName())
                                         End If
@@ -149,17 +149,17 @@ Partial Class frmPowerSearchWizard
                         ' With no target mode selected, the accounts are saved the same way but
                         ' with an empty server string.
                         If ACEOption = "ACL" Or ACEOption = "SACL" Then
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 SaveAccountsListForSearch(GridSearchResults, strReportName, _reportKey, "", StartupModule.GObj_DataHandler.DbName("Power Search"))
-                            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 SaveAccountsListSQLSearch(GridSearchResults, strReportName, _reportKey, "", ADConnectionManager.GetSQLDBName())
                             End If
                         ElseIf ACEOption = "DACL" Then
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 If Not (CheckAuditPermissions.Checked Or CheckDenyPermissions.Checked) Then
                                     SaveAccountsListForSearch(GridAccountList, strReportName, _reportKey, "", StartupModule.GObj_DataHandler.DbName("Power Search"))
                                 End If
-                            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 If Not (CheckAuditPermissions.Checked Or CheckDenyPermissions.Checked) Then
                                     SaveAccountsListSQLSearch(GridAccountList, strReportName, _reportKey, "", ADConnectionManager.GetSQLDBName())
                                 End If
@@ -168,7 +168,7 @@ Partial Class frmPowerSearchWizard
                     End If
                     ' IIf evaluates both of its arguments, so DbName and SingleSQLDbName are both
                     ' called whichever backend is in use.
-                    SaveSharedFolderListForSearch(GridFolderList, _reportKey, strReportName, _selectedShares, CStr(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))), StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
+                    SaveSharedFolderListForSearch(GridFolderList, _reportKey, strReportName, _selectedShares, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))), StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
                     ' Reset on every call. Only ACL sets the deny and allow flags. SACL takes its
                     ' inherited flag from ReadOnlyCheckBox.
                     blnShowInherited = False
@@ -189,9 +189,9 @@ Partial Class frmPowerSearchWizard
                         CustomFields = CustomFields & ", "
                         CustomFields = CustomFields & "[Additional Permissions], [Special Permissions], [Special Extra Permissions], [Extra Permissions]"
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SaveFolderPermBuiltinReportLevelOptionsForSearch(strReportName, StartupModule.GObj_DataHandler.DbName("Power Search"), _reportKey, chkHideIdenticalPermissions.CheckState = Windows.Forms.CheckState.Checked, ApplyPermissionsCheckBox.CheckState = Windows.Forms.CheckState.Checked, blnShowInherited, CustomFields, blnShowDeny, blnShowAllow)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         SaveFolderPermBuiltinReportLevelOptionsSQLForSearch(strReportName, ADConnectionManager.GetSQLDBName(), _reportKey, chkHideIdenticalPermissions.CheckState = Windows.Forms.CheckState.Checked, ApplyPermissionsCheckBox.CheckState = Windows.Forms.CheckState.Checked, blnShowInherited, CustomFields, blnShowDeny, blnShowAllow)
                     End If
                     ' SACL selections go to the audit-type table. DACL and ACL share the ACE-type

@@ -31,14 +31,14 @@ Partial Public Class frmReplacePermissionsWizard
             strServername = Strings.Left(strServername, Len(strServername) - 1)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             If ISEmpty(strFilter) Then
                 dcQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in ( " & strServername & ")"
             Else
                 dcQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName] in (" & strServername & ")  And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ISEmpty(strFilter) Then
                 dcQuery = "Select distinct [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] in ( " & strServername & ")"
             Else
@@ -50,7 +50,7 @@ Partial Public Class frmReplacePermissionsWizard
         oleAdapter = Nothing
         sqlConn = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenOLEDBConnection(oleConn, strDBName) Then
                 oleAdapter = New OleDb.OleDbDataAdapter(dcQuery, oleConn)
                 resultSet = New DataSet
@@ -58,7 +58,7 @@ Partial Public Class frmReplacePermissionsWizard
                 objgrdview.DataSource = resultSet.Tables("ResultTable")
             End If
             CloseOLEDBConnection(oleConn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(sqlConn, "") Then
                 sqlAdapter = New SqlDataAdapter(dcQuery, sqlConn)
                 resultSet = New DataSet
@@ -80,13 +80,13 @@ Partial Public Class frmReplacePermissionsWizard
         Dim sqlAccountsAdapter, sqlQueryAdapter As SqlDataAdapter
         Dim strAlAct As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ISEmpty(strFilter) Then
                 strAlAct = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & Quotes("\\" & ServerName) & ""
             Else
                 strAlAct = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]  = " & Quotes("\\" & ServerName) & " And [Account Type] in (" & strFilter & ") order by [Account Name]"
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ISEmpty(strFilter) Then
                 strAlAct = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[EnumerationtblAllAccounts] where [ServerName] = " & Quotes("\\" & ServerName) & ""
             Else
@@ -100,7 +100,7 @@ Partial Public Class frmReplacePermissionsWizard
         queryAdapter = Nothing
         sqlConn = Nothing
         objgrdview.DataSource = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If OpenOLEDBConnection(oleConn, strDBName) Then
 
                 accountsAdapter = New OleDb.OleDbDataAdapter(strAlAct, oleConn)
@@ -114,7 +114,7 @@ Partial Public Class frmReplacePermissionsWizard
                 objgrdview.DataSource = resultSet.Tables("ResultTable")
             End If
             CloseOLEDBConnection(oleConn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenSQLConnection(sqlConn, "") Then
 
                 sqlAccountsAdapter = New SqlDataAdapter(strAlAct, sqlConn)
@@ -244,7 +244,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim IsValidReport As Boolean = False
         Dim strTabName As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 myConnection = CreateObject("ADODB.Connection")
                 retVal = ReportHelpers.OpenConnection(myConnection, GObj_DataHandler.DbName("Permission Manager"))
                 If retVal Then
@@ -258,12 +258,12 @@ Partial Public Class frmReplacePermissionsWizard
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(myRst, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(myRst)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(myConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(myConnection)
@@ -282,12 +282,12 @@ Partial Public Class frmReplacePermissionsWizard
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ReportHelpers.CloseRecordset(myRst, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(myRst)
                 End If
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ReportHelpers.CloseConnection(myConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(myConnection)
@@ -296,7 +296,7 @@ Partial Public Class frmReplacePermissionsWizard
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "IsValidSearchReport")
             Try
-                If ADConnectionManager.BackEndDatabase = 0 Or ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Or ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ReportHelpers.CloseConnection(myConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(myConnection)

@@ -231,9 +231,9 @@ Partial Public Class frmReplacePermissionsWizard
             ' IntPtr.ToInt32 throws OverflowException for a handle beyond the Int32 range; that is
             ' caught and logged below.
             Collector.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -283,9 +283,9 @@ Partial Public Class frmReplacePermissionsWizard
             DBNames(ldTemp) = StrS
 
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
         Catch ex As Exception
@@ -323,7 +323,7 @@ Partial Public Class frmReplacePermissionsWizard
                         lstTargetComputers = New List(Of String)
                         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both
                         ' called whatever BackEndDatabase holds.
-                        Call BuildAccountTypeFilter(strDCQuery, AccountListView, szSelectedItem, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                        Call BuildAccountTypeFilter(strDCQuery, AccountListView, szSelectedItem, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 ElseIf Index = 1 Then
                     szSelectedProfile = String.Empty
@@ -333,7 +333,7 @@ Partial Public Class frmReplacePermissionsWizard
                     If szSelectedProfile <> "--Select a Profile--" Then
                         ReportHelpers.GetComputerListView(szSelectedProfile, lstProfiles)
                         strReportDCs = New List(Of String)
-                        Call CollectHostsWithoutStatus(lstProfiles, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strReportDCs, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                        Call CollectHostsWithoutStatus(lstProfiles, "Reports-Enumeration-UserGroups", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), strReportDCs, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                         ' Reports are collected only when at least one host came back.
                         If strReportDCs.Count > 0 Then
                             Call CollectUserGroupReports(strReportDCs)
@@ -343,9 +343,9 @@ Partial Public Class frmReplacePermissionsWizard
                 ' An empty name at key 0 skips collection above, but this filter still runs with
                 ' that empty name.
                 If Index = 0 Then
-                    Call BuildAccountTypeFilter(strDCQuery, AccountListView, szSelectedItem, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    Call BuildAccountTypeFilter(strDCQuery, AccountListView, szSelectedItem, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 ElseIf Index = 1 Then
-                    Call BuildObjectTypeFilter(AccountListView, lstProfiles, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
+                    Call BuildObjectTypeFilter(AccountListView, lstProfiles, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), IsUser, IsLocalGroup, isGlobalGroup)
                 End If
             Next
         Catch ex As Exception

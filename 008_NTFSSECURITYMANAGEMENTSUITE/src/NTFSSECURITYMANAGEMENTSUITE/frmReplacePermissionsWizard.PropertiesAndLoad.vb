@@ -397,19 +397,19 @@ Partial Public Class frmReplacePermissionsWizard
             PrincipalComboBox.Text = "This folder, subfolders and files"
             ' A backend value of 0 uses the Access checks and 1 uses the SQL Server checks. For
             ' any other value no table check runs.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
                 StartupModule.GObj_DataHandler.CheckDb("ViewReport")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
             ' ReportKey is set here so later code that reads _permissionManagerInfo sees this
             ' wizard's report.
             _permissionManagerInfo.ReportKey = REPORT_ID
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
             ' Both grids must be configured before LoadExistingSearch below, because a loaded
@@ -421,7 +421,7 @@ Partial Public Class frmReplacePermissionsWizard
             Me.Text = "Copy Account Permissions Wizard"
             ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
             ' the backend is. Only the matching result is passed on.
-            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")), REPORT_ID, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
+            GetFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")), REPORT_ID, blnHideIdenticalPermissions, StartupModule.GObj_DataHandler.GetTableResName("Power Search"))
             ' Builds a default name from the date and time. Colons are swapped for dots, so a time
             ' of 14:05:09 becomes "14.05.09". The time part follows the current culture's time
             ' format.
@@ -557,7 +557,7 @@ Partial Public Class frmReplacePermissionsWizard
         ' The query runs only when a report ID or a task name is given. Otherwise the output flag
         ' stays False.
         If ISEmpty(strReportID) = False Or ISEmpty(strTaskName) = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objAdoConnection = CreateObject("ADODB.Connection")
                 blnOpenConnection = ReportHelpers.OpenConnection(objAdoConnection, strDBFullPath)
                 ' Access tables carry no resource prefix, so the table name is used bare. The SQL
@@ -586,7 +586,7 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                 End If
                 strQuery = strQuery & strConditionalExpression
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecSet = CreateObject("ADODB.Recordset")
                     blnOpenRecSet = ReportHelpers.OpenRecordSet(objRecSet, strQuery, objAdoConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                 Else
@@ -598,13 +598,13 @@ Partial Public Class frmReplacePermissionsWizard
                         ' gives False.
                         blnHideIdenticalPermissions = IIf(objRecSet("Hide Identical Permissions").Value = "Y", True, False)
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecSet, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecSet)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objAdoConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objAdoConnection)
@@ -616,14 +616,14 @@ Partial Public Class frmReplacePermissionsWizard
 ' cleared.
 ExitHandler:
         If objRecSet Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(objRecSet, True)
             Else
                 ReportHelpers.CloseRecordsetEx(objRecSet)
             End If
         End If
         If objAdoConnection Is Nothing = False Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(objAdoConnection)
             Else
                 ReportHelpers.CloseDBConnectionEx(objAdoConnection)

@@ -181,12 +181,12 @@ Partial Public Class frmReplacePermissionsWizard
                     ' 128 is the ADO adExecuteNoRecords option, so no recordset is built for the
                     ' delete. The delete is limited to this task and object type, so other object
                     ' types saved under the same task are kept.
-                    objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
+                    objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , adExecuteNoRecords)
                     objList = CreateObject("ADODB.Recordset")
                     blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
                 ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-                    objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
+                    objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , adExecuteNoRecords)
                     blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
 
                 End If
@@ -264,14 +264,14 @@ Partial Public Class frmReplacePermissionsWizard
 
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
-                objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
+                objDBConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , adExecuteNoRecords)
 
                 objList = CreateObject("ADODB.Recordset")
                 blnListUpdated = NtfsSecurityReports.ReportHelpers.OpenRecordSet(objList, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objDBConnection, NtfsSecurityReports.ReportHelpers.CursorTypes.adOpenForwardOnly, NtfsSecurityReports.ReportHelpers.LockTypes.adLockOptimistic)
 
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
-                objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , CShort(128))
+                objDBConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectName), , adExecuteNoRecords)
                 blnListUpdated = OpenRecordsetEx(objDBConnection, objList, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
 
             End If

@@ -25,7 +25,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
                 ' The delete runs before the connection opens. If opening then fails, the task is
                 ' left with no replace-levels row.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows("tblReplaceLevels", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
@@ -36,7 +36,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
 
                 If bCheck1 Then
                     Try
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rs = CreateObject("ADODB.Recordset")
                         ' "where 1=2" returns no rows but still gives the recordset the table's
                         ' columns, so AddNew works without reading existing data.
@@ -70,7 +70,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         Finally
                         ' The recordset is closed before its connection, each with the helper that
                         ' matches the active back end.
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(rs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
@@ -78,7 +78,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         End Try
                     End If
                     Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
@@ -103,7 +103,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             bCheck1 = False
             Try
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows("tblReplaceoptions", StartupModule.GObj_DataHandler.DbName("Permission Manager"), "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(Taskname))
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
@@ -113,7 +113,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 End If
 
                 If bCheck1 Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rs = CreateObject("ADODB.Recordset")
                         bCheck1 = ReportHelpers.OpenRecordSet(rs, "Select * from [tblReplaceoptions] where 1=2", cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                     Else
@@ -132,13 +132,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             rs("ReplaceNewAccount") = strReplaceNewAccount
                             rs.Update()
                         End If
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(rs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
@@ -159,20 +159,20 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             bCheck1 = False
             Dim bcheck As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
 
                 If bCheck1 Then
                     Try
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rs = CreateObject("ADODB.Recordset")
                         ' Only TaskName is selected, since it is the only field rewritten.
                         bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblReportHostInputSettings where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount))
                     End If
 
@@ -187,7 +187,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             rs.MoveNext()
                         Loop
                         Finally
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(rs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
@@ -195,7 +195,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                         End Try
                     End If
                     Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
@@ -217,11 +217,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             bCheck1 = False
             Dim bcheck As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                     SQLStr = "Update [tblReplaceReportHostInputSettings] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                     ' On SQL Server the table prefix comes from GetTableResName, not from a fixed
                     ' string as in the Save methods.
@@ -235,7 +235,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Try
                     cn.Execute(SQLStr)
                     Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
@@ -256,10 +256,10 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             bCheck1 = False
             Dim bcheck As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Power Search"))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
                 End If
 
@@ -268,10 +268,10 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Dim SQLStr As String
                     SQLStr = "Update [tblHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rs = CreateObject("ADODB.Recordset")
                         bcheck = ReportHelpers.OpenRecordSet(rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount), cn, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         bcheck = mGlob.OpenRecordsetEx(cn, rs, "Select [TaskName] from tblHostsListForObjectEnum where [Taskname]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount))
                     End If
                     ' No rows is not an error: EOF is already true and the recordset is still
@@ -282,13 +282,13 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                             rs.Update()
                             rs.MoveNext()
                         Loop
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(rs, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rs)
                         End If
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)
@@ -310,11 +310,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             bCheck1 = False
             Dim bcheck As Boolean = False
             Try
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     cn = CreateObject("ADODB.Connection")
                     bCheck1 = ReportHelpers.OpenConnection(cn, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
                     SQLStr = "Update [tblReplaceHostsListForObjectEnum] Set [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(newTaskname) & "where [TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_copyFromAccount)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bCheck1 = ReportHelpers.OpenDBConnectionEx(cn, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
                     ' The SQL Server table name is the GetTableResName prefix joined directly to
                     ' "tblReplaceHostsListForObjectEnum" inside the brackets.
@@ -327,7 +327,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     Try
                     cn.Execute(SQLStr)
                     Finally
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(cn)
                     Else
                         ReportHelpers.CloseDBConnectionEx(cn)

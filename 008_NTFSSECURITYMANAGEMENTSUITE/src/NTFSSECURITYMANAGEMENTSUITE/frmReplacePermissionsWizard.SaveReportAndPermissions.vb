@@ -21,7 +21,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim rs As Boolean = False
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.DeleteTableRows("tblReplaceSearchReports", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                 "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
@@ -32,7 +32,7 @@ Partial Public Class frmReplacePermissionsWizard
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AddApp = CreateObject("ADODB.Recordset")
                     ' "where 1=2" matches no rows, so the recordset opens empty, carrying only the
                     ' column layout needed for AddNew.
@@ -58,13 +58,13 @@ Partial Public Class frmReplacePermissionsWizard
                         AddApp("GlobalGroup") = IIf(blnGlobalGroup, "Y", "N")
                         AddApp.Update()
                     End If
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(AddApp, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(AddApp)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(CreateApp)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CreateApp)
@@ -92,7 +92,7 @@ Partial Public Class frmReplacePermissionsWizard
         strMode = String.Empty
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.DeleteTableRows("tblReplaceSelectedApplyontoOption", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                 "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
@@ -103,7 +103,7 @@ Partial Public Class frmReplacePermissionsWizard
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AddApp = CreateObject("ADODB.Recordset")
                     rs = ReportHelpers.OpenRecordSet(AddApp, "Select * from [tblReplaceSelectedApplyontoOption] where 1=2",
                                           CreateApp, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
@@ -122,13 +122,13 @@ Partial Public Class frmReplacePermissionsWizard
                         AddApp("Mode") = strMode
                         AddApp.Update()
                     End If
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(AddApp, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(AddApp)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(CreateApp)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CreateApp)
@@ -153,7 +153,7 @@ Partial Public Class frmReplacePermissionsWizard
         Dim Item As String
         Try
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.DeleteTableRows("tblReplaceSelectedPermissions", StartupModule.GObj_DataHandler.DbName("Permission Manager"),
                 "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
                 CreateApp = CreateObject("ADODB.Connection")
@@ -164,7 +164,7 @@ Partial Public Class frmReplacePermissionsWizard
                 ADLogWrite = ReportHelpers.OpenDBConnectionEx(CreateApp, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
             If ADLogWrite Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AddApp = CreateObject("ADODB.Recordset")
                     rs = ReportHelpers.OpenRecordSet(AddApp, "Select * from [tblReplaceSelectedPermissions] where 1=2",
                                           CreateApp, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
@@ -181,13 +181,13 @@ Partial Public Class frmReplacePermissionsWizard
                             AddApp.Update()
                         End If
                     Next
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(AddApp, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(AddApp)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(CreateApp)
                 Else
                     ReportHelpers.CloseDBConnectionEx(CreateApp)
@@ -293,7 +293,7 @@ Partial Public Class frmReplacePermissionsWizard
         blnHideIdenticalPermissions = False
 
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CreateApp = CreateObject("ADODB.Connection")
             AddApp = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(CreateApp, strDBFullPath) Then
@@ -310,7 +310,7 @@ Partial Public Class frmReplacePermissionsWizard
                 End If
                 ReportHelpers.CloseConnection(CreateApp)
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(CreateApp, strDBFullPath) Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(CreateApp, AddApp,
                                "SELECT * FROM [PowerSearchtblFolderPermReportLevelOptions] " &
@@ -327,7 +327,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         End If
 Cleanup:
-        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+        If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
 
             If (Not (AddApp Is Nothing)) Then
                 ' A nonzero ADO State means the object is still open. Objects already closed on
@@ -345,7 +345,7 @@ Cleanup:
             CreateApp = Nothing
             AddApp = Nothing
 
-        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
+        ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
 
             ReportHelpers.CloseRecordsetEx(AddApp)
             If Not (CreateApp Is Nothing) Then ReportHelpers.CloseDBConnectionEx(CreateApp)
@@ -400,7 +400,7 @@ Cleanup:
     Private Sub CloseOpenHandles(ByRef AddApp As Object, ByRef CreateApp As Object)
         ' Runs inside a Catch, so a failing close must not throw out of it.
         On Error Resume Next
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If Not (AddApp Is Nothing) Then
                 If (AddApp.State) Then
                     If (AddApp.EditMode <> 0) Then AddApp.CancelUpdate()

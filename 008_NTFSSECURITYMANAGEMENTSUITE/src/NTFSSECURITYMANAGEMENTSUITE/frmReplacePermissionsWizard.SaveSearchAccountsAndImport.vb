@@ -87,7 +87,7 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' Back end 0 uses tblAccountsList and creates its own ADODB objects. Any other value uses
         ' the PowerSearch-prefixed table through the Ex helpers.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.DeleteTableRows("tblAccountsList", strDBName, "[TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName))
 
             objConnection = CreateObject("ADODB.Connection")
@@ -100,7 +100,7 @@ Partial Public Class frmReplacePermissionsWizard
         End If
 
         If (bOpenConnection = True) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRecordSet = CreateObject("ADODB.Recordset")
 
                 bOpenRecordSet = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from [tblAccountsList] where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
@@ -124,14 +124,14 @@ Partial Public Class frmReplacePermissionsWizard
                     Call objRecordSet.Update()
                 Next intCtr
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bCloseRecordset = True : Call ReportHelpers.CloseRecordset(objRecordSet, bCloseRecordset)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(objRecordSet)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(objConnection)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -140,13 +140,13 @@ Partial Public Class frmReplacePermissionsWizard
 
         ' This runs whether or not the connection and recordset opened, so the close helpers are
         ' also reached on the failure paths.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             bCloseRecordset = True : Call ReportHelpers.CloseRecordset(objRecordSet, bCloseRecordset)
         Else
             Call ReportHelpers.CloseRecordsetEx(objRecordSet)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.CloseConnection(objConnection)
         Else
             Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -168,7 +168,7 @@ Partial Public Class frmReplacePermissionsWizard
         bOpenRecordset = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 bOpenConnection = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
             Else
@@ -178,16 +178,16 @@ Partial Public Class frmReplacePermissionsWizard
             If bOpenConnection = True Then
                 strTaskName = strReportName
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' 128 is the ADODB adExecuteNoRecords option. The delete is limited to this
                     ' task and object type, so rows for other object types of the same task are
                     ' kept.
-                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , 128S)
+                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpenRecordset = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , 128S)
+                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumObjectType), , mGlob.adExecuteNoRecords)
                     bOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -202,14 +202,14 @@ Partial Public Class frmReplacePermissionsWizard
 
                     Call objRecordSet.Update()
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(objConnection)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -218,7 +218,7 @@ Partial Public Class frmReplacePermissionsWizard
         Catch ex As Exception
             ' Failures are logged and swallowed, and the caller gets no error.
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "AddAccountProfileToDBUserEnumeration")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseRecordset(objRecordSet, True)
                 Call ReportHelpers.CloseConnection(objConnection)
             Else
@@ -239,23 +239,23 @@ Partial Public Class frmReplacePermissionsWizard
         bOpenConnection = False : bOpenRecordset = False
 
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 bOpenConnection = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bOpenConnection = ReportHelpers.OpenDBConnectionEx(objConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             End If
 
             If bOpenConnection = True Then
                 strTaskName = strReportName
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , 128S)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    objConnection.Execute("Delete from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , mGlob.adExecuteNoRecords)
 
                     objRecordSet = CreateObject("ADODB.Recordset")
                     bOpenRecordset = ReportHelpers.OpenRecordSet(objRecordSet, "Select * from tblReplaceHostsListForObjectEnum where 1=2", objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
-                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , 128S)
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
+                    objConnection.Execute("Delete from [PermissionManagertblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strEnumHostType), , mGlob.adExecuteNoRecords)
                     bOpenRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordSet, "Select * from [PermissionManagertblReplaceHostsListForObjectEnum] where 1=2")
                 End If
 
@@ -278,14 +278,14 @@ Partial Public Class frmReplacePermissionsWizard
                     Next
 
 
-                    If (ADConnectionManager.BackEndDatabase = 0) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         Call ReportHelpers.CloseRecordset(objRecordSet, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(objRecordSet)
                     End If
                 End If
 
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     Call ReportHelpers.CloseConnection(objConnection)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(objConnection)
@@ -293,7 +293,7 @@ Partial Public Class frmReplacePermissionsWizard
             End If
         Catch ex As Exception
             Call mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmReplacePermissionWizard", "AddHostsForPermissionsReportsInDBInteractiveScanProfile")
-            If (ADConnectionManager.BackEndDatabase = 0) Then
+            If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 Call ReportHelpers.CloseRecordset(objRecordSet, True)
                 Call ReportHelpers.CloseConnection(objConnection)
             Else

@@ -84,19 +84,19 @@ Partial Public Class frmReplacePermissionsWizard
         ' BackEndDatabase 0 opens an ADODB connection by database name. 1 opens the SQL store,
         ' whose table names take the varTableRes prefix. With any other value blnResult stays
         ' False and nothing loads.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conRatk = VB.CreateObject("ADODB.Connection")
             blnResult = ReportHelpers.OpenConnection(conRatk, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnResult = ReportHelpers.OpenDBConnectionEx(conRatk, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             varTableRes = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         If blnResult Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstSharedfolders = VB.CreateObject("ADODB.Recordset")
                 strSql = "Select * from [tblReplaceSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTask)
                 blnResult = ReportHelpers.OpenRecordSet(rstSharedfolders, strSql, conRatk, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strSql = "Select * from [" & varTableRes & "tblReplaceSharedFoldersList] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTask)
                 blnResult = mGlob.OpenRecordsetEx(conRatk, rstSharedfolders, strSql)
             End If
@@ -125,13 +125,13 @@ Partial Public Class frmReplacePermissionsWizard
                     rstSharedfolders.movenext()
                     blnEOF = rstSharedfolders.EOF
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rstSharedfolders, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rstSharedfolders)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(conRatk)
             Else
                 ReportHelpers.CloseDBConnectionEx(conRatk)
@@ -159,23 +159,23 @@ Partial Public Class frmReplacePermissionsWizard
         Dim objAffectedSharesList As NTFSChangeAuditorAnalyser.Enumerator
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conRatk = VB.CreateObject("ADODB.Connection")
             blnResult = ReportHelpers.OpenConnection(conRatk, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnResult = ReportHelpers.OpenDBConnectionEx(conRatk, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager"))
             varTableRes = StartupModule.GObj_DataHandler.GetTableResName("Permission Manager")
         End If
         objAffectedSharesList = New NTFSChangeAuditorAnalyser.Enumerator
 
         If blnResult = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstHostList = VB.CreateObject("ADODB.Recordset")
                 ' 3 is adUseClient. A client cursor reports a real RecordCount, which the ReDim
                 ' below depends on. A forward-only server cursor can report -1.
                 rstHostList.CursorLocation = 3
                 blnResult = ReportHelpers.OpenRecordSet(rstHostList, "Select * from [tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskID) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), conRatk, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnResult = mGlob.OpenRecordsetExWithLocation(conRatk, rstHostList, "Select * from [" & varTableRes & "tblReplaceHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strTaskID) & " And [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("Reports-Enumeration-Shares"), mGlob.CursorLocationEnum.adUseClient)
             End If
             If blnResult = True Then
@@ -187,9 +187,9 @@ Partial Public Class frmReplacePermissionsWizard
                     StartupModule.GObj_DataHandler.GStr_Resource = "Reports"
                     StartupModule.GObj_DataHandler.GStr_Tab = "Reports-Enumeration-Shares"
                     objAffectedSharesList.GObj_DataHandler = StartupModule.GObj_DataHandler
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                     End If
                     ' Sizes the array to the row count. For example, 3 hosts give ReDim(2), which
@@ -219,13 +219,13 @@ Partial Public Class frmReplacePermissionsWizard
                     allDomainNameAndUserNamePasswordList.Add(DomUserInfoObj)
                     rstHostList.movenext()
                 Loop
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rstHostList, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rstHostList)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(conRatk)
             Else
                 ReportHelpers.CloseDBConnectionEx(conRatk)

@@ -52,7 +52,7 @@ Partial Public Class frmReplacePermissionsWizard
 
             ' Backend 0 uses ADODB objects created here and the bare table name. Backend 1 uses
             ' the Ex helpers and puts tablePrefix before the table name.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 obj1 = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(obj1, dbName) = True Then
                     obj2 = CreateObject("ADODB.Recordset")
@@ -70,7 +70,7 @@ Partial Public Class frmReplacePermissionsWizard
                     End If
                     Call ReportHelpers.CloseConnection(obj1)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If ReportHelpers.OpenDBConnectionEx(obj1, dbName) = True Then
                     If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(obj1, obj2, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & str2) = True Then
                         While Not obj2.EOF
@@ -115,10 +115,10 @@ Partial Public Class frmReplacePermissionsWizard
         DBOpen2 = False
         TableResName = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 oConnection = CreateObject("ADODB.Connection")
                 DBOpen1 = ReportHelpers.OpenConnection(oConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' Backend 1 also needs the table prefix for the "Power Search" database, which is
                 ' applied to the hosts table below.
                 DBOpen1 = ReportHelpers.OpenDBConnectionEx(oConnection, StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search"))
@@ -126,10 +126,10 @@ Partial Public Class frmReplacePermissionsWizard
             End If
 
             If DBOpen1 = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     oRecordset = CreateObject("ADODB.Recordset")
                     DBOpen2 = ReportHelpers.OpenRecordSet(oRecordset, "Select * from [tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName), oConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     DBOpen2 = mGlob.OpenRecordsetEx(oConnection, oRecordset, "Select * from [" & TableResName & "tblHostsListForObjectEnum] where [TaskName] = " & mGlob.Quotes(taskName))
                 End If
 
@@ -144,14 +144,14 @@ Partial Public Class frmReplacePermissionsWizard
                     End While
                     ' The recordset is closed with the helper that matches the backend that opened
                     ' it, and it is closed before its connection.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(oRecordset, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(oRecordset)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(oConnection)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(oConnection)
@@ -189,17 +189,17 @@ Partial Public Class frmReplacePermissionsWizard
         str2 = BuildHostList(taskName)
         ' An empty host list means no share query is run, which avoids an empty "in ()" clause.
         If Not mGlob.ISEmpty(str2) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 obj1 = CreateObject("ADODB.Connection")
                 DBOpen1 = ReportHelpers.OpenConnection(obj1, dbName)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 DBOpen1 = ReportHelpers.OpenDBConnectionEx(obj1, dbName)
             End If
             If DBOpen1 = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     obj2 = CreateObject("ADODB.Recordset")
                     DBOpen2 = ReportHelpers.OpenRecordSet(obj2, "Select * from [tblShares] where [ServerName] in " & str2, obj1, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     DBOpen2 = mGlob.OpenRecordsetEx(obj1, obj2, "Select * from [" & tablePrefix & "tblShares] where [ServerName] in " & str2)
                 End If
                 If DBOpen2 = True Then
@@ -210,13 +210,13 @@ Partial Public Class frmReplacePermissionsWizard
                         End If
                         obj2.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(obj2, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(obj2)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(obj1)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(obj1)

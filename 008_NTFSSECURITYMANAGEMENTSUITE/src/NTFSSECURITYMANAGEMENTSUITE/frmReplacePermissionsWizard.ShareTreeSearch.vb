@@ -466,7 +466,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' IIf evaluates both DbName and SingleSQLDbName before choosing. Back end 0
                 ' selects DbName, any other value selects SingleSQLDbName. Missing enumeration
                 ' reports are collected only when HasMissingShareReports returns True.
-                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareEnumerationReports(ArrDetails)
                 End If
                 UpdateButtonStates()
@@ -486,7 +486,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                 ' report name.
                 LoadHostNamesFromDatabase(REPORT_ID, ArrDetails)
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+                If HasMissingShareReports(ArrDetails, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
                     CollectShareEnumerationReports(ArrDetails)
                 End If
                 UpdateButtonStates()

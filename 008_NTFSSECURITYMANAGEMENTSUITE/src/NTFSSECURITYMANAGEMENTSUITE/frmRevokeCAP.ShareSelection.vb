@@ -426,10 +426,10 @@ ErrHand:
 
             ' A backend of 0 uses CheckDb and 1 uses CheckSQLDBTables; any other value checks no
             ' tables.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Enumerator")
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("ViewReport")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If
@@ -437,9 +437,9 @@ ErrHand:
             ' ReportKey must be set before the Activated handler and the enterprise search read
             ' it.
             PermissionInfo.ReportKey = NtfsSecurityReports.ReportHelpers.REPORT_ID
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckDb("Permission Manager")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 NtfsSecurityReports.StartupModule.GObj_DataHandler.CheckSQLDBTables("Permission Manager")
             End If
 
@@ -580,7 +580,7 @@ ErrHand:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called whatever the
         ' backend is. Credentials are collected only when AnyReportMissing returns true.
-        If AnyReportMissing(str_ID, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
+        If AnyReportMissing(str_ID, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), NtfsSecurityReports.StartupModule.GObj_DataHandler.GetTableResName("Enumerator")) Then
             CollectDomainCredentials(str_ID)
         End If
 

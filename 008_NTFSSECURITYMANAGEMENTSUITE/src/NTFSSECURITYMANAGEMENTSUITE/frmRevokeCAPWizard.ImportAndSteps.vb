@@ -262,12 +262,12 @@ Err_Renamed:
                 ' The close routines must match the back end in use: 0 selects
                 ' CloseRecordset/CloseConnection, any other value the Ex variants. These calls sit
                 ' inside the Try, so an earlier exception skips them.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRecordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRecordset)
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)

@@ -31,12 +31,12 @@ Partial Public Class frmSVWizard
         ' BackEndDatabase 0 reads tblDCAllAccounts through ADODB objects made here. A value of 1
         ' reads EnumerationtblDCAllAccounts in the named database through the Ex helpers. Any
         ' other value builds no query and reads nothing.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSQLDCAllAccount = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQLDCAllAccount = "Select [Account Name],[Account Type],[ServerName] from [" & ADConnectionManager.GetSQLTablesName & strDBName & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " & Quotes("\\" & strServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conDCAllAccount = CreateObject("ADODB.Connection")
             rstDCAllAccount = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(conDCAllAccount, strDBName) Then
@@ -60,7 +60,7 @@ Partial Public Class frmSVWizard
             ' This close runs even when the connection failed to open. In the other branch the
             ' close runs only after a successful open.
             ReportHelpers.CloseConnection(conDCAllAccount)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(conDCAllAccount, strDBName) Then
                 If OpenRecordsetEx(conDCAllAccount, rstDCAllAccount, strSQLDCAllAccount) Then
                     Do While Not rstDCAllAccount.EOF
@@ -251,7 +251,7 @@ Partial Public Class frmSVWizard
         rstADCache = Nothing
         ' Nothing is written unless both the database name and the report ID are non-empty.
         If Not ISEmpty(strAdCacheFile) And Not ISEmpty(strReportId) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("[tblFolderPermReportLevelOptions]", strAdCacheFile, "[ReportID] = " & Quotes(strReportId))
                 conADCache = CreateObject("ADODB.Connection")
                 blnOK = ReportHelpers.OpenConnection(conADCache, strAdCacheFile)
@@ -262,7 +262,7 @@ Partial Public Class frmSVWizard
                 blnOK = ReportHelpers.OpenDBConnectionEx(conADCache, strAdCacheFile)
             End If
             If blnOK Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rstADCache = CreateObject("ADODB.Recordset")
                     ' WHERE 1=2 returns no rows. The recordset is opened only to take AddNew.
                     blnOpen = ReportHelpers.OpenRecordSet(rstADCache, "SELECT * FROM [tblFolderPermReportLevelOptions] WHERE 1=2", conADCache, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
@@ -277,13 +277,13 @@ Partial Public Class frmSVWizard
                     rstADCache("Include Files") = strIncludeFiles
                     rstADCache("Include Member") = strIncludeMember
                     rstADCache.Update()
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rstADCache, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rstADCache)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(conADCache)
                 Else
                     ReportHelpers.CloseDBConnectionEx(conADCache)
@@ -293,7 +293,7 @@ Partial Public Class frmSVWizard
 
 Reset_rec:
         If Not (rstADCache Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(rstADCache, True)
             Else
                 ReportHelpers.CloseRecordsetEx(rstADCache)
@@ -301,7 +301,7 @@ Reset_rec:
         End If
 
         If Not (conADCache Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(conADCache)
             Else
                 ReportHelpers.CloseDBConnectionEx(conADCache)
@@ -342,7 +342,7 @@ err_Renamed:
 
 Resume_rec:
         If Not (rstADCache Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseRecordset(rstADCache, True)
             Else
                 ReportHelpers.CloseRecordsetEx(rstADCache)
@@ -350,7 +350,7 @@ Resume_rec:
         End If
 
         If Not (conADCache Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(conADCache)
             Else
                 ReportHelpers.CloseDBConnectionEx(conADCache)

@@ -14,7 +14,7 @@ Partial Public Class frmSVWizard
         Dim LngReportID As Integer
         ' With the file-based store and enumeration mode 0, the domain and server lists in
         ' NTFSSAMain.lst are emptied each time the wizard opens.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ADConnectionManager.EnumerationMode = 0 Then
                 ReportHelpers.DeleteTableRows("tblDomains", mGlob.CurrentPath("NTFSSAMain.lst", True), "")
                 ReportHelpers.DeleteTableRows("tblServers", mGlob.CurrentPath("NTFSSAMain.lst", True), "")
@@ -25,9 +25,9 @@ Partial Public Class frmSVWizard
         _currentStep = 1
         _totalSteps = 3
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             GObj_DataHandler.CheckDb("Vulnerabilities")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.CheckSQLDBTables("Vulnerabilities")
         End If
         If IsInputFromActionPane Then
@@ -57,9 +57,9 @@ Partial Public Class frmSVWizard
         Me.cmdOK.Enabled = False
         Me.cmdCancel.Enabled = False
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             GObj_DataHandler.CheckDb("Enumerator")
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.CheckSQLDBTables("Enumerator")
         End If
         InitializeFolderListView(FolderGridView, False)
@@ -302,31 +302,31 @@ Partial Public Class frmSVWizard
                 ' Either the accounts are saved, or this report's earlier account rows are
                 ' deleted. This keeps accounts from an earlier run out of the store.
                 If AccountGridView.Rows.Count > 0 Then
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SaveAccountsListForVulnerabilities(AccountGridView, String.Empty, _selectedReport.ReportKey, GObj_DataHandler.DbName("Vulnerabilities"), IIf(chkHideIdenticalPermissions.Checked = True, True, False))
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         SaveAccountsListForVulnerabilitiesSQL(AccountGridView, String.Empty, _selectedReport.ReportKey, ADConnectionManager.GetSQLDBName(), IIf(chkHideIdenticalPermissions.Checked, True, False))
                     End If
                 Else
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.DeleteTableRows("tblAccountsList", GObj_DataHandler.DbName("Vulnerabilities"), "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_selectedReport.ReportKey))
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         ' The SQL table name is the configured prefix plus "SVtblAccountsList", so
                         ' prefix "X_" gives [X_SVtblAccountsList].
                         ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "SVtblAccountsList]", ADConnectionManager.GetSQLDBName(), "[ReportID] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(_selectedReport.ReportKey))
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SaveFolderPermLevelForSecurityVulnerabilities(GObj_DataHandler.DbName("Vulnerabilities"), _selectedReport.ReportKey, GObj_DataHandler.GetTableResName("Vulnerabilities"), ShowAccessCheckBox.CheckState = CheckState.Checked, chkIncludeMember.CheckState = CheckState.Checked)
                 Else
                     SaveFolderPermLevelForSecurityVulnerabilitiesSql(ADConnectionManager.GetSQLDBName(), _selectedReport.ReportKey, GObj_DataHandler.GetTableResName("Vulnerabilities"), ShowAccessCheckBox.CheckState = CheckState.Checked, chkIncludeMember.CheckState = CheckState.Checked)
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SaveSharedFolders(FolderGridView, _selectedReport.ReportKey, SharedFolders, GObj_DataHandler.DbName("Vulnerabilities"))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     SaveSharedFoldersSql(FolderGridView, _selectedReport.ReportKey, SharedFolders, ADConnectionManager.GetSQLDBName())
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     SaveFolderLevelOptions(GObj_DataHandler.DbName("Vulnerabilities"), _selectedReport.ReportKey, GObj_DataHandler.GetTableResName("Vulnerabilities"), Me.IncludeUptoNlevel, Me.IncludeonNlevel, Me.IncludeafterNlevel, Me.IncludeLeafNodes, Me.Subfolderlevel, Me.IncludeSuffix, SharedFolders)
                 Else
                     SaveFolderLevelOptionsSql(ADConnectionManager.GetSQLDBName(), _selectedReport.ReportKey, GObj_DataHandler.GetTableResName("Vulnerabilities"), Me.IncludeUptoNlevel, Me.IncludeonNlevel, Me.IncludeafterNlevel, Me.IncludeLeafNodes, Me.Subfolderlevel, Me.IncludeSuffix, SharedFolders)
@@ -356,9 +356,9 @@ Partial Public Class frmSVWizard
                     ' hidden, read-only or system. In that case the Enumerator store is set up
                     ' again.
                     If Len(Dir(StrAccountsListFile, vbHidden + vbReadOnly + vbSystem)) = 0 Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             GObj_DataHandler.CheckDb("Enumerator")
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             GObj_DataHandler.CheckSQLDBTables("Enumerator")
                         End If
                     End If
@@ -397,9 +397,9 @@ Partial Public Class frmSVWizard
                     lvwAccountsList.Items.Clear()
                     StrAccountsListFile = GObj_DataHandler.DbName("Enumerator")
                     If Len(Dir(StrAccountsListFile, vbHidden + vbReadOnly + vbSystem)) = 0 Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             GObj_DataHandler.CheckDb("Enumerator")
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             GObj_DataHandler.CheckSQLDBTables("Enumerator")
                         End If
                     End If

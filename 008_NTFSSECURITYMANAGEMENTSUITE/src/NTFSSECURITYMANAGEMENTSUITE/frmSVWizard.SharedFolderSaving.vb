@@ -276,7 +276,7 @@ PROC_ERR:
                 Else
                     str = stHostName
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Qry = "Select * from [" & "tblStatus" & "] where [" & "Src" & "] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & str) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stTablePrefix)
                 Else
                     Qry = "Select * from [" & ADConnectionManager.GetSQLTablesName & "BRtblStatus" & "] where [" & "Src" & "] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & str) & "  And [ReportName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(stTablePrefix)
@@ -341,7 +341,7 @@ PROC_ERR:
 
             ' The Enumerator tables are checked for the active back end before any folders are
             ' collected.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
             ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")

@@ -280,7 +280,7 @@ Public Class frmSearchMain
 
         ' IIf evaluates both arguments, so DbName and SingleSQLDbName are both called whatever
         ' BackEndDatabase holds.
-        GetSearchPermReportLevelOptions(IIf(BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")),
+        GetSearchPermReportLevelOptions(IIf(BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Power Search"), StartupModule.GObj_DataHandler.SingleSQLDbName("Power Search")),
                                         strLoadReportName, blnHideIdenticalPermissions, blnIncludeFiles, blnexactpermissions, strCustomField, Exact, NotExact)
 
         ReportHelpers.GetSavedShareFolderList(strOnlyObjectType, strLoadReportName, objSavedListFolderSharing, ObjAuditInfo)
@@ -466,7 +466,7 @@ Err_Handler:
 
         ' Only BackEndDatabase values 0 (local ADO file) and 1 (SQL Server) read anything. Any
         ' other value leaves the outputs untouched.
-        If BackEndDatabase = 0 Then
+        If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(objConnection, strDBFullPath) = True Then
@@ -485,7 +485,7 @@ Err_Handler:
                 End If
                 ReportHelpers.CloseConnection(objConnection)
             End If
-        ElseIf BackEndDatabase = 1 Then
+        ElseIf BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(objConnection, strDBFullPath) = True Then
 
                 ' On SQL Server the table name is the GetSQLTablesName() prefix plus "PowerSearch"
@@ -619,7 +619,7 @@ Err_Handler:
                 strTableName = "[" & GetSQLTablesName() & "PowerSearch" & strTable & "]"
             End If
 
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 ' The local backend takes the bare table name from the array, not strTableName,
                 ' and works on PowerSearch.dat.
@@ -796,7 +796,7 @@ Err_Handler:
         Task = String.Empty
 
         Try
-            If BackEndDatabase = 0 Then
+            If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 blnSuccess = ReportHelpers.OpenConnection(objConnection, StartupModule.GObj_DataHandler.DbName("Power Search"))
             Else
@@ -805,7 +805,7 @@ Err_Handler:
 
             If blnSuccess = True Then
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objRecordset = CreateObject("ADODB.Recordset")
                     ' The local backend opens this recordset with adLockOptimistic, while the SQL
                     ' backend goes through mGlob.OpenRecordsetEx.
@@ -833,7 +833,7 @@ Err_Handler:
                         ReportID = objRecordset("ReportID").value.ToString
                     End If
 
-                    If BackEndDatabase = 0 Then
+                    If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(objRecordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(objRecordset)
@@ -841,7 +841,7 @@ Err_Handler:
 
                 End If
 
-                If BackEndDatabase = 0 Then
+                If BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(objConnection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(objConnection)

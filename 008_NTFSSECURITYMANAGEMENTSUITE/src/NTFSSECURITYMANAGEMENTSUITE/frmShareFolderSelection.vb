@@ -480,7 +480,7 @@ Public Class frmShareFolderSelection
 
             HostSelChangedForObjectEnumeration = False
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strResourceName = String.Empty
             End If
 
@@ -736,9 +736,9 @@ Public Class frmShareFolderSelection
                 LColDomainUserNamePwd.Add(objDomainUserNameandPasswordInfo)
 
             Next InTempCnt
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 

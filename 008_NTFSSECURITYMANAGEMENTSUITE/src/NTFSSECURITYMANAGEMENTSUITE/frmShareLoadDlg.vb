@@ -320,9 +320,9 @@ Public Class frmShareLoadDlg
             objUserLookUp.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
 
             'Checking the availability of current table(i.e tblStatus)
-            If ADConnectionManager.BackEndDatabase = 0 Then ' Access database operation
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then ' Access database operation
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then ' SQL Database operation
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then ' SQL Database operation
 
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
@@ -408,13 +408,13 @@ Public Class frmShareLoadDlg
         Dim dao1Connection As Object
         dao1Connection = Nothing
         dao1RecordSet = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' ServerName rows are stored with a leading "\\", so the same prefix is added here.
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts] where [ServerName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & strServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dao1Connection = CreateObject("ADODB.Connection")
             dao1RecordSet = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dao1Connection, strDBName) Then
@@ -437,7 +437,7 @@ Public Class frmShareLoadDlg
                 End If
             End If
             ReportHelpers.CloseConnection(dao1Connection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(dao1Connection, strDBName) Then
                 If mGlob.OpenRecordsetEx(dao1Connection, dao1RecordSet, strQuery) Then
                     Do While Not dao1RecordSet.EOF
@@ -478,12 +478,12 @@ Public Class frmShareLoadDlg
         Dim dao1Connection As Object
         dao1Connection = Nothing
         dao1RecordSet = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             dao1Connection = CreateObject("ADODB.Connection")
             dao1RecordSet = CreateObject("ADODB.Recordset")
             If ReportHelpers.OpenConnection(dao1Connection, strDBName) Then
@@ -501,7 +501,7 @@ Public Class frmShareLoadDlg
                 End If
             End If
             ReportHelpers.CloseConnection(dao1Connection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(dao1Connection, strDBName) Then
                 If mGlob.OpenRecordsetEx(dao1Connection, dao1RecordSet, strQuery) Then
                     Do While Not dao1RecordSet.EOF
@@ -539,9 +539,9 @@ Public Class frmShareLoadDlg
             If InStr(tmpStrDomainName, "\") Then tmpStrDomainName = Mid(tmpStrDomainName, InStr(tmpStrDomainName, "\") + 1)
             StringArray(i) = tmpStrDomainName
             'Checking the availability of current table(i.e tblStatus)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -562,11 +562,11 @@ Public Class frmShareLoadDlg
         Dim oleDataset As DataSet
         Dim sqlDataadp1 As System.Data.SqlClient.SqlDataAdapter
         Dim strQuery As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' strServerName must already be a comma-separated list of quoted values, as it goes
             ' straight inside IN (...).
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts] where [ServerName] in  (" & strServerName & ")"
         End If
         dao1Connection = Nothing
@@ -580,7 +580,7 @@ Public Class frmShareLoadDlg
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(dao1Connection, strDBName) = True Then
                 oleDataadp1 = New System.Data.OleDb.OleDbDataAdapter(strQuery, dao1Connection)
                 oleDataset = New DataSet
@@ -591,7 +591,7 @@ Public Class frmShareLoadDlg
                 objgrdview.DataSource = oleDataset.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(dao1Connection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' The connection opens with no database name; the query names the database through
             ' strDBName.
             If ReportHelpers.OpenSQLConnection(sqlConnection, "") = True Then
@@ -769,7 +769,7 @@ Public Class frmShareLoadDlg
         Dim varDomainServerName As String = Mid(ReportName, InStr(ReportName, "-") + 1)
         If listValues.Count > 0 Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 tableresname = String.Empty
             End If
             For Each srtNames As String In listValues
@@ -824,9 +824,9 @@ Public Class frmShareLoadDlg
                 CredentialsList.Add(objDomainUserNameandPassword)
             Next
             'Checking the availability of current table(i.e tblStatus)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
             'Collecting share details
@@ -909,7 +909,7 @@ Public Class frmShareLoadDlg
                 'while expanding tvwDomainNamePathData of current treeview into a level. 
                 If colSharedFoldersInfo Is Nothing Then colSharedFoldersInfo = New Collection
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     'Opening the connection with backend
                     dao1connection = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(dao1connection, strDBName) Then
@@ -927,7 +927,7 @@ Public Class frmShareLoadDlg
                         'Close the connection
                         ReportHelpers.CloseConnection(dao1connection)
                     End If
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If ReportHelpers.OpenDBConnectionEx(dao1connection, strDBName) Then
                         If mGlob.OpenRecordsetEx(dao1connection, dao1Recordset, "Select * from [" & ADConnectionManager.GetSQLTablesName & tableresname & "tblShares] where [ServerName] in (" & strPath & ")") Then
                             Do While Not dao1Recordset.EOF

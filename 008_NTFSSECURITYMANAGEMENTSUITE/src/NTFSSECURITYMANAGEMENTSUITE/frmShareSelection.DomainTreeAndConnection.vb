@@ -208,7 +208,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                     .ProfileName = String.Empty
                     .ErrorLogFile = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
                     .AppPath = CurrentPath("", False)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         .DatabasePath = Path.Combine(CurrentPath("", False), "SavedShareProfile.dat")
                     Else
                         .DatabasePath = ADConnectionManager.GetSQLDBName()

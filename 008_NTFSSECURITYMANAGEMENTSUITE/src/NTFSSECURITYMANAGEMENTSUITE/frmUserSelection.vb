@@ -201,7 +201,7 @@ Public Class frmUserSelection
                         Me.ReferenceTreeNode = objNode
                         ReferenceNode = objNode
                         Me.ISScanProfile = False
-                        Call AddAllWksAccountsListToListView(objNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        Call AddAllWksAccountsListToListView(objNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     ElseIf objNode.Parent.Tag = "SERVER" Then
                         Dim DomainName As String = String.Empty
                         If Not objNode.Parent.Parent Is Nothing Then
@@ -212,7 +212,7 @@ Public Class frmUserSelection
                         Me.ReferenceTreeNode = objNode
                         ReferenceNode = objNode
                         Me.ISScanProfile = False
-                        Call AddAllWksAccountsListToListView(objNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        Call AddAllWksAccountsListToListView(objNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -321,7 +321,7 @@ Public Class frmUserSelection
                         Me.ServerName = ServerName
                         Me.ReferenceTreeNode = selectedNode
                         Me.ISScanProfile = False
-                        AddAllWksAccountsListToListView(selectedNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(selectedNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     ElseIf selectedNode.Parent.Tag = "SERVER" Then
                         Dim DomainName As String = String.Empty
                         If Not selectedNode.Parent.Parent Is Nothing Then
@@ -331,7 +331,7 @@ Public Class frmUserSelection
                         Me.ServerName = ServerName
                         Me.ReferenceTreeNode = selectedNode
                         Me.ISScanProfile = False
-                        AddAllWksAccountsListToListView(selectedNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
+                        AddAllWksAccountsListToListView(selectedNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), False)
                     End If
                 End If
             End If
@@ -813,7 +813,7 @@ Public Class frmUserSelection
 
             ' BackEndDatabase 1 selects the SQL database, whose tables carry the GetSQLTablesName
             ' prefix. Any other value uses the local ENUMERATION file.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 TblStatus = "[" & ADConnectionManager.GetSQLTablesName & "Enumerationtblstatus]"
             Else
                 TblStatus = "[tblstatus]"
@@ -823,7 +823,7 @@ Public Class frmUserSelection
             ' A status row for "\\" plus the server name with report "Enumeration-UserGroups"
             ' means the server was enumerated before. The counter then stays -1, the scan is
             ' skipped, and the accounts already stored are shown.
-            If HasData("Select [ReportStatus] from " & TblStatus & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)) = False Then
+            If HasData("Select [ReportStatus] from " & TblStatus & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName)) = False Then
 
                 lngTrusteeCntr = lngTrusteeCntr + 1
                 ' The counter is 0 here, so each ReDim makes one-element arrays and the loop below
@@ -881,7 +881,7 @@ Public Class frmUserSelection
             objARKScanner.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objARKScanner.IsMDB = True
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' "where 1=2" returns no rows, which gives recordsets bound to each table without
                 ' reading any data. These are handed to the scanner for the SQL back end. If any
                 ' of them cannot be opened, nothing is scanned.
@@ -893,7 +893,7 @@ Public Class frmUserSelection
                 objARKScanner.rsSQLConnct = rsSQLConnct
                 objARKScanner.rsStatus = rsStatus
                 objARKScanner.rsErrorInfo = rsErrorInfo
-            ElseIf ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objARKScanner.IsMDB = True
             End If
 
@@ -930,13 +930,13 @@ lblExit:
         ' Rows are matched on "\\" plus the server name, so "FS01" is looked up as "\\FS01". With
         ' BackEndDatabase 0, strDBName is a database file; with 1, it is a SQL database name used
         ' in a three-part table name. Any other value loads nothing.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             SQLString = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             SQLString = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts] where [ServerName]= " & Quotes("\\" & ServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             rsSQLConnct = CreateObject("ADODB.Connection")
             rsStatus = CreateObject("ADODB.Recordset")
             If OpenConnection(rsSQLConnct, strDBName) = True Then
@@ -957,7 +957,7 @@ lblExit:
             ' connection below is closed only after a successful open.
             Call CloseConnection(rsSQLConnct)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If OpenDBConnectionEx(rsSQLConnct, strDBName) = True Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(rsSQLConnct, rsStatus, SQLString) = True Then
@@ -1068,9 +1068,9 @@ lblExit:
             
 
             ' The Enumerator store is checked before Collect writes to it.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -1105,7 +1105,7 @@ lblExit:
                                 CollectAllDomainControllerAccounts(strServerName, DCName, False)
                                 Me.ReferenceTreeNode = ChildNode
                                 Me.ISScanProfile = True
-                                Call AddDCAllAccountsListToListView(ChildNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                Call AddDCAllAccountsListToListView(ChildNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
 
                             Else
                                 Dim DomainName As String = String.Empty
@@ -1116,7 +1116,7 @@ lblExit:
                                 CollectAllWorkstationAccounts(DomainName, strServerName, False)
                                 Me.ServerName = strServerName
                                 Me.ReferenceTreeNode = ChildNode
-                                Call AddAllWksAccountsListToListView(ChildNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                                Call AddAllWksAccountsListToListView(ChildNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                             End If
 
                         End If
@@ -1144,7 +1144,7 @@ lblExit:
                     ServerName = strServerName
                     CollectAllDomainControllerAccounts(strServerName, DCName, False)
                     Me.ReferenceTreeNode = SubNode
-                    AddDCAllAccountsListToListView(SubNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    AddDCAllAccountsListToListView(SubNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                 Else
                     Dim DomainName As String = String.Empty
                     If Not SubNode.Parent Is Nothing Then
@@ -1153,7 +1153,7 @@ lblExit:
                     CollectAllWorkstationAccounts(DomainName, strServerName, False)
                     ServerName = strServerName
                     Me.ReferenceTreeNode = SubNode
-                    AddAllWksAccountsListToListView(SubNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    AddAllWksAccountsListToListView(SubNode, strServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                 End If
 
             End If
@@ -1179,9 +1179,9 @@ lblExit:
             objEnumerator.GObj_DataHandler = GObj_DataHandler
             objEnumerator.ConnectionMGRObject = gobjConnectionMGR
             objEnumerator.PermissionsReportFolderNameWindowHandle = Me.Handle.ToInt32
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 GObj_DataHandler.CheckDb("Enumerator")
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.CheckSQLDBTables("Enumerator")
             End If
 
@@ -1237,12 +1237,12 @@ lblExit:
         On Error Resume Next
 
         Dim SQLString As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Same query shape as AddAllWksAccountsListToListView, against the DC account table,
             ' again matched on "\\" plus the server name.
             SQLString = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts]" & _
                         " where [ServerName] = " & Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             SQLString = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts]" & _
                         " where [ServerName] = " & Quotes("\\" & strServerName)
         End If
@@ -1250,7 +1250,7 @@ lblExit:
         Dim rsSQLConnct As Object = Nothing
         Dim rsStatus As Object = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             rsSQLConnct = CreateObject("ADODB.Connection")
             rsStatus = CreateObject("ADODB.Recordset")
             If OpenConnection(rsSQLConnct, strDBName) = True Then
@@ -1266,7 +1266,7 @@ lblExit:
                 End If
             End If
             Call CloseConnection(rsSQLConnct)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(rsSQLConnct, strDBName) = True Then
                 If NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(rsSQLConnct, rsStatus, SQLString) = True Then
 
@@ -1756,12 +1756,12 @@ lblExit:
             ' StartProcess is given Nothing. Both must be set before StartProcess is called.
             Select Case e.ProcessName
                 Case "AddAllWKAccounts"
-                    Call AddAllWksAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
+                    Call AddAllWksAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath(ENUMERATION, True), ADConnectionManager.GetSQLDBName), False)
                 Case "AddAllDCAccounts"
-                    Call AddDCAllAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    Call AddDCAllAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
                 Case "AddAllWKAccountsProfile"
 
-                    Call AddAllWksAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
+                    Call AddAllWksAccountsListToListView(ReferenceNode, ServerName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")), True)
             End Select
         Catch ex As Exception
 

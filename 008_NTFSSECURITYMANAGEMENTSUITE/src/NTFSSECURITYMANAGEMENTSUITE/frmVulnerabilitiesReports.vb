@@ -206,7 +206,7 @@ Public Class frmVulnerabilitiesReports
             Dim StrSQLExpQuery As String
             Dim strSharedFolderINGUI As String = String.Empty
             Dim _strCancel As String = String.Empty
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 GObj_DataHandler.Gstr_TableTimeStamp = "SV"
             End If
             objReport.GObj_DataHandler = GObj_DataHandler
@@ -262,9 +262,9 @@ Public Class frmVulnerabilitiesReports
                 ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
                 ' BackEndDatabase 0 uses DbName and FillDGrid, and 1 uses SingleSQLDbName and
                 ' FillDGridSQL. Any other value leaves strExportSQLQuery empty and fills nothing.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strExportSQLQuery = GObj_DataHandler.DbName("Vulnerabilities")
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strExportSQLQuery = GObj_DataHandler.SingleSQLDbName("Vulnerabilities")
                 End If
 
@@ -277,9 +277,9 @@ Public Class frmVulnerabilitiesReports
                         If (Not ISEmpty(Trim(_sVSelectionInfoObject.EnumeratedSharedFolderList(Rowvalue)))) Then
                             objReport.PutUNCFolderPathName(_sVSelectionInfoObject.EnumeratedSharedFolderList(Rowvalue))
                             StrSQLExpQuery = objReport.QueryWithoutOrder
-                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 FillDGrid(GObj_DataHandler.GGrid, StrSQLExpQuery, strExportSQLQuery, objReport.GetGridHeader, False, FirstItem)
-                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 FillDGridSQL(GObj_DataHandler.GGrid, StrSQLExpQuery, strExportSQLQuery, objReport.GetGridHeader, False, FirstItem)
                             End If
                             ' These values are overwritten on every non-blank folder, so the last
@@ -414,7 +414,7 @@ Public Class frmVulnerabilitiesReports
                 ' set from outside.
                 objExportSettings.ReportGenerateDate = Date.Now.ToString()
                 objExportSettings.ApplicationDirectoryPath = CurrentPath("", True)
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     CollectSQLExportQuery(objExportSettings)
                 Else
                     CollectExportQuery(objExportSettings)
@@ -427,7 +427,7 @@ Public Class frmVulnerabilitiesReports
                 objExportSettings.ReportGenerateDate = ReportDate
                 objExportSettings.ApplicationDirectoryPath = CurrentPath("", True)
                 objExportSettings.ReportName = ReportHeaderName
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     CollectSQLExportQuery(objExportSettings)
                 Else
                     CollectExportQuery(objExportSettings)
@@ -457,7 +457,7 @@ Public Class frmVulnerabilitiesReports
         Dim _strCancel As String = String.Empty
 
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             GObj_DataHandler.Gstr_TableTimeStamp = "SV"
         End If
         objReport.GObj_DataHandler = GObj_DataHandler
@@ -477,7 +477,7 @@ Public Class frmVulnerabilitiesReports
                 objReport.IsSQLExport = True
             End If
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strExportSQLQuery = GObj_DataHandler.SingleSQLDbName("Vulnerabilities")
             End If
 
@@ -505,7 +505,7 @@ Public Class frmVulnerabilitiesReports
         Else
             ReportHelpers.LockWindowUpdate(Me.Handle.ToInt32)
             objReport.EnumMode = NTFSSecurityManagementSuiteCommon.ADConnectionManager.EnumerationMode
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 If Not InputExportSettings.SQLQueryList.Contains(objReport.Query) Then
                     InputExportSettings.SQLQueryList.Add(objReport.Query)
                 End If
@@ -532,7 +532,7 @@ Public Class frmVulnerabilitiesReports
         Dim _strCancel As String = String.Empty
 
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' This path stamps "BR", while CollectReport and CollectSQLExportQuery stamp "SV".
             GObj_DataHandler.Gstr_TableTimeStamp = "BR"
         End If

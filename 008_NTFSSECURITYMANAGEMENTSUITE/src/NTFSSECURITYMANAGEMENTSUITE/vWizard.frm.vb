@@ -261,10 +261,10 @@ ERR_HANDLER:
                     For Each strDomainName In SelectedDC.Keys
                         ' IIf evaluates both DbName and SingleSQLDbName on every pass.
                         ' BackEndDatabase 0 picks DbName, any other value picks SingleSQLDbName.
-                        Call AddDCAllAccountsListToListView(strDomainName, IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Call AddDCAllAccountsListToListView(strDomainName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each strDomainName In Me.SelectedWk.Keys
-                        Call AddAllWksAccountsListToListView(strDomainName, IIf(ADConnectionManager.BackEndDatabase = 0, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        Call AddAllWksAccountsListToListView(strDomainName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NtfsSecurityReports.StartupModule.GObj_DataHandler.DbName("Enumerator"), NtfsSecurityReports.StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
 
                 Case Is = "AddProfileShares"
@@ -327,12 +327,12 @@ ERR_HANDLER:
         Dim conn As Object
         conn = Nothing
         rs = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strSQL = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName() & "EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             conn = CreateObject("ADODB.Connection")
             rs = CreateObject("ADODB.Recordset")
             If NtfsSecurityReports.ReportHelpers.OpenConnection(conn, strDBName) Then
@@ -358,7 +358,7 @@ ERR_HANDLER:
             End If
             ' For the ADODB back end, the connection is closed even when opening it failed.
             NtfsSecurityReports.ReportHelpers.CloseConnection(conn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If NtfsSecurityReports.ReportHelpers.OpenDBConnectionEx(conn, strDBName) Then
                 If mGlob.OpenRecordsetEx(conn, rs, strSQL) Then
                     Do While Not rs.EOF

@@ -123,7 +123,7 @@ Friend Class CriteriaSettingsForm
 
             ' Only back-end values 0 and 1 open a connection. Any other value leaves vResult
             ' False, and no custom entries load.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 vCon = CreateObject("ADODB.Connection")
                 vRs = CreateObject("ADODB.Recordset")
                 vResult = ReportHelpers.OpenConnection(vCon, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
@@ -133,7 +133,7 @@ Friend Class CriteriaSettingsForm
                     ' in that case, but the connection is closed whenever it opened.
                     vIsRemote = ReportHelpers.OpenRecordSet(vRs, vSQL, vCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 vResult = ReportHelpers.OpenDBConnectionEx(vCon, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 vResName = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If vResult Then
@@ -154,16 +154,16 @@ Friend Class CriteriaSettingsForm
                         vRs.MoveNext()
                     Loop
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(vRs)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         Call ReportHelpers.CloseRecordsetEx(vRs)
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(vCon)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Call ReportHelpers.CloseDBConnectionEx(vCon)
                 End If
 

@@ -144,7 +144,7 @@ Partial Friend Class EnterpriseSelectionForm
                 '*******************************************************************************************************************
                 'Release the reference
                 '*******************************************************************************************************************
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRs)
@@ -273,7 +273,7 @@ ErrHandler:
             ' Rows are matched on TaskName alone, so hosts stored under any enum object type for
             ' the task are restored.
             strSQL = "Select * from [" & ADConnectionManager.GetSQLTablesName & strTableResourceName & "tblHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRs = CreateObject("ADODB.Recordset")
                 blnRsOpen = ReportHelpers.OpenRecordSet(objRs, strSQL, objConn, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
             Else
@@ -326,7 +326,7 @@ ErrHandler:
                 '*******************************************************************************************************************
                 'Release the reference
                 '*******************************************************************************************************************
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(objRs, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(objRs)

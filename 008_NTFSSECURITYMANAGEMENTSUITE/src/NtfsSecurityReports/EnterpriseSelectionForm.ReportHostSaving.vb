@@ -31,10 +31,10 @@ Partial Friend Class EnterpriseSelectionForm
         ' Only setups 0 and 1 are handled; any other BackEndDatabase value leaves blnOpen False
         ' and nothing is written. Setup 1 also needs the table prefix that is put into every table
         ' name.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnHostsList = CreateObject("ADODB.Connection")
             blnOpen = ReportHelpers.OpenConnection(cnHostsList, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOpen = ReportHelpers.OpenDBConnectionEx(cnHostsList, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableListPrefix = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -47,14 +47,14 @@ Partial Friend Class EnterpriseSelectionForm
                     ' Clearing this report's rows for the object type first turns the save into a
                     ' replace: saving twice leaves one row per host, not two.
                     cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rsHostsList = CreateObject("ADODB.Recordset")
                         ' The 1=2 filter opens an empty recordset that carries only the table's
                         ' columns, so AddNew can append rows without reading any existing ones.
                         blnCreate = ReportHelpers.OpenRecordSet(rsHostsList, "Select * from tblHostsListForObjectEnum where 1=2", cnHostsList, _
                                                                                 ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
 
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         blnCreate = mGlob.OpenRecordsetEx(cnHostsList, rsHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where 1=2")
                     End If
 
@@ -78,7 +78,7 @@ Partial Friend Class EnterpriseSelectionForm
                             rsHostsList.Update()
                         End With
                     Next
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rsHostsList, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rsHostsList)
@@ -86,7 +86,7 @@ Partial Friend Class EnterpriseSelectionForm
                 End If
             Next
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnHostsList)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnHostsList)
@@ -112,10 +112,10 @@ Partial Friend Class EnterpriseSelectionForm
         Dim strHostName As String
         Dim strReportName As String
         Dim strTableListPrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnHostsList = CreateObject("ADODB.Connection")
             blnOpen = ReportHelpers.OpenConnection(cnHostsList, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOpen = ReportHelpers.OpenDBConnectionEx(cnHostsList, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             strTableListPrefix = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
         End If
@@ -128,11 +128,11 @@ Partial Friend Class EnterpriseSelectionForm
 
                     cnHostsList.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where [Report Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strReportName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         rsHostsList = CreateObject("ADODB.Recordset")
                         blnCreate = ReportHelpers.OpenRecordSet(rsHostsList, "Select * from tblHostsListForObjectEnum where 1=2", cnHostsList, _
                                                                                 ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                         blnCreate = mGlob.OpenRecordsetEx(cnHostsList, rsHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where 1=2")
 
@@ -153,7 +153,7 @@ Partial Friend Class EnterpriseSelectionForm
                             rsHostsList.Update()
                         Next
 
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(rsHostsList, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(rsHostsList)
@@ -162,7 +162,7 @@ Partial Friend Class EnterpriseSelectionForm
                 Next
 
             End With
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnHostsList)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnHostsList)
@@ -236,7 +236,7 @@ L1:
         blnOpen = False
         blnCreate = False
         Dim strTableListPrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnHostsList = CreateObject("ADODB.Connection")
 
             ' gobjReportInfo must be set before this runs; every branch reads IsSearchReport.
@@ -246,7 +246,7 @@ L1:
                 blnOpen = ReportHelpers.OpenConnection(cnHostsList, StartupModule.GObj_DataHandler.DbName("Power Search"))
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If gobjReportInfo.IsSearchReport = False Then
                 blnOpen = ReportHelpers.OpenDBConnectionEx(cnHostsList, StartupModule.GObj_DataHandler.SingleSQLDbName("Reports"))
                 strTableListPrefix = StartupModule.GObj_DataHandler.GetTableResName("Reports")
@@ -269,11 +269,11 @@ L1:
                                                & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(strObjectType), , adExecuteNoRecords)
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsHostsList = CreateObject("ADODB.Recordset")
                 blnCreate = ReportHelpers.OpenRecordSet(rsHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where 1=2", cnHostsList, _
                                                             ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnCreate = mGlob.OpenRecordsetEx(cnHostsList, rsHostsList, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strTableListPrefix & "tblHostsListForObjectEnum] where 1=2")
 
             End If
@@ -298,14 +298,14 @@ L1:
                         End With
                     Next
                 End With
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rsHostsList, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rsHostsList)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnHostsList)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnHostsList)

@@ -332,14 +332,14 @@ L1:
             Dim bRs3 As Boolean = False
             Dim resName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bConnection = CreateObject("ADODB.Connection")
                 mConnectionOpen = OpenConnection(bConnection, GObj_DataHandler.DbName("TempScheduleInfo"))
                 If mConnectionOpen Then
                     bRecordset = CreateObject("ADODB.Recordset")
                     bRs3 = OpenRecordSet(bRecordset, "Select * from tblDomainSummaryHostsList where 1=2", bConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mConnectionOpen = OpenDBConnectionEx(bConnection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 resName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If mConnectionOpen Then
@@ -361,14 +361,14 @@ L1:
                         hostNames.Remove(1)
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(bRecordset, True)
                     Else
                         CloseRecordsetEx(bRecordset)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(bConnection)
                 Else
                     CloseDBConnectionEx(bConnection)
@@ -387,14 +387,14 @@ L1:
             Dim bRs3 As Boolean = False
             Dim resName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 bConnection = CreateObject("ADODB.Connection")
                 mConnectionOpen = OpenConnection(bConnection, GObj_DataHandler.DbName("TempScheduleInfo"))
                 If mConnectionOpen Then
                     bRecordset = CreateObject("ADODB.Recordset")
                     bRs3 = OpenRecordSet(bRecordset, "Select * from tblDomainSummaryHostsList where 1=2", bConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mConnectionOpen = OpenDBConnectionEx(bConnection, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
                 resName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
                 If mConnectionOpen Then
@@ -414,14 +414,14 @@ L1:
                         hostNames.RemoveAt(0)
                     End While
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(bRecordset, True)
                     Else
                         CloseRecordsetEx(bRecordset)
                     End If
 
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(bConnection)
                 Else
                     CloseDBConnectionEx(bConnection)

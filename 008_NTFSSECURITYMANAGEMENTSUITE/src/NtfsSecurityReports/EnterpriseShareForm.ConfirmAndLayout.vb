@@ -130,9 +130,9 @@ AddReportNode:
                                 ' BackEndDatabase picks the apply routine. For any value other
                                 ' than 0 or 1, nothing is applied and the dialog still closes with
                                 ' OK.
-                                If (ADConnectionManager.BackEndDatabase = 0) Then
+                                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                                     ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, profileName, profileType)
-                                ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+                                ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                                     ApplyScanProfileToSelectedReports2(tvwApplyToReports, _hostInputOption, profileName, profileType)
                                 End If
 
@@ -156,9 +156,9 @@ AddReportNode:
                                         Exit Sub
                                     End If
 
-                                    If (ADConnectionManager.BackEndDatabase = 0) Then
+                                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                                         ApplyScanProfileToSelectedReports(tvwApplyToReports, _hostInputOption, profileName, profileType)
-                                    ElseIf (ADConnectionManager.BackEndDatabase = 1) Then
+                                    ElseIf (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                                         ApplyScanProfileToSelectedReports2(tvwApplyToReports, _hostInputOption, profileName, profileType)
                                     End If
 

@@ -57,7 +57,7 @@ Partial Friend Class frmEnterpriseWithShares
 
         ' BackEndDatabase 0 is the file database opened through ADO. Other values use the SQL
         ' Server path, which also supplies the table name part used in the queries.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnObject = VB.CreateObject("ADODB.Connection") : bResultCL = ReportHelpers.OpenConnection(cnObject, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
             bResultCL = ReportHelpers.OpenDBConnectionEx(cnObject, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")) : sDBTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -69,7 +69,7 @@ Partial Friend Class frmEnterpriseWithShares
             ' GetSQLTablesName() result followed by "tblSchedules".
             sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(scheduleName)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsObject = VB.CreateObject("ADODB.Recordset") : bResultOfRS = ReportHelpers.OpenRecordSet(rsObject, sSQLString, cnObject, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
             Else
                 bResultOfRS = mGlob.OpenRecordsetEx(cnObject, rsObject, sSQLString)
@@ -90,7 +90,7 @@ Partial Friend Class frmEnterpriseWithShares
 
                                 Case Else
 
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         rsObjectToSummaryDomainHosts = VB.CreateObject("ADODB.Recordset")
                                         bResultOfRSM = ReportHelpers.OpenRecordSet(rsObjectToSummaryDomainHosts, "Select [Domain Name], [Host Name] from tblDomainSummaryHostsList where [Domain Name] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(rsObject("Src Name").value), cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
                                     Else
@@ -128,7 +128,7 @@ Partial Friend Class frmEnterpriseWithShares
                                             HandleNodeMouseClick(Me.tvwEnterprise, New System.Windows.Forms.TreeNodeMouseClickEventArgs(Me.tvwEnterprise.Nodes.Find(sNodeName, True)(0), System.Windows.Forms.MouseButtons.None, 0, 0, 0))
                                             rsObjectToSummaryDomainHosts.MoveNext()
                                         Loop
-                                        If ADConnectionManager.BackEndDatabase = 0 Then
+                                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                             ReportHelpers.CloseRecordset(rsObjectToSummaryDomainHosts, True)
                                         Else
                                             ReportHelpers.CloseRecordsetEx(rsObjectToSummaryDomainHosts)
@@ -147,13 +147,13 @@ Partial Friend Class frmEnterpriseWithShares
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rsObject, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rsObject)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnObject)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnObject)
@@ -204,7 +204,7 @@ Partial Friend Class frmEnterpriseWithShares
 
         LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnObject = VB.CreateObject("ADODB.Connection") : bResultCL = ReportHelpers.OpenConnection(cnObject, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
             bResultCL = ReportHelpers.OpenDBConnectionEx(cnObject, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")) : sDBTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
@@ -214,7 +214,7 @@ Partial Friend Class frmEnterpriseWithShares
 
             sSQLString = "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblSchedules] where [STab] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(scheduleName)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rsObject = VB.CreateObject("ADODB.Recordset") : bResultOfRS = ReportHelpers.OpenRecordSet(rsObject, sSQLString, cnObject, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
             Else
                 bResultOfRS = mGlob.OpenRecordsetEx(cnObject, rsObject, sSQLString)
@@ -247,14 +247,14 @@ Partial Friend Class frmEnterpriseWithShares
 
                 ' The recordset and the connection are closed with the helper that matches the
                 ' backend that opened them.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(rsObject, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(rsObject)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnObject)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnObject)
@@ -298,10 +298,10 @@ Partial Friend Class frmEnterpriseWithShares
 
         ' Only BackEndDatabase 0 or 1 opens a connection. Any other value leaves bResultCL False
         ' and nothing is saved.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             cnObject = VB.CreateObject("ADODB.Connection") : bResultCL = ReportHelpers.OpenConnection(cnObject, GObj_DataHandler.DbName("TempScheduleInfo"))
         Else
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 bResultCL = ReportHelpers.OpenDBConnectionEx(cnObject, GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")) : sDBTableName = GObj_DataHandler.GetTableResName("TempScheduleInfo")
             End If
         End If
@@ -315,12 +315,12 @@ Partial Friend Class frmEnterpriseWithShares
                 ' again, so saving twice leaves no duplicates. Option 128 is adExecuteNoRecords.
                 cnObject.Execute("Delete from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblHostsListForObjectEnum] where [Report Name] = " & Quotes(sFolderName) & " and [Enum Object Type] = " & Quotes(enumObjectType), , adExecuteNoRecords)
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' "where 1=2" returns no rows but still gives the table's columns, so the
                     ' recordset is used only to add new rows.
                     rsObject = VB.CreateObject("ADODB.Recordset") : bResultOfRS = ReportHelpers.OpenRecordSet(rsObject, "Select * from tblHostsListForObjectEnum where 1=2", cnObject, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         bResultOfRS = mGlob.OpenRecordsetEx(cnObject, rsObject, "Select * from [" & ADConnectionManager.GetSQLTablesName() & sDBTableName & "tblHostsListForObjectEnum] where 1=2")
                     End If
                 End If
@@ -340,7 +340,7 @@ Partial Friend Class frmEnterpriseWithShares
                         rsObject.Update()
                     Next
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(rsObject, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(rsObject)
@@ -350,7 +350,7 @@ Partial Friend Class frmEnterpriseWithShares
 
             ' The connection is closed before the input option is saved, because that call does
             ' not take cnObject.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(cnObject)
             Else
                 ReportHelpers.CloseDBConnectionEx(cnObject)

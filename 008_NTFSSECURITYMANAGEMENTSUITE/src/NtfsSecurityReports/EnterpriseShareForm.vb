@@ -308,14 +308,14 @@ L1:
         isConnected = False
         Dim isRecordsetOpen As Boolean = False
         Dim tablePrefix As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             connection = CreateObject("ADODB.Connection")
             isConnected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"))
             If isConnected Then
                 recordset = CreateObject("ADODB.Recordset")
                 isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblDomainSummaryHostsList where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             isConnected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo"))
             tablePrefix = StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo")
             If isConnected Then
@@ -337,13 +337,13 @@ L1:
                 Loop
                 ' Each backend's recordset and connection are closed by the helper matching the
                 ' one that opened them.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(recordset, True)
                 Else
                     ReportHelpers.CloseRecordsetEx(recordset)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ReportHelpers.CloseConnection(connection)
             Else
                 ReportHelpers.CloseDBConnectionEx(connection)

@@ -62,7 +62,7 @@ Friend Class FilterForm
 
         If InStr(cbOperator.Text, "Null") = 0 Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Select Case GetItemData(cbField, cbField.SelectedIndex)
 
                     Case 202
@@ -73,7 +73,7 @@ Friend Class FilterForm
                         sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
                 End Select
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 Select Case GetItemData(cbField, cbField.SelectedIndex)
                     Case 200
                         sCondition = sCondition & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(cbValues.Text)
@@ -175,7 +175,7 @@ Friend Class FilterForm
 
         LockWindowUpdate(Me.Handle.ToInt32)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mCon = CreateObject("ADODB.Connection")
             mRs = CreateObject("ADODB.Recordset")
         End If
@@ -417,13 +417,13 @@ ErrorHandler:
         Dim bPid As Boolean = False
         Dim tabresname As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                 mCon2 = CreateObject("ADODB.Connection")
                 mRs2 = CreateObject("ADODB.RecordSet")
                 bRetVal = ReportHelpers.OpenConnection(mCon2, GObj_DataHandler.DbName("Filter"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 tabresname = GObj_DataHandler.GetTableResName("Filter")
                 bRetVal = ReportHelpers.OpenDBConnectionEx(mCon2, GObj_DataHandler.SingleSQLDbName("Filter"))
             End If
@@ -434,9 +434,9 @@ ErrorHandler:
                 sQuery = sQuery & IIf(Len(mStrDNSDom) = 0, "", " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom))
                 sQuery = sQuery & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno"
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bPid = ReportHelpers.OpenRecordSet(mRs2, sQuery, mCon2, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bPid = OpenRecordsetEx(mCon2, mRs2, sQuery)
                 End If
                 If bPid Then
@@ -450,13 +450,13 @@ ErrorHandler:
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseRecordset(mRs2, True)
                 Else
                     Call ReportHelpers.CloseRecordsetEx(mRs2)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call ReportHelpers.CloseConnection(mCon2)
             Else
                 Call ReportHelpers.CloseDBConnectionEx(mCon2)
@@ -487,11 +487,11 @@ ErrorHandler:
             For Each sCollection In mcolQuery
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     mCon2 = CreateObject("ADODB.Connection")
                     mRs2 = CreateObject("ADODB.RecordSet")
                     bRetVal = ReportHelpers.OpenConnection(mCon2, GObj_DataHandler.DbName("."))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bRetVal = ReportHelpers.OpenDBConnectionEx(mCon2, GObj_DataHandler.SingleSQLDbName("."))
 
                 End If
@@ -499,10 +499,10 @@ ErrorHandler:
                 If bRetVal Then
 
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         bPid = ReportHelpers.OpenRecordSet(mRs2, sCollection, mCon2, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
 
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         bPid = OpenRecordsetEx(mCon2, mRs2, sCollection)
 
                     End If
@@ -515,7 +515,7 @@ ErrorHandler:
                             End If
 
 
-                            If ADConnectionManager.BackEndDatabase = 0 Then
+                            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                 If (mRs2.Fields(i).Type <> 201) Or (mRs2.Fields(i).Type <> 203) Then
                                     If Not mRs2.Fields(i).Name = "Expr1000" Then
                                         cbField.Items.Add("[" & mRs2.Fields(i).Name & "]")
@@ -523,7 +523,7 @@ ErrorHandler:
                                     End If
                                 End If
 
-                            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                                 If mRs2.Fields(i).Type <> 201 Then
                                     cbField.Items.Add("[" & mRs2.Fields(i).Name & "]")
                                     SetItemData(cbField, cbField.Items.Count - 1, mRs2.Fields(i).Type)
@@ -532,7 +532,7 @@ ErrorHandler:
                         Next i
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         Call ReportHelpers.CloseRecordset(mRs2, True)
                     Else
                         Call ReportHelpers.CloseRecordsetEx(mRs2)
@@ -540,7 +540,7 @@ ErrorHandler:
                 End If
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call ReportHelpers.CloseConnection(mCon2)
                 Else
                     Call ReportHelpers.CloseDBConnectionEx(mCon2)
@@ -587,9 +587,9 @@ ErrorHandler:
 
 
             For Each sCollection In mcolQuery
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.OpenConnection(mCon, GObj_DataHandler.DbName("."))
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ReportHelpers.OpenDBConnectionEx(mCon, GObj_DataHandler.SingleSQLDbName("."))
                 End If
 
@@ -645,9 +645,9 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.OpenRecordSet(mRs, sQuery, mCon, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     OpenRecordsetEx(mCon, mRs, sQuery)
                 End If
 
@@ -664,7 +664,7 @@ ErrorHandler:
 
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseRecordset(mRs, False)
                 Else
                     ReportHelpers.CloseRecordsetEx(mRs)
@@ -721,11 +721,11 @@ ErrorHandler:
         Dim I As Short
         Dim tableresname As String = String.Empty
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             '----Delete Old Condition from the database
             Call ReportHelpers.OpenConnection(mCon, GObj_DataHandler.DbName("Filter"))
             Call ReportHelpers.OpenRecordSet(mRs, "Select * from tblFilter Where RLevel=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrLevel) & " And STab=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrTab) & " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno", mCon, ReportHelpers.CursorTypes.adOpenDynamic, ReportHelpers.LockTypes.adLockPessimistic)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.OpenDBConnectionEx(mCon, GObj_DataHandler.SingleSQLDbName("Filter")) Then
                 tableresname = GObj_DataHandler.GetTableResName("Filter")
                 OpenRecordsetEx(mCon, mRs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & tableresname & "tblFilter] Where RLevel=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrLevel) & " And STab=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrTab) & " And [Domain Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrDNSDom) & IIf(Len(mStrHost) = 0, "", " And [Host Name]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(mStrHost)) & " Order By Sno")
@@ -748,7 +748,7 @@ ErrorHandler:
             mRs.Update()
 
         Next
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Call ReportHelpers.CloseRecordset(mRs, False)
         Else
             Call ReportHelpers.CloseRecordsetEx(mRs)

@@ -182,10 +182,10 @@ Partial Friend Class MainForm
         Try
             ' A value of 0 runs CheckDb and 1 runs the SQL table check; any other BackEndDatabase
             ' value runs neither. Both checks run before the evaluation check and the wizard.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 StartupModule.GObj_DataHandler.CheckDb("ViewReport")
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 StartupModule.GObj_DataHandler.CheckSQLDBTables("ViewReport")
             End If

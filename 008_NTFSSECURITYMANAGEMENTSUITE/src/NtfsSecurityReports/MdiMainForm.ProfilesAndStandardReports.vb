@@ -144,20 +144,20 @@ Partial Friend Class MainForm
 		lngCheckRecords = 0
 		
 		' Only 0 and 1 open a connection; any other value opens nothing and returns False.
-		If ADConnectionManager.BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			ADOConnection = CreateObject("ADODB.Connection")
 			blnOpenCon = OpenConnection(ADOConnection, GObj_DataHandler.DbName("ViewReport"))
-		ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+		ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 			blnOpenCon = OpenDBConnectionEx(ADOConnection, GObj_DataHandler.SingleSQLDbName("ViewReport"))
 			strTableResName = GObj_DataHandler.GetTableResName("ViewReport")
 		End If
 		
 		If blnOpenCon Then
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				ADORecordset = CreateObject("ADODB.Recordset")
 				strQuery = "Select * from [tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
 				blnOpenRecordset = OpenRecordSet(ADORecordset, strQuery, ADOConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockReadOnly)
-			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				' The table name gets the resource prefix from GetTableResName before
 				' tblViewReport.
 				strQuery = "Select * from [" & strTableResName & "tblViewReport] Where TaskName like '<Copy Permissions>%' ORDER BY Date"
@@ -176,7 +176,7 @@ Partial Friend Class MainForm
 				End While
 				Return True
 			Else
-				If ADConnectionManager.BackEndDatabase = 0 Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 					Call CloseRecordset(ADORecordset, True)
 				Else
 					Call CloseRecordsetEx(ADORecordset)
@@ -184,7 +184,7 @@ Partial Friend Class MainForm
 			End If
 		End If
 		
-		If ADConnectionManager.BackEndDatabase = 0 Then
+		If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 			Call CloseConnection(ADOConnection)
 		Else
 			Call CloseDBConnectionEx(ADOConnection)

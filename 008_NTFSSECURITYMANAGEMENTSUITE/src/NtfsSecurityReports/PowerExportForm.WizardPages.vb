@@ -125,9 +125,9 @@ Namespace NtfsSecurityReports
                         Dim blnCreateSchema As Boolean = False
                         ' 0 selects the Access file and 1 selects SQL Server. Any other value
                         ' leaves the database type empty and the schema flag False.
-                        If ADConnectionManager.BackEndDatabase = 0 Then
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             strDatabase = "MDB"
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                             strDatabase = "SQL"
                             ' A schema is only requested when all SQL data sits in a single
                             ' database.
@@ -177,7 +177,7 @@ Namespace NtfsSecurityReports
                                 ' IIf evaluates both branches, so DbName and SingleSQLDbName are
                                 ' both called whichever back end is active. Only the chosen result
                                 ' is used.
-                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
                                 fraUserListSelection.Visible = True
                                 fraUserListSelection.BringToFront()
@@ -219,7 +219,7 @@ Namespace NtfsSecurityReports
 
                                 fraReports.Visible = False
                                 fraServerSelForShareList.Visible = False
-                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                                If gTaskSettings.Mode = "Edit" Then LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
 
                                 fraUserListSelection.Visible = True
@@ -295,12 +295,12 @@ Namespace NtfsSecurityReports
                                 ' Writes the selected accounts and the report options to the
                                 ' temporary schedule tables before the summary is built from them.
                                 LoadSelectedAccountsForTask(grdFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
-                                                , IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                                                , IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
-                                SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
+                                SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
                                                                   GObj_DataHandler.GetTableResName("TempScheduleInfo"), IncludeUptoNlevel, IncludeonNlevel, IncludeafterNlevel, _
                                                                   IncludeLeafNodes, Subfolderlevel, IncludeSuffix, _selectedAccounts)
-                                SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, _
+                                SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, _
                                                                        GObj_DataHandler.GetTableResName("TempScheduleInfo"), False, False, "N", "N", ValidationMailServer _
                                                                          , ValidationMailSubject, ValidationMailBody, ValidationFromAddress, ValidationToAddress, False, SelectedErrors, SelectedPermissions, SelectedAccountcategory _
                                                                          , False, ShareCheckBox.Checked, "", "", chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, False, False, _
@@ -315,16 +315,16 @@ Namespace NtfsSecurityReports
                             ' Same saves as step 5 of the other reports, plus the NTFS permission
                             ' options, for the reports with the extra selection panel.
                             LoadSelectedAccountsForTask(grdFolders, tvwReports.SelectedNode.Name, Trim(TxtTaskName.Text), _selectedAccounts _
-                           , IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                           , IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"))
 
                             ReportHelpers.SaveReportDisplayOptions(Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
-                                                       IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"), IIf(chkHideIdenticalPermissions.Checked = True, True, False))
+                                                       IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), GObj_DataHandler.GetTableResName("TempScheduleInfo"), IIf(chkHideIdenticalPermissions.Checked = True, True, False))
 
-                            SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
+                            SaveFolderLevelOptionsForSecurityVulnerabilities(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, _
                                                      GObj_DataHandler.GetTableResName("TempScheduleInfo"), IncludeUptoNlevel, IncludeonNlevel, IncludeafterNlevel, _
                                                      IncludeLeafNodes, Subfolderlevel, IncludeSuffix, _selectedAccounts)
 
-                            SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, _
+                            SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("TempScheduleInfo"), GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), tvwReports.SelectedNode.Name, chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked, _
                                                                                 GObj_DataHandler.GetTableResName("TempScheduleInfo"), False, False, "N", "N", ValidationMailServer _
                                                                          , ValidationMailSubject, ValidationMailBody, ValidationFromAddress, ValidationToAddress, False, SelectedErrors, SelectedPermissions, SelectedAccountcategory _
                                                                          , False, ShareCheckBox.Checked, "", "", chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, False, False, _
@@ -369,10 +369,10 @@ Namespace NtfsSecurityReports
             Dim blnOpenConnection As Boolean = False
             Dim strTableName As String = String.Empty
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjRecordSet = CreateObject("ADODB.Connection")
                 blnOpenConnection = OpenConnection(ObjRecordSet, GObj_DataHandler.DbName("Schedule"))
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnOpenConnection = OpenDBConnectionEx(ObjRecordSet, GObj_DataHandler.SingleSQLDbName("Schedule"))
                 strTableName = GObj_DataHandler.GetTableResName("Schedule")
             End If
@@ -394,7 +394,7 @@ Namespace NtfsSecurityReports
                 Call objCommand.Execute(, , adExecuteNoRecords)
 
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(ObjRecordSet)
                 Else
                     CloseDBConnectionEx(ObjRecordSet)
@@ -403,7 +403,7 @@ Namespace NtfsSecurityReports
 
 ' Runs after both success and error, so the connection is closed here even when the insert failed.
 CleanUp:
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ObjRecordSet)
             Else
                 CloseDBConnectionEx(ObjRecordSet)

@@ -23,7 +23,7 @@ Partial Module ReportHelpers
                 str_DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cn = CreateObject("ADODB.Connection")
                 rs = CreateObject("ADODB.Recordset")
                 bFlag = OpenConnection(cn, CurrentPath("NTFSSAMain.lst", True))
@@ -32,7 +32,7 @@ Partial Module ReportHelpers
             End If
 
             If bFlag Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Doubling single quotes keeps a domain name such as a'b inside the SQL
                     ' literal, giving 'a''b'.
                     bState = OpenRecordSet(rs, "Select * from tblADServers where [Domain Name]='" & Replace(str_DomainName, "'", "''") & "' and [Server Type]='Member'", cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -65,7 +65,7 @@ Partial Module ReportHelpers
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rs, True)
                 Else
                     CloseRecordsetEx(rs)
@@ -73,7 +73,7 @@ Partial Module ReportHelpers
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(cn)
             Else
                 CloseDBConnectionEx(cn)
@@ -99,25 +99,25 @@ Partial Module ReportHelpers
         Dim rs As Object = Nothing
         Dim bState As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Cn = CreateObject("ADODB.Connection")
                 ' Earlier rows for this task are deleted before the insert, so saving replaces the
                 ' previous selection instead of adding to it.
                 DeleteTableRows("tblAccountEnumerationInfo", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bFlag = OpenConnection(Cn, strDBName)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The SQL Server table name is the table prefix, then strResName, then
                 ' tblAccountEnumerationInfo.
                 ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & strResName & "tblAccountEnumerationInfo]", strDBName, "[TaskName] = " & Quotes(strTaskName))
                 bFlag = OpenDBConnectionEx(Cn, strDBName)
             End If
             If bFlag = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     ' The 1=2 filter returns no rows; the recordset is opened only to get the
                     ' table's columns for AddNew.
                     bState = OpenRecordSet(rs, "Select * from [tblAccountEnumerationInfo] where 1=2", Cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     bState = mGlob.OpenRecordsetEx(Cn, rs, "Select * from [" & ADConnectionManager.GetSQLTablesName() & strResName & "tblAccountEnumerationInfo] where 1=2")
                 End If
                 If bState Then
@@ -129,13 +129,13 @@ Partial Module ReportHelpers
                     rs("WkServerName").Value = strWkServerName
                     rs("WkDomainName").Value = strWkDomainName
                     rs.Update()
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CloseConnection(Cn)
                 Else
@@ -161,7 +161,7 @@ Partial Module ReportHelpers
         Dim bState As Boolean = False
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Cn = CreateObject("ADODB.Connection")
                 bFlag = OpenConnection(Cn, GObj_DataHandler.DbName(POWER_SEARCH))
             Else
@@ -169,7 +169,7 @@ Partial Module ReportHelpers
             End If
 
             If bFlag = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rs = CreateObject("ADODB.Recordset")
                     bState = OpenRecordSet(rs, "Select * from [tblAccountEnumerationInfo] where [TaskName]=" & Quotes(strTaskName), Cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -193,13 +193,13 @@ Partial Module ReportHelpers
                             rs.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rs, True)
                     Else
                         CloseRecordsetEx(rs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(Cn)
                 Else
                     CloseDBConnectionEx(Cn)
@@ -223,7 +223,7 @@ Partial Module ReportHelpers
         Dim strErrSource As String = String.Empty
         Dim lErrNumber As Integer
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 m_Cn = CreateObject("ADODB.Connection")
                 m_rs = CreateObject("ADODB.Recordset")
                 m_Cn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Astr_DbName)
@@ -232,9 +232,9 @@ Partial Module ReportHelpers
             End If
             ' A nonzero ADO State means the object is open.
             If m_Cn.State Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     m_rs.Open(strQuery, m_Cn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     mGlob.OpenRecordsetEx(m_Cn, m_rs, strQuery)
                 End If
                 If m_rs.State Then

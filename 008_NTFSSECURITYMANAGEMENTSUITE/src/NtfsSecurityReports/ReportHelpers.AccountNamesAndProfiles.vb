@@ -348,14 +348,14 @@ Partial Module ReportHelpers
         Dim strCondition As String = String.Empty
         Dim strDBName As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strDBName = CurrentPath(ENTERPRISE_USER_PROFILE_DATABASE, True)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strDBName = GetSQLDBName()
             End If
             strCondition = "[Profile Name]=" & Quotes(ProfileName)
             'check whether the record count is not zero
-            If GetRecordCount(IIf(ADConnectionManager.BackEndDatabase = 0, "[tblUserSavedProfiles]", "[" & GetSQLTablesName() & "SCPRUSERtblUserSavedProfiles]"), strDBName, strCondition) > 0 Then
+            If GetRecordCount(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, "[tblUserSavedProfiles]", "[" & GetSQLTablesName() & "SCPRUSERtblUserSavedProfiles]"), strDBName, strCondition) > 0 Then
                 blnExists = True
             Else
                 blnExists = False
@@ -382,11 +382,11 @@ Partial Module ReportHelpers
         Dim blnResult1 As Boolean = False
         Dim intRetn As Integer = 0
         On Error GoTo ErrSaveSelection 'when an error occurs, it goes to the error handler
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objCon = CreateObject("ADODB.Connection")
             objRs = CreateObject("ADODB.RecordSet")
             blnResult = OpenConnection(objCon, strDatabase)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnResult = OpenDBConnectionEx(objCon, strDatabase)
         End If
         'check whether 'Open Connection' returns true
@@ -400,7 +400,7 @@ Partial Module ReportHelpers
                         'get the total records from the record set
                         intRetn = CInt(objRs("Field1").Value)
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         blnResult1 = True
                         CloseRecordset(objRs, blnResult1)
                     Else
@@ -408,7 +408,7 @@ Partial Module ReportHelpers
                     End If
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objCon) 'close the DbConnection object
             Else
                 CloseDBConnectionEx(objCon)
@@ -417,14 +417,14 @@ Partial Module ReportHelpers
 ExitHandler: '
         GetRecordCount = intRetn
         If Not objCon Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objCon) 'close the DbConnection object
             Else
                 CloseDBConnectionEx(objCon)
             End If
         End If
         If Not objCon Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 blnResult1 = True
                 CloseRecordset(objRs, blnResult1)
             Else

@@ -8,7 +8,7 @@ Partial Module ReportHelpers
         Try
             ' A value of 0 opens a local ADODB connection here; any other value uses the SQL
             ' Server path, where the table name carries a prefix.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
                     ' Only an existing row is changed; if no ActionPaneAlertMSG row exists the
@@ -33,7 +33,7 @@ Partial Module ReportHelpers
             ' Close runs again here after the success path already closed, and with objConnection
             ' still Nothing if creation or opening failed, so both close helpers must accept a
             ' closed or Nothing connection.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -44,7 +44,7 @@ Partial Module ReportHelpers
         Dim objConnection As Object = Nothing
         Dim objSQLCmd As Object
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
                     objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnShowActionPaneSetting = True, "Y", "N") & "' WHERE [Property Name] = 'ShowActionPane'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
@@ -60,7 +60,7 @@ Partial Module ReportHelpers
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "SetShowActionPaneSetting")
         Finally
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -71,7 +71,7 @@ Partial Module ReportHelpers
         Dim objConnection As Object = Nothing
         Dim objSQLCmd As Object
         Try
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 If OpenConnection(objConnection, GObj_DataHandler.DbName("Filter")) Then
                     objConnection.Execute("Update tblCustomPropertySettings set [Property Value] = '" & IIf(blnAutoHideModeSetting = True, "Y", "N") & "' WHERE [Property Name] = 'AutoHideMode'", , adExecuteNoRecords) 'ADCmdExecuteNoRecords
@@ -89,7 +89,7 @@ Partial Module ReportHelpers
         Catch ex As Exception
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "SetAutoHideModeSetting")
         Finally
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)

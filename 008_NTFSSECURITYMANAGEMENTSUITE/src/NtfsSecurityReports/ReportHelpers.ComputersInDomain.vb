@@ -38,9 +38,9 @@ Partial Module ReportHelpers
 			' The result is set to True before any database work, and the error handler does not
 			' change it.
 			GetComputersInDomain = True
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				AsSQLComputers = NTFS_MDB_COMPUTER_QUERY
-			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				AsSQLComputers = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
 			End If
 
@@ -49,14 +49,14 @@ Partial Module ReportHelpers
 			AsSQLComputers = AsSQLComputers & " where [Domain Name]='" & Replace(AComputerName, "'", "''") & "'"
 
 			' The domain scan below runs only when no stored row matches this domain.
-			AStatus = HasData(AsSQLComputers, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName()))
+			AStatus = HasData(AsSQLComputers, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName()))
 			If AStatus = False Then
 				ARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
 				With ARKInfo
 					.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-					If ADConnectionManager.BackEndDatabase = 0 Then
+					If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 						.IsMDB = True
-					ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+					ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 						.IsMDB = False
 						' The "where 1=2" filter returns no rows but still opens a recordset with
 						' the table's columns, which the scan object receives as rsSQLConnct.
@@ -78,7 +78,7 @@ Partial Module ReportHelpers
 				End With
 				' The scan's SQL recordset and connection are closed here, before the reading
 				' connection is opened below.
-				If ADConnectionManager.BackEndDatabase = 1 Then
+				If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 					CloseRecordsetEx(ARsSQLConnect)
 					CloseDBConnectionEx(ASConnection)
 					ARsSQLConnect = Nothing
@@ -90,14 +90,14 @@ Partial Module ReportHelpers
 			Else
 			End If
 			ACnComputers = Nothing : ARsComputers = Nothing
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				ACnComputers = CreateObject("ADODB.Connection", "")
 				ARsComputers = CreateObject("ADODB.Recordset", "")
 				OpenConnection(ACnComputers, mGlob.CurrentPath("NTFSSAMain.lst", True))
 				' A forward-only, read-only cursor is enough because the rows are read once, in a
 				' single pass.
 				OpenRecordSet(ARsComputers, "Select * from tblServers where [Domain Name]='" & Replace(AComputerName, "'", "''") & "'", ACnComputers, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				If OpenDBConnectionEx(ACnComputers, ADConnectionManager.GetSQLDBName()) = True Then
 					mGlob.OpenRecordsetEx(ACnComputers, ARsComputers, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(AComputerName, "'", "''") & "'")
 				Else
@@ -310,10 +310,10 @@ Partial Module ReportHelpers
 ' Both the normal path and the error path reach this point, so the reading recordset and
 ' connection are closed on either path.
 Exit_Proc:
-			If ADConnectionManager.BackEndDatabase = 0 Then
+			If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 				CloseRecordset(ARsComputers, True)
 				CloseConnection(ACnComputers)
-			ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+			ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 				CloseRecordsetEx(ARsComputers)
 				CloseDBConnectionEx(ACnComputers)
 				If ARsSQLConnect Is Nothing = False Then CloseRecordsetEx(ARsSQLConnect)

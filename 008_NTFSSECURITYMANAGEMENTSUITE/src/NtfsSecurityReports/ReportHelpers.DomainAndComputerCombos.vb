@@ -109,26 +109,26 @@ Partial Module ReportHelpers
     ' A forced refresh empties both the domain and server tables, so HasData below finds no
     ' domains and the directory is queried again.
     If ABForced Then
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         Call DeleteTableRows("tblDomains", NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), "")
         Call DeleteTableRows("tblServers", NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), "")
         SQLFilter = NTFS_MDB_DOMAIN_QUERY
-      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName, "")
         ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName, "")
         SQLFilter = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
       End If
     Else
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         SQLFilter = NTFS_MDB_DOMAIN_QUERY
-      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         SQLFilter = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]"
       End If
     End If
 
     ' IIf is an ordinary function, so both GetSQLDBName and CurrentPath are evaluated whatever the
     ' back end. The directory is queried only when the domain table is empty.
-    If Not HasData(SQLFilter, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))) Then
+    If Not HasData(SQLFilter, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))) Then
 
       ' TreeLastRefreshed is stamped only for "greencomputer" callers and only when a refresh
       ' runs. FillComboWithDomains defaults to "computers", so by default it is left unchanged.
@@ -137,7 +137,7 @@ Partial Module ReportHelpers
       End If
       ARKInfoObj = CreateObject("NTFSSecSuiteSupport.ARKInfo")
       ARKInfoObj.ErrorLogFileName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         ARKInfoObj.IsMDB = True
       Else
         ARKInfoObj.IsMDB = False
@@ -152,7 +152,7 @@ Partial Module ReportHelpers
       End If
       ARKInfoObj.GetDomainList(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))
 
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         CloseRecordsetEx(RsADRecordSet)
         CloseDBConnectionEx(DBConnection)
         RsADRecordSet = Nothing
@@ -164,14 +164,14 @@ Partial Module ReportHelpers
     End If
 
     ' The domain table is read again whether or not it was just refreshed.
-    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       ConAD = CreateObject("ADODB.Connection")
       RsAD = CreateObject("ADODB.Recordset")
       ReturnData = OpenConnection(ConAD, StartupModule.GObj_DataHandler.DbName("DomainList"))
       If ReturnData = True Then
         bExecuteQuery = OpenRecordSet(RsAD, NTFS_MDB_DOMAIN_QUERY, ConAD, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
       End If
-    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       ReturnData = OpenDBConnectionEx(ConAD, StartupModule.GObj_DataHandler.SingleSQLDbName("DomainList"))
       If ReturnData = True Then
         bExecuteQuery = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ConAD, RsAD, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblDomains]")
@@ -191,7 +191,7 @@ Partial Module ReportHelpers
     End If
 
 L0:
-    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       CloseRecordset(RsAD, True)
       CloseConnection(ConAD)
     Else
@@ -230,7 +230,7 @@ L1:
       End If
 
       Dim strTablePrefix As String = String.Empty
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         strTablePrefix = "MainDB"
       End If
 
@@ -246,7 +246,7 @@ L1:
       Else
         ' With no binding options, only this domain's rows in tblADServers are deleted.
         ' strTablePrefix adds "MainDB" on the SQL back end only.
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
           Call DeleteTableRows("tblADServers", NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(strDomainMailingList))
         Else
           ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strTablePrefix & "tblADServers]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName, "[Domain Name]=" & Quotes(strDomainMailingList))
@@ -284,9 +284,9 @@ L1:
       ADDomain = AStr_DomainName
     End If
     GetComputersInDomainForCombo = True
-    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       SQLFilter = NTFS_MDB_COMPUTER_QUERY
-    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       SQLFilter = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
     End If
 
@@ -296,13 +296,13 @@ L1:
 
     ' Only this domain's rows are checked, so computers cached for another domain do not stop a
     ' lookup for this one.
-    If Not HasData(SQLFilter, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())) Then
+    If Not HasData(SQLFilter, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())) Then
 
       ARKInfoObj = CreateObject("NTFSSecSuiteSupport.ARKInfo")
       ARKInfoObj.ErrorLogFileName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
         ARKInfoObj.IsMDB = True
-      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         ARKInfoObj.IsMDB = False
         ' The filter 1=2 matches no rows, so the recordset opens empty but still carries the
         ' MainDBtblServers columns. If it cannot be opened, the function returns without filling
@@ -314,7 +314,7 @@ L1:
       End If
       ARKInfoObj.GetComputersInDomain(ADDomain, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
 
-      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+      If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
         CloseRecordsetEx(RsADRecordSet)
         CloseDBConnectionEx(DBConnection)
         RsADRecordSet = Nothing
@@ -322,12 +322,12 @@ L1:
       End If
       ARKInfoObj = Nothing
     End If
-    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       ConAD = CreateObject("ADODB.Connection")
       RsAD = CreateObject("ADODB.Recordset")
       OpenConnection(ConAD, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAMain.lst", True))
       OpenRecordSet(RsAD, "Select * from tblServers where [Domain Name]='" & Replace(ADDomain, "'", "''") & "'", ConAD, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
       If OpenDBConnectionEx(ConAD, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName) Then
         NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(ConAD, RsAD, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(ADDomain, "'", "''") & "'")
       End If
@@ -357,7 +357,7 @@ L1:
     End If
 
 L0:
-    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
       CloseRecordset(RsAD, True)
       CloseConnection(ConAD)
     Else

@@ -42,7 +42,7 @@ Partial Module ReportHelpers
  listFile = "NTFSSAMain.lst"
  ' IIf evaluates both branches, so CurrentPath and GetSQLDBName are both called whichever back end
  ' is active.
- If Not HasData(countQuery, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(listFile, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())) Then
+ If Not HasData(countQuery, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(listFile, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName())) Then
  arkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
  arkInfo.ErrorLogFileName = NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
  If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then

@@ -37,19 +37,19 @@ Partial Module ReportHelpers
             Str_DomainName = AStr_DomainName
         End If
         GetComputersInDomain_OnlyDC = True
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             Str_TemSQL = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             Str_TemSQL = "Select * from [" + ADConnectionManager.GetSQLTablesName + "MainDB" + "tblServers" & "]"
         End If
         ' Single quotes are doubled so the name cannot end the SQL literal early, e.g. O'Hara
         ' becomes O''Hara. Enumeration runs only when no stored row matches the domain.
-        If Not HasData(Str_TemSQL + " where [Domain Name]='" + Replace(Str_DomainName, "'", "''") + "'", IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)) Then
+        If Not HasData(Str_TemSQL + " where [Domain Name]='" + Replace(Str_DomainName, "'", "''") + "'", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName)) Then
             ObjADSearch = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             ObjADSearch.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjADSearch.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ObjADSearch.IsMDB = False
                 ' The condition 1=2 opens a recordset with the table's columns and no rows, which
                 ' is handed to the helper. If this fails, the function returns True and the tree
@@ -58,7 +58,7 @@ Partial Module ReportHelpers
                 ObjADSearch.rsSQLConnct = rsSQLConnect
             End If
             ObjADSearch.GetComputersInDomain(Str_DomainName, CurrentPath("NTFSSAMain.lst", True), 0)
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The recordset is closed before the connection that owns it.
                 CloseRecordsetEx(rsSQLConnect)
                 CloseDBConnectionEx(ObjConnectSQL)
@@ -66,12 +66,12 @@ Partial Module ReportHelpers
             ObjADSearch = Nothing
         End If
         'Adding Computers as Children of Each Domain
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objADConnect = CreateObject("ADODB.Connection")
             objADServersRS = CreateObject("ADODB.Recordset")
             OpenConnection(objADConnect, CurrentPath("NTFSSAMain.lst", True))
             OpenRecordSet(objADServersRS, "Select * from tblServers where [Domain Name]='" + Replace(Str_DomainName, "'", "''") + "' and [Server Type]='DC'", objADConnect, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(objADConnect, ADConnectionManager.GetSQLDBName) Then
                 OpenRecordsetEx(objADConnect, objADServersRS, "Select * from [" + ADConnectionManager.GetSQLTablesName + "MainDB" + "tblServers] where [Domain Name]='" & Replace(Str_DomainName, "'", "''") & "' and [Server Type]='DC'")
             End If
@@ -115,7 +115,7 @@ Partial Module ReportHelpers
             End If
         End If
 ' Cleanup runs on both paths, because the error handler resumes here.
-L0:     If ADConnectionManager.BackEndDatabase = 0 Then
+L0:     If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objADServersRS, True)
             CloseConnection(objADConnect)
         Else
@@ -153,7 +153,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
             Str_TableName = String.Empty
             ' Only the SQL Server table names carry the MainDB part. The Access table is plain
             ' tblADServers.
-            If ADConnectionManager.BackEndDatabase = 1 Then Str_TableName = "MainDB"
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then Str_TableName = "MainDB"
             If ADConnectionManager.GetBindingOptions(Str_DomainName, False, Nothing, True) Then
                 ' The fields are cleared first so that a previous domain's credentials are not
                 ' reused when none are stored for this one.
@@ -170,7 +170,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
                 ' Without binding options the stored rows for the domain are deleted.
                 ' AddNodes_OnlyDC then finds none and, in rooted mode, shows the error
                 ' placeholder.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     DeleteTableRows("tblADServers", CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" + Quotes(Str_DomainName))
                 Else
                     ZapSQLTable("[" + ADConnectionManager.GetSQLTablesName + Str_TableName + "tblADServers]", ADConnectionManager.GetSQLDBName(), "[Domain Name]=" + Quotes(Str_DomainName))
@@ -228,7 +228,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
                 Str_DomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ObjConnect = CreateObject("ADODB.Connection")
                 ObjReSet = CreateObject("ADODB.Recordset")
                 Result = OpenConnection(ObjConnect, CurrentPath("NTFSSAMain.lst", True))
@@ -238,7 +238,7 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
             ' If the connection fails, the tree is left unchanged, but the connection is still
             ' closed below.
             If Result Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ConnectionState = OpenRecordSet(ObjReSet, "Select * from tblADServers where [Domain Name]='" + Replace(Str_DomainName, "'", "''") + "' and [Server Type]='DC'", ObjConnect, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                 Else
                     ConnectionState = OpenRecordsetEx(ObjConnect, ObjReSet, "Select * from [" + ADConnectionManager.GetSQLTablesName + "MainDB" + "tblADServers] where [Domain Name]='" + Replace(Str_DomainName, "'", "''") + "' and [Server Type]='DC'")
@@ -278,20 +278,20 @@ L1:     WriteToLog(Err.Number, Err.Description, "mGlob", "GetComputersInDomain_O
                         End If
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(ObjReSet, True)
                 Else
                     CloseRecordsetEx(ObjReSet)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(ObjConnect)
             Else
                 CloseDBConnectionEx(ObjConnect)
             End If
         Catch Er As Exception
             WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyDC")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(ObjReSet, True)
                 CloseConnection(ObjConnect)
             Else

@@ -13,7 +13,7 @@ Short, ByVal strResName As String)
         Try
             blnIncludeSubFolderOption = False
             iSubFolderLevelOption = Nothing
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConn = CreateObject("ADODB.Connection")
                 objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & _
                              strDBFullPath)
@@ -31,7 +31,7 @@ Short, ByVal strResName As String)
                     End If
                     objConn.Close()
                 End If
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strQry = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & strResName & _
                 "tblSharedFoldersList] WHERE [Folder Path] = " & Quotes(varSharedFolder) & _
                 " AND [ReportID] = " & Quotes(strReportID)
@@ -47,7 +47,7 @@ Short, ByVal strResName As String)
                 End If
             End If
         Catch ex As Exception
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If objRs IsNot Nothing Then
                     If objRs.State Then
                         objRs.Close()
@@ -60,7 +60,7 @@ Short, ByVal strResName As String)
                 End If
                 objConn = Nothing
                 objRs = Nothing
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(objRs)
                 CloseDBConnectionEx(objConn)
             End If
@@ -118,7 +118,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
         ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         Dim strDBFullPath As String = Nothing
         Dim strSQLTableResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strDBFullPath = StartupModule.GObj_DataHandler.DbName("Comparison")
         Else
             strDBFullPath = StartupModule.GObj_DataHandler.SingleSQLDbName("Comparison")
@@ -127,7 +127,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
         Dim strTableName As String = "[" & ADConnectionManager.GetSQLTablesName & strSQLTableResName & _
         "tblReportHostInputSettings]"
         Dim strWhereClause As String = " WHERE [Report Name] = " & Quotes(strReportName)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             blnSuccess = OpenConnection(objConn, strDBFullPath)
         Else
@@ -136,7 +136,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
 
         Dim HostInputOption As Short = 0
         If blnSuccess Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRs = CreateObject("ADODB.Recordset")
                 blnSuccess = OpenRecordSet(objRs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & _
                 strTableName & strWhereClause, objConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -151,13 +151,13 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
                     strProfileName = objRs.Fields("Profile Name").Value
                     ProfileType = objRs.Fields("Profile Type").Value
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRs, True)
                 Else
                     CloseRecordsetEx(objRs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConn)
             Else
                 CloseDBConnectionEx(objConn)
@@ -165,7 +165,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
         End If
 L0:
         GetComparisonReportHostInputOption = HostInputOption
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
             CloseConnection(objConn)
         Else
@@ -190,7 +190,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
         ProfileType = NTFSSecurityManagementSuiteCommon.mVariables.ScanProfileTypeEnum.spTypeUnknown
         Dim strDBFullPath As String = Nothing
         Dim strSQLTableResName As String = String.Empty
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If IsSearchReport = False Then
                 strDBFullPath = StartupModule.GObj_DataHandler.DbName("Reports")
             Else
@@ -219,7 +219,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
             strWhereClause = " WHERE [TaskName] = " & Quotes(strReportName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConn = CreateObject("ADODB.Connection")
             blnSuccess = OpenConnection(objConn, strDBFullPath)
         Else
@@ -228,7 +228,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
 
         Dim HostInputOption As Short = 0
         If blnSuccess Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRs = CreateObject("ADODB.Recordset")
                 blnSuccess = OpenRecordSet(objRs, "SELECT [Host Input Option], [Profile Name], [Profile Type] FROM " & _
                 strTableName & strWhereClause, objConn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -242,13 +242,13 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
                     strProfileName = objRs.Fields("Profile Name").Value
                     ProfileType = objRs.Fields("Profile Type").Value
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRs, True)
                 Else
                     CloseRecordsetEx(objRs)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConn)
             Else
                 CloseDBConnectionEx(objConn)
@@ -256,7 +256,7 @@ ByRef strProfileName As String, ByRef ProfileType As NTFSSecurityManagementSuite
         End If
 L0:
         GetPermissionReportHostInputOption = HostInputOption
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRs, True)
             CloseConnection(objConn)
         Else

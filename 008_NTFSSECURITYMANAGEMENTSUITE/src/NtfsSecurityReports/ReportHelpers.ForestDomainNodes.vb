@@ -33,24 +33,24 @@ Partial Module ReportHelpers
         ' Clearing both tables leaves tblDomains empty, so the check below always collects the
         ' domain list again.
         If clean = True Then
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 DeleteTableRows("tblDomains", mGlob.CurrentPath("NTFSSAMain.lst", True), "")
                 DeleteTableRows("tblServers", mGlob.CurrentPath("NTFSSAMain.lst", True), "")
                 sReturnValue = NTFS_MDB_DOMAIN_QUERY
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ReportHelpers.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "")
                 ReportHelpers.ZapSQLTable("[" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "MainDBtblServers]", NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), "")
                 sReturnValue = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]"
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             sReturnValue = NTFS_MDB_DOMAIN_QUERY
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             sReturnValue = "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]"
         End If
 
         ' IIf evaluates both arguments, so GetSQLDBName and CurrentPath both run whichever back
         ' end is in use. The list is collected only when the domain table has no rows.
-        If ReportHelpers.HasData(sReturnValue, VB.IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), mGlob.CurrentPath("NTFSSAMain.lst", True))) = False Then
+        If ReportHelpers.HasData(sReturnValue, VB.IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName(), mGlob.CurrentPath("NTFSSAMain.lst", True))) = False Then
             If Value = "greencomputer" Then
                 ' TreeLastRefreshed is stamped only for the "greencomputer" image key.
                 TreeLastRefreshed = Now
@@ -59,7 +59,7 @@ Partial Module ReportHelpers
             vDM = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             vDM.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 vDM.IsMDB = True
             Else
                 vDM.IsMDB = False
@@ -72,7 +72,7 @@ Partial Module ReportHelpers
                 vDM.rsSQLConnct = zSQLDomainList_rst
             End If
             vDM.GetDomainList(mGlob.CurrentPath("NTFSSAMain.lst", True))
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase <> 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase <> mGlob.backendDatabase.MSAccess Then
                 ' The SQL connection used for collecting is closed here; the tree is filled from a
                 ' fresh connection below.
                 CloseRecordsetEx(zSQLDomainList_rst)
@@ -87,7 +87,7 @@ Partial Module ReportHelpers
         zNTFSSADomainList_conn = CreateObject("ADODB.Connection")
         zNTFSSADomainList_rst = CreateObject("ADODB.Recordset")
 
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             ' Open the DBPath
             zNTFSSADomainList_conn = CreateObject("ADODB.Connection")
@@ -103,7 +103,7 @@ Partial Module ReportHelpers
                 blnRecordsetOpen = ReportHelpers.OpenRecordSet(zNTFSSADomainList_rst, NTFS_MDB_DOMAIN_QUERY, zNTFSSADomainList_conn, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
 
             End If
-        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             blnOpen = ReportHelpers.OpenDBConnectionEx(zNTFSSADomainList_conn, StartupModule.GObj_DataHandler.SingleSQLDbName("DomainList"))
             If blnOpen = True Then
                 blnRecordsetOpen = mGlob.OpenRecordsetEx(zNTFSSADomainList_conn, zNTFSSADomainList_rst, "Select * from [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() + "MainDBtblDomains]")
@@ -169,7 +169,7 @@ Partial Module ReportHelpers
 ' Reached both after a normal loop and after an error, so the recordset and connection are closed
 ' either way.
 GetDomainEx_Resume:
-        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'Close Domain list recordset
             ReportHelpers.CloseRecordset(zNTFSSADomainList_rst, True)
 

@@ -15,7 +15,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -28,7 +28,7 @@ Partial Module ReportHelpers
             End If
 
             'Retrieve List of Accounts for the task
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerAccountsList] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -59,7 +59,7 @@ Partial Module ReportHelpers
                 Loop
 
                 ' The close helper must match the back end that opened the recordset.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -67,7 +67,7 @@ Partial Module ReportHelpers
             End If
 
             'Close the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)
@@ -89,7 +89,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -100,7 +100,7 @@ Partial Module ReportHelpers
                 Exit Sub
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerPermissions] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -123,14 +123,14 @@ Partial Module ReportHelpers
                     rstTemp.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
                 End If
             End If
             'Close the Database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)
@@ -150,7 +150,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -162,7 +162,7 @@ Partial Module ReportHelpers
                 Exit Sub
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerAceTypes] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -177,7 +177,7 @@ Partial Module ReportHelpers
                     rstTemp.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -185,7 +185,7 @@ Partial Module ReportHelpers
             End If
 
             'Close the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)
@@ -205,7 +205,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -217,7 +217,7 @@ Partial Module ReportHelpers
                 Exit Sub
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerApplyontoOption] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -235,7 +235,7 @@ Partial Module ReportHelpers
                     rstTemp.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -243,7 +243,7 @@ Partial Module ReportHelpers
             End If
 
             'Close the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)
@@ -264,7 +264,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -277,7 +277,7 @@ Partial Module ReportHelpers
 
             ' The same lookup as LoadApplyOntoForGrantTaskScheduler, but it reads the
             ' replace-permissions table.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerReplaceApplyontoOption] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -294,7 +294,7 @@ Partial Module ReportHelpers
                     rstTemp.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -302,7 +302,7 @@ Partial Module ReportHelpers
             End If
 
             'Close the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)
@@ -324,7 +324,7 @@ Partial Module ReportHelpers
         Dim blnOpenRecSet As Boolean = False
         Try
             'Open DB connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 conDB = CreateObject("ADODB.Connection")
                 FuncRes = OpenConnection(conDB, strDBName)
             Else
@@ -336,7 +336,7 @@ Partial Module ReportHelpers
                 Exit Sub
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 rstTemp = CreateObject("ADODB.Recordset")
                 blnOpenRecSet = OpenRecordSet(rstTemp, "Select * from [tblManagerReplaceSelectedEntries] where [TaskName]=" & Quotes(strTaskName), conDB, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
             Else
@@ -360,7 +360,7 @@ Partial Module ReportHelpers
                     rstTemp.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rstTemp, True)
                 Else
                     CloseRecordsetEx(rstTemp)
@@ -368,7 +368,7 @@ Partial Module ReportHelpers
             End If
 
             'Close the database connection
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(conDB)
             Else
                 CloseDBConnectionEx(conDB)

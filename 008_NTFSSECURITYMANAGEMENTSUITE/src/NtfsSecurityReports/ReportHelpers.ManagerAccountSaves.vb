@@ -17,7 +17,7 @@ Partial Friend Module ReportHelpers
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 Zap("tblManagerAccountsList", strDBName, "[TaskName] = " & Quotes(strTaskName))
 
@@ -35,7 +35,7 @@ Partial Friend Module ReportHelpers
 
             If blnConnected Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     objRecordSet = CreateObject("ADODB.Recordset")
 
@@ -94,7 +94,7 @@ Partial Friend Module ReportHelpers
                         objRecordSet.Update()
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRecordSet)
                     Else
                         CloseRecordsetEx(objRecordSet)
@@ -102,7 +102,7 @@ Partial Friend Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objDBConnection)
                 Else
                     CloseDBConnectionEx(objDBConnection)
@@ -117,7 +117,7 @@ Partial Friend Module ReportHelpers
 
         Finally
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordSet)
                 CloseConnection(objDBConnection)
             Else
@@ -140,7 +140,7 @@ Partial Friend Module ReportHelpers
 
         Try
         ' clean manager accounts table
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             Zap("tblManagerAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
 
@@ -158,7 +158,7 @@ Partial Friend Module ReportHelpers
 
         If blnConnected Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objRecordSet = CreateObject("ADODB.Recordset")
 
@@ -194,7 +194,7 @@ Partial Friend Module ReportHelpers
 
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordSet)
                 Else
                     CloseRecordsetEx(objRecordSet)
@@ -202,7 +202,7 @@ Partial Friend Module ReportHelpers
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objDBConnection)
             Else
                 CloseDBConnectionEx(objDBConnection)
@@ -211,13 +211,13 @@ Partial Friend Module ReportHelpers
         End If
 
         Finally
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRecordSet)
         Else
             CloseRecordsetEx(objRecordSet)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objDBConnection)
         Else
             CloseDBConnectionEx(objDBConnection)
@@ -236,7 +236,7 @@ Partial Friend Module ReportHelpers
         Dim blnRecordSet As Boolean = False
 
         ' clean manager accounts table
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             Zap("tblRevokeManagerAccountsList", strDBName, "[ReportID] = " & Quotes(strReportID))
 
@@ -254,7 +254,7 @@ Partial Friend Module ReportHelpers
 
         If blnConnected Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objRecordSet = CreateObject("ADODB.Recordset")
 
@@ -290,7 +290,7 @@ Partial Friend Module ReportHelpers
 
                 Next
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordSet)
                 Else
                     CloseRecordsetEx(objRecordSet)
@@ -298,7 +298,7 @@ Partial Friend Module ReportHelpers
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objDBConnection)
             Else
                 CloseDBConnectionEx(objDBConnection)
@@ -306,13 +306,13 @@ Partial Friend Module ReportHelpers
 
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRecordSet)
         Else
             CloseRecordsetEx(objRecordSet)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objDBConnection)
         Else
             CloseDBConnectionEx(objDBConnection)
@@ -331,7 +331,7 @@ Partial Friend Module ReportHelpers
         Dim blnRecordSet As Boolean = False
         Dim eScheduledReportCategory As PermissionCategory
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             objDBConnection = CreateObject("ADODB.Connection")
             blnConnected = OpenConnection(objDBConnection, strDBName)
@@ -344,7 +344,7 @@ Partial Friend Module ReportHelpers
 
         If blnConnected Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 objRecordSet = CreateObject("ADODB.Recordset")
 
@@ -391,7 +391,7 @@ Partial Friend Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordSet)
                 Else
                     CloseRecordsetEx(objRecordSet)
@@ -399,7 +399,7 @@ Partial Friend Module ReportHelpers
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objDBConnection)
             Else
                 CloseDBConnectionEx(objDBConnection)
@@ -409,13 +409,13 @@ Partial Friend Module ReportHelpers
 
         objManagerAnalyzer = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRecordSet)
         Else
             CloseRecordsetEx(objRecordSet)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objDBConnection)
         Else
             CloseDBConnectionEx(objDBConnection)
@@ -441,7 +441,7 @@ Partial Friend Module ReportHelpers
         Try
 
             ' connect to manager info database
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objDBConnection = CreateObject("ADODB.Connection")
                 blnConnected = OpenConnection(objDBConnection, Gobj_Manager_DataHandler.DbName(MANAGER_INFO_DB))
             Else
@@ -450,7 +450,7 @@ Partial Friend Module ReportHelpers
 
             If blnConnected Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     ' open a recordset with shared folders list table
                     objRecordSet = CreateObject("ADODB.Recordset")
@@ -475,7 +475,7 @@ Partial Friend Module ReportHelpers
 
                     End If
 
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(objRecordSet)
                     Else
                         CloseRecordsetEx(objRecordSet)
@@ -483,7 +483,7 @@ Partial Friend Module ReportHelpers
 
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objDBConnection)
                 Else
                     CloseDBConnectionEx(objDBConnection)

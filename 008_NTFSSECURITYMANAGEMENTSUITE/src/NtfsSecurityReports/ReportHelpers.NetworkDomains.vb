@@ -34,12 +34,12 @@ Partial Module ReportHelpers
         ' finds no rows and the domains are gathered again.
         If ABForced Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 '-----Delete data in MDB
                 Call DeleteTableRows("tblDomains", CurrentPath("NTFSSAMain.lst", True), "")
                 Call DeleteTableRows("tblServers", CurrentPath("NTFSSAMain.lst", True), "")
                 STR_Query = NTFS_MDB_DOMAIN_QUERY
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 '-----Delete data in MSSQLServer
                 Call ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName, "")
@@ -51,11 +51,11 @@ Partial Module ReportHelpers
         Else
 
             'No delete data
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 'Only for MDB
                 STR_Query = NTFS_MDB_DOMAIN_QUERY
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 'For SQSrv
                 STR_Query = "Select * from [" & ADConnectionManager.GetSQLTablesName & "MainDBtblDomains]"
 
@@ -65,7 +65,7 @@ Partial Module ReportHelpers
 
         ' The check runs against the SQL database name for backend 1 and the local list file
         ' otherwise. With any other backend value the query stays empty.
-        If Not HasData(STR_Query, CStr(IIf(ADConnectionManager.BackEndDatabase = 1, ADConnectionManager.GetSQLDBName, CurrentPath("NTFSSAMain.lst", True)))) Then
+        If Not HasData(STR_Query, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer, ADConnectionManager.GetSQLDBName, CurrentPath("NTFSSAMain.lst", True)))) Then
 
             ' Only calls using the "greencomputer" picture record the refresh time.
             If AStr_SelPict = "greencomputer" Then
@@ -77,7 +77,7 @@ Partial Module ReportHelpers
                 .ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             End With
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 LO_ARKInfo.IsMDB = True
 
@@ -97,7 +97,7 @@ Partial Module ReportHelpers
             '-----Get the domains in the network
             Call LO_ARKInfo.GetDomainList(CurrentPath("NTFSSAMain.lst", True))
             '-----Close the database
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' These objects serve only GetDomainList, so they are closed before the domain
                 ' list is opened again for reading.
                 Call CloseRecordsetEx(LO_MyRecordSet)
@@ -108,7 +108,7 @@ Partial Module ReportHelpers
             LO_ARKInfo = Nothing
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             LO_connDomains = CreateObject("ADODB.Connection")
             LO_RsDomains = CreateObject("ADODB.Recordset")
@@ -118,7 +118,7 @@ Partial Module ReportHelpers
                 BO_DataExists = OpenRecordSet(LO_RsDomains, NTFS_MDB_DOMAIN_QUERY, LO_connDomains, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             End If
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             BO_COnexOk = OpenDBConnectionEx(LO_connDomains, GObj_DataHandler.SingleSQLDbName("DomainList"))
 
@@ -175,7 +175,7 @@ Partial Module ReportHelpers
 ' opening, and the objects may still be Nothing.
 L0:
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
             CloseRecordset(LO_RsDomains, True)
             CloseConnection(LO_connDomains)

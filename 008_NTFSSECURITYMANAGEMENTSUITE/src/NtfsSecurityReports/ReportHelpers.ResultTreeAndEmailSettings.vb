@@ -154,7 +154,7 @@ Partial Module ReportHelpers
         Try
             ' A BackEndDatabase of 0 selects the local settings file. Any other value selects the
             ' SQL database, whose table name carries the configured prefix.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 rsConfig = CreateObject("ADODB.Recordset")
                 If OpenConnection(adoConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAInfo.src", True)) Then
@@ -188,7 +188,7 @@ Partial Module ReportHelpers
             End If
         Catch Ex As Exception
             Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "GetPreviousSettings")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseRecordset(rsConfig, True)
                 Call CloseConnection(adoConnection)
             Else
@@ -250,7 +250,7 @@ Partial Module ReportHelpers
         Dim status As String = String.Empty
         Dim promptstatus As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 adoConnection = CreateObject("ADODB.Connection")
                 rsConfig = CreateObject("ADODB.Recordset")
                 If OpenConnection(adoConnection, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("NTFSSAinfo.src", True)) = True Then
@@ -302,7 +302,7 @@ Partial Module ReportHelpers
             End If
         Catch Ex As Exception
             Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "StoreConfigSettings")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseRecordset(rsConfig, True)
                 Call CloseConnection(adoConnection)
             Else

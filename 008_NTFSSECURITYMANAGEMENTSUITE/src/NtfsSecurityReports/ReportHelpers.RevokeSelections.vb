@@ -16,14 +16,14 @@ Partial Friend Module ReportHelpers
             ' Backend 0 uses ADODB objects created here and the plain table names. Any other value
             ' goes through the Ex helpers, whose tables carry the PermissionManager prefix. The
             ' same split picks the close calls below.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCN = CreateObject("ADODB.Connection")
                 blnDBfound = OpenConnection(cnCN, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnDBfound = OpenDBConnectionEx(cnCN, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnDBfound = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRs = CreateObject("ADODB.Recordset")
                     blnisOpen = OpenRecordSet(rsRs, "Select * from [tblCopySelectedApplyRules] where [TaskName]=" & Quotes(strTaskName), cnCN, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -53,13 +53,13 @@ Partial Friend Module ReportHelpers
                     End If
                     ' The recordset is closed only when it opened, and always before its
                     ' connection.
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRs, True)
                     Else
                         CloseRecordsetEx(rsRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCN)
                 Else
                     CloseDBConnectionEx(cnCN)
@@ -87,14 +87,14 @@ Partial Friend Module ReportHelpers
             blnDBfound = False
             blnisOpen = False
             Dim strItem As String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCN = CreateObject("ADODB.Connection")
                 blnDBfound = OpenConnection(cnCN, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnDBfound = OpenDBConnectionEx(cnCN, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnDBfound = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRs = CreateObject("ADODB.Recordset")
                     blnisOpen = OpenRecordSet(rsRs, "Select * from [tblRevokeSelectedAceTypes] where [TaskName]=" & Quotes(strTaskName), cnCN, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -116,13 +116,13 @@ Partial Friend Module ReportHelpers
                             rsRs.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRs, True)
                     Else
                         CloseRecordsetEx(rsRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCN)
                 Else
                     CloseDBConnectionEx(cnCN)
@@ -149,14 +149,14 @@ Partial Friend Module ReportHelpers
             blnDBfound = False
             blnisOpen = False
             Dim strName As String
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCN = CreateObject("ADODB.Connection")
                 blnDBfound = OpenConnection(cnCN, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnDBfound = OpenDBConnectionEx(cnCN, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnDBfound = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRs = CreateObject("ADODB.Recordset")
                     blnisOpen = OpenRecordSet(rsRs, "Select * from [tblRevokeSelectedPermissions] where [TaskName]=" & Quotes(strTaskName), cnCN, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -175,13 +175,13 @@ Partial Friend Module ReportHelpers
                         End If
                         rsRs.Movenext()
                     Loop
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRs, True)
                     Else
                         CloseRecordsetEx(rsRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCN)
                 Else
                     CloseDBConnectionEx(cnCN)
@@ -206,14 +206,14 @@ Partial Friend Module ReportHelpers
         Try
             blnDBfound = False
             blnisOpen = False
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnCN = CreateObject("ADODB.Connection")
                 blnDBfound = OpenConnection(cnCN, GObj_DataHandler.DbName(PERMISSION_MANAGER))
             Else
                 blnDBfound = OpenDBConnectionEx(cnCN, GObj_DataHandler.SingleSQLDbName(PERMISSION_MANAGER))
             End If
             If blnDBfound = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsRs = CreateObject("ADODB.Recordset")
                     blnisOpen = OpenRecordSet(rsRs, "Select * from [tblRevokeFolderLevels] where [TaskName]=" & Quotes(strTaskName), cnCN, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -235,13 +235,13 @@ Partial Friend Module ReportHelpers
                             rsRs.Movenext()
                         Loop
                     End If
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsRs, True)
                     Else
                         CloseRecordsetEx(rsRs)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCN)
                 Else
                     CloseDBConnectionEx(cnCN)
@@ -257,14 +257,14 @@ Partial Friend Module ReportHelpers
     Private Sub CloseReportObjects(ByRef cnCN As Object, ByRef rsRs As Object, ByVal blnDBfound As Boolean, ByVal blnisOpen As Boolean)
         Try
             If blnisOpen = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rsRs, True)
                 Else
                     CloseRecordsetEx(rsRs)
                 End If
             End If
             If blnDBfound = True Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnCN)
                 Else
                     CloseDBConnectionEx(cnCN)

@@ -16,14 +16,14 @@ Partial Module ReportHelpers
             ' A BackEndDatabase of 0 selects the local database through late-bound ADODB objects.
             ' Any other value uses the server helpers. Each branch must be paired with its own
             ' close calls further down.
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnReportPermission = CreateObject("ADODB.Connection")
                 blnIsOKd = OpenConnection(cnReportPermission, strDBName)
             Else
                 blnIsOKd = OpenDBConnectionEx(cnReportPermission, strDBName)
             End If
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsReportPermission = CreateObject("ADODB.Recordset")
                     IsOpen = OpenRecordSet(rsReportPermission, "Select * from [tblRevokeManagerPermissions] where [TaskName]=" & Quotes(strTaskName), cnReportPermission, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -53,7 +53,7 @@ Partial Module ReportHelpers
             ' The recordset is closed only when it opened, using the close routine that
             ' matches the path that opened it.
             If IsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rsReportPermission, True)
                 Else
                     CloseRecordsetEx(rsReportPermission)
@@ -62,7 +62,7 @@ Partial Module ReportHelpers
             ' The connection is closed whenever it opened, even if the recordset failed to
             ' open.
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnReportPermission)
                 Else
                     CloseDBConnectionEx(cnReportPermission)
@@ -82,14 +82,14 @@ Partial Module ReportHelpers
         Dim IsOpen As Boolean = False
         Dim strAcetype As String
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnPermission = CreateObject("ADODB.Connection")
                 blnIsOKd = OpenConnection(cnPermission, strDBName)
             Else
                 blnIsOKd = OpenDBConnectionEx(cnPermission, strDBName)
             End If
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsPermission = CreateObject("ADODB.Recordset")
                     IsOpen = OpenRecordSet(rsPermission, "Select * from [tblRevokeManagerAceTypes] where [TaskName]=" & Quotes(strTaskName), cnPermission, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -105,13 +105,13 @@ Partial Module ReportHelpers
                         End If
                         rsPermission.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsPermission, True)
                     Else
                         CloseRecordsetEx(rsPermission)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnPermission)
                 Else
                     CloseDBConnectionEx(cnPermission)
@@ -144,14 +144,14 @@ Partial Module ReportHelpers
         blnIsOKd = False
         Dim IsOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnReportPermission = CreateObject("ADODB.Connection")
                 blnIsOKd = OpenConnection(cnReportPermission, strDBName)
             Else
                 blnIsOKd = OpenDBConnectionEx(cnReportPermission, strDBName)
             End If
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsReportPermission = CreateObject("ADODB.Recordset")
                     IsOpen = OpenRecordSet(rsReportPermission, "Select * from [tblRevokeManageroptions] where [TaskName]=" & Quotes(strTaskName), cnReportPermission, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -174,13 +174,13 @@ Partial Module ReportHelpers
                         ReplacePermissions = IIf(rsReportPermission("ReplacePermissions").Value.ToString = "Y", True, False)
                         rsReportPermission.MoveNext()
                     End While
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(rsReportPermission, True)
                     Else
                         CloseRecordsetEx(rsReportPermission)
                     End If
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnReportPermission)
                 Else
                     CloseDBConnectionEx(cnReportPermission)
@@ -211,14 +211,14 @@ Partial Module ReportHelpers
         blnIsOKd = False
         Dim IsOpen As Boolean = False
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 cnReportPermission = CreateObject("ADODB.Connection")
                 blnIsOKd = OpenConnection(cnReportPermission, strDBName)
             Else
                 blnIsOKd = OpenDBConnectionEx(cnReportPermission, strDBName)
             End If
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     rsReportPermission = CreateObject("ADODB.Recordset")
                     IsOpen = OpenRecordSet(rsReportPermission, "Select * from [tblRevokeManagerFolderLevels] where [TaskName]=" & Quotes(strTaskName), cnReportPermission, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
@@ -246,14 +246,14 @@ Partial Module ReportHelpers
             mGlob.WriteToLog(Err.Number, Err.Description, "NTFSSecurityManagementSuite-Main-mGlob", "LoadRevokeFolderLevelsForTaskScheduler")
         Finally
             If IsOpen Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(rsReportPermission, True)
                 Else
                     CloseRecordsetEx(rsReportPermission)
                 End If
             End If
             If blnIsOKd Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(cnReportPermission)
                 Else
                     CloseDBConnectionEx(cnReportPermission)

@@ -30,14 +30,14 @@ Partial Module ReportHelpers
         bOpenRS = False
         ' A value of 0 uses ADODB and the unprefixed table. Any other value uses the Ex helpers
         ' and a table name built from GetSQLTablesName followed by strResName.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CN = CreateObject("ADODB.Connection")
             bResult = OpenConnection(CN, strDBName)
         Else
             bResult = OpenDBConnectionEx(CN, strDBName)
         End If
         If bResult = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRS = CreateObject("ADODB.Recordset")
                 ' The task name goes into the SQL text through Quotes, so the WHERE clause matches
                 ' it only as Quotes renders it.
@@ -70,13 +70,13 @@ Partial Module ReportHelpers
                     End If
                     objReports = Nothing
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRS, True)
                 Else
                     CloseRecordsetEx(objRS)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(CN)
             Else
 
@@ -86,12 +86,12 @@ Partial Module ReportHelpers
         ' This runs on every path, including a failed open. After a successful open, the recordset
         ' and connection are closed a second time here.
         objReports = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRS, True)
         Else
             CloseRecordsetEx(objRS)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(CN)
         Else
             CloseDBConnectionEx(CN)
@@ -112,14 +112,14 @@ Partial Module ReportHelpers
         Dim eReportCategory As ReportWizardForm.ReportCategories
         bResult = False
         bOpenRS = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CN = CreateObject("ADODB.Connection")
             bResult = OpenConnection(CN, strDBName)
         Else
             bResult = OpenDBConnectionEx(CN, strDBName)
         End If
         If bResult = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objRS = CreateObject("ADODB.Recordset")
                 bOpenRS = OpenRecordSet(objRS, "Select [TaskName], [Report Name], [Export], [Export Path], [Export Format] from [tblScheduledReports] where taskname=" & Quotes(strTaskName) & " order by [Report Name]", CN, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
             Else
@@ -145,13 +145,13 @@ Partial Module ReportHelpers
 
                     objReports = Nothing
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRS, True)
                 Else
                     CloseRecordsetEx(objRS)
                 End If
             End If
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(CN)
             Else
 
@@ -159,12 +159,12 @@ Partial Module ReportHelpers
             End If
         End If
         objReports = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRS, True)
         Else
             CloseRecordsetEx(objRS)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(CN)
         Else
             CloseDBConnectionEx(CN)

@@ -44,7 +44,7 @@ Partial Module ReportHelpers
                     'Set GObj_DataHandler....
 
                     SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' For resource reports Src is the host with a leading \\, e.g. host SRV1
                         ' gives Src='\\SRV1'. Domain reports match on the bare domain name.
                         SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
@@ -55,12 +55,12 @@ Partial Module ReportHelpers
                     End If
                     ' ShowDialog becomes True when no status row exists for this source and
                     ' report, and the scan options dialog then opens.
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -70,19 +70,19 @@ Partial Module ReportHelpers
                     'Set GObj_DataHandler....
 
                     SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                         SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                     Else
                         SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                         SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                     End If
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")))
                     If ShowDialog = False Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -98,19 +98,19 @@ Partial Module ReportHelpers
                     TmpStrMe = Mid$(objDataHandler.GStr_Tab, InStr(objDataHandler.GStr_Tab, "-") + 1)
                     SQLStr1 = String.Empty
                     SQLStr2 = String.Empty
-                    If ADConnectionManager.BackEndDatabase = 0 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         SQLStr1 = "Select ReportStatus from tblStatus Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                         SQLStr2 = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
-                    ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         SQLStr1 = "Select ReportStatus from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                         SQLStr2 = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName & "StandardDomtblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
                     End If
-                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")))
+                    ShowDialog = Not HasData(SQLStr1, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")))
                     If ShowDialog = False Then
-                        If ADConnectionManager.BackEndDatabase = 0 Then
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         Else
-                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
+                            GetReportStatusWithTableName(SQLStr2, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, ReportStatus)
                         End If
                         MakeForcedRefresh(ReportGenerated, ShowDialog, ABForced)
                     End If
@@ -123,7 +123,7 @@ Partial Module ReportHelpers
                     SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
                     TmpStrMe = Mid$(objDataHandler.GStr_Tab, InStr(objDataHandler.GStr_Tab, "-") + 1)
                     SQLStr1 = "Select ReportStatus from [tblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes(TmpStrMe)
-                    DBN = IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName(objDataHandler.GStr_Resource), objDataHandler.SingleSQLDbName(objDataHandler.GStr_Resource))
+                    DBN = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName(objDataHandler.GStr_Resource), objDataHandler.SingleSQLDbName(objDataHandler.GStr_Resource))
                     ShowDialog = Not HasData(SQLStr1, DBN)
                 End If
             End If
@@ -188,7 +188,7 @@ Partial Module ReportHelpers
             objDataHandler.GFrm.Tag = Replace(objDataHandler.GFrm.Tag, "F", "", 1, , vbBinaryCompare)
             ARKObject = CreateObjectForARKManager(TName)
             SetDomain_Host(CObj(My.Forms.MainForm.ActiveMdiChild).tvwEnterprise, objDataHandler.GStr_Resource)
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 ' The timestamp must be set on the handler before the handler is handed to the
                 ' collector on the next lines.
                 GObj_DataHandler.Gstr_TableTimeStamp = SetTimeStamp(objDataHandler.GStr_Resource)
@@ -210,7 +210,7 @@ Partial Module ReportHelpers
                 domain.Enumerate = objDataHandler.GFrm.Enumerate
                 domain.SubFolderLevel = objDataHandler.GFrm.SubFolderLevel
                 domain.HideIdenticalPermissions = objDataHandler.GFrm.HideIdenticalPermissions
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ARKObject.Gstr_TableTimeStamp = "Resource"
                 End If
                 Ok = True
@@ -235,7 +235,7 @@ Partial Module ReportHelpers
                 End If
                 Ok = True
                 ARKObject.BackEndDatabase = ADConnectionManager.BackEndDatabase
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     ARKObject.Gstr_TableTimeStamp = "StandardDom"
                 End If
                 ' In enumeration mode 1, when the dialog chose no server filter (0), the
@@ -267,7 +267,7 @@ Partial Module ReportHelpers
                 ' domain's report rows and its status row are deleted.
                 If Not DoCollect AndAlso objDataHandler.GFrm.IsCancelled Then
                     Dim SaTableName As String = String.Empty
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         SaTableName = ADConnectionManager.GetSQLTablesName & "MainDB"
                     End If
                     If ADConnectionManager.EnumerationMode = 1 Then
@@ -277,18 +277,18 @@ Partial Module ReportHelpers
                         Dim SqlResults As String = "NTFSSAMain.lst"
                         ' Access reads the NTFSSAMain.lst file found through CurrentPath, while
                         ' SQL Server reads the main database name.
-                        Dim DBB As String = IIf(ADConnectionManager.BackEndDatabase = 0, CurrentPath(SqlResults, True), ADConnectionManager.GetSQLDBName)
+                        Dim DBB As String = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, CurrentPath(SqlResults, True), ADConnectionManager.GetSQLDBName)
                         If HasData(SQLget, DBB) Then
                         Else
                             If objDataHandler.GStr_Tab <> "Domains-Trust" Then
                                 For i As Integer = 0 To UBound(GetTables(objDataHandler.GStr_Tab))
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                         DeleteTableRows(GetTables(objDataHandler.GStr_Tab)(i), objDataHandler.DbName("."), "[Domain Name]=" & Quotes(objDataHandler.GStr_Domain))
                                     Else
                                         ZapSQLTable(GetTables(objDataHandler.GStr_Tab)(i), objDataHandler.SingleSQLDbName("."), "[Domain Name]=" & Quotes(objDataHandler.GStr_Domain))
                                     End If
                                 Next i
-                                If ADConnectionManager.BackEndDatabase = 0 Then
+                                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                                     DeleteTableRows("tblStatus", objDataHandler.DbName("."), "Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName=" & Quotes(objDataHandler.CollectionKey()))
                                 Else
                                     ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & objDataHandler.GetTableResName(".") & "tblStatus]", objDataHandler.SingleSQLDbName("."), "Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName=" & Quotes(objDataHandler.CollectionKey()))
@@ -319,17 +319,17 @@ Partial Module ReportHelpers
                 If (ARKObject.IsFiltered) Then objDataHandler.GFrm.Tag = objDataHandler.GFrm.Tag & "F"
                 ' Backend 0 fills the grid from Access and backend 1 from SQL Server. Any other
                 ' value leaves the grid empty.
-                If (ADConnectionManager.BackEndDatabase = 0) Then
+                If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     FillDGrid(objDataHandler.GGrid, ARKObject.Query, objDataHandler.DbName("."), "", False, True)
                 Else
-                    If (ADConnectionManager.BackEndDatabase = 1) Then
+                    If (ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                         FillDGridSQL(objDataHandler.GGrid, ARKObject.Query, objDataHandler.SingleSQLDbName("."), "", False, True)
                     End If
                 End If
                 ' The query and database are kept on the form so the report viewer can run the
                 ' same query.
                 objDataHandler.GFrm.ReportViewerSQLQuery = ARKObject.Query
-                objDataHandler.GFrm.ReportDBName = IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("."), GObj_DataHandler.SingleSQLDbName("."))
+                objDataHandler.GFrm.ReportDBName = IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("."), GObj_DataHandler.SingleSQLDbName("."))
                 objDataHandler.GFrm.ReportDate = ReportGenerated
             End If
             ' The collector's reference to the shared handler is dropped before the collector is

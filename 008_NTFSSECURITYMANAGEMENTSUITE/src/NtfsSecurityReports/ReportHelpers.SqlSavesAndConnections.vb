@@ -240,7 +240,7 @@ L1:
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 objCnSrc = CreateObject("ADODB.Connection")
 
@@ -276,7 +276,7 @@ L1:
 
         On Error GoTo L0
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             'Clear Errors
             Err.Clear()
@@ -313,7 +313,7 @@ L0:
 
         On Error GoTo L0
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             'Clear Errors
             Err.Clear()
@@ -361,7 +361,7 @@ L0:
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' CursorLocation is applied only to a newly created recordset; a recordset passed
                 ' in keeps its own location.

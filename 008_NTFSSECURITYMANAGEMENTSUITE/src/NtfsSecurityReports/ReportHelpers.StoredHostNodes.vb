@@ -35,7 +35,7 @@ Partial Friend Module ReportHelpers
 
             ' BackEndDatabase 0 selects ADODB objects over a local file. Any other value goes
             ' through the SQL helpers, which supply the connection and recordset themselves.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 lConnection = CreateObject("ADODB.Connection")
                 lRecordset = CreateObject("ADODB.Recordset")
 
@@ -45,7 +45,7 @@ Partial Friend Module ReportHelpers
             End If
 
             If lstrHasOpenDB = True Then
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Single quotes are doubled so the domain name stays inside the SQL literal,
                     ' e.g. O'Neil becomes O''Neil. The Where() text is appended after the closing
                     ' quote, so it must start with its own AND or be empty.
@@ -228,7 +228,7 @@ Partial Friend Module ReportHelpers
 
                 ' The recordset is closed only when the connection opened. The close call must
                 ' match the back end that opened it.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(lRecordset, True)
                 Else
                     CloseRecordsetEx(lRecordset)
@@ -237,7 +237,7 @@ Partial Friend Module ReportHelpers
 
             ' Runs even when the connection failed to open, so the close helpers are handed an
             ' unopened or Nothing connection.
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(lConnection)
             Else
                 CloseDBConnectionEx(lConnection)
@@ -245,13 +245,13 @@ Partial Friend Module ReportHelpers
         Catch ex As Exception
             Try
                 If lstrHasOpenDB = True Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         CloseRecordset(lRecordset, True)
                     Else
                         CloseRecordsetEx(lRecordset)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(lConnection)
                 Else
                     CloseDBConnectionEx(lConnection)

@@ -302,10 +302,10 @@ L1:
                 ' While BackEndDatabase is 1, the profile object is initialized a second time with
                 ' it set to 0, and it is set back to 1 before the dialog opens. The second
                 ' Initialize result is not checked.
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
-                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
+                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                     objDS.Initialize(NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log"), "2.1")
-                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1
+                    NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                 End If
                 intResult = objDS.ShowProfileMgrDialog(varProfileInfo)
             End If

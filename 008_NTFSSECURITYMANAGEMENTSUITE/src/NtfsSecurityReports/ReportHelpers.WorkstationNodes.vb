@@ -31,21 +31,21 @@ Partial Module ReportHelpers
 
         GetComputersInDomain_OnlyWORKSTATIONS = True
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = NTFS_MDB_COMPUTER_QUERY
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
 
         ' Single quotes are doubled so the name stays inside the SQL literal, e.g. a'b becomes
         ' a''b. The data source is the local list file when BackEndDatabase is 0, and the SQL
         ' database name when it is 1.
-        If Not HasData(strQuery & " where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", CStr(IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName()))) Then
+        If Not HasData(strQuery & " where [Domain Name]='" & Replace(strDomainName, "'", "''") & "'", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst", True), ADConnectionManager.GetSQLDBName()))) Then
             objArkInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             objArkInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objArkInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 objArkInfo.IsMDB = False
                 ' The condition 1=2 matches no rows. It only opens a recordset carrying the
                 ' servers table's columns, which is handed to the scanner as rsSQLConnct.
@@ -57,7 +57,7 @@ Partial Module ReportHelpers
             objArkInfo.GetComputersInDomain(strDomainName, mGlob.CurrentPath("NTFSSAMain.lst", True), 0)
             ' This connection is needed only for the scan, so it is closed before the table is
             ' read back.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 CloseRecordsetEx(objSQLRecordset)
                 CloseDBConnectionEx(objSQLConnection)
                 objSQLRecordset = Nothing
@@ -68,12 +68,12 @@ Partial Module ReportHelpers
 
         ' The query is repeated after the scan so that freshly found computers are read too. Only
         ' rows with Server Type 'Member' become nodes.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             OpenConnection(objConnection, mGlob.CurrentPath("NTFSSAMain.lst", True))
             OpenRecordSet(objRecordset, "Select * from tblServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='Member'", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(objConnection, ADConnectionManager.GetSQLDBName()) Then
                 mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='Member'")
             End If
@@ -120,7 +120,7 @@ Partial Module ReportHelpers
 CleanUp:
         If Not objSQLRecordset Is Nothing Then CloseRecordsetEx(objSQLRecordset)
         If Not objSQLConnection Is Nothing Then CloseDBConnectionEx(objSQLConnection)
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseRecordset(objRecordset, True)
             CloseConnection(objConnection)
         Else
@@ -161,7 +161,7 @@ ErrorHandler:
                 strDomainName = AStr_DomainName
             End If
             strTablePrefix = String.Empty
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 strTablePrefix = "MainDB"
             End If
             If ADConnectionManager.GetBindingOptions(strDomainName, False, Nothing, True) Then
@@ -177,7 +177,7 @@ ErrorHandler:
                 ' it left in tblADServers.
                 AddNodes_OnlyWORKSTATIONS(ATTreeView, ANodeDomain, ABWithSelectedPicture, AStr_SelPict, AStr_DomainName, ABWithRoot)
             Else
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Without binding options, the domain's rows are deleted first. AddNodes then
                     ' finds none and shows the not-found placeholder instead of stale entries.
                     DeleteTableRows("tblADServers", mGlob.CurrentPath("NTFSSAMain.lst", True), "[Domain Name]=" & Quotes(strDomainName))
@@ -231,7 +231,7 @@ ErrorHandler:
                 strDomainName = AStr_DomainName
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection")
                 objRecordset = CreateObject("ADODB.Recordset")
                 bConnected = OpenConnection(objConnection, mGlob.CurrentPath("NTFSSAMain.lst", True))
@@ -242,7 +242,7 @@ ErrorHandler:
             ' Recordsets are opened and closed only when the connection opened. The connection
             ' close below runs in both cases.
             If bConnected Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     bOpened = OpenRecordSet(objRecordset, "Select * from tblADServers where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='Member'", objConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
                 Else
                     bOpened = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblADServers] where [Domain Name]='" & Replace(strDomainName, "'", "''") & "' and [Server Type]='member'")
@@ -281,14 +281,14 @@ ErrorHandler:
                     End If
                 End If
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -298,14 +298,14 @@ ErrorHandler:
             ' On an exception the recordset and connection are closed, then the references are released.
             mGlob.WriteToLog(Err.Number, Err.Description, "mGlob", "AddNodes_OnlyWORKSTATIONS")
             If Not objRecordset Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseRecordset(objRecordset, True)
                 Else
                     CloseRecordsetEx(objRecordset)
                 End If
             End If
             If Not objConnection Is Nothing Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     CloseConnection(objConnection)
                 Else
                     CloseDBConnectionEx(objConnection)

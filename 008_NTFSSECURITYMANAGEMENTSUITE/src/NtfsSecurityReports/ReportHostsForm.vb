@@ -140,26 +140,26 @@ LoadErrHandler:
 
         ' Any other BackEndDatabase value leaves the connection unopened and adds no rows, but the
         ' column trim below still runs.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
             conData = CreateObject("ADODB.Connection")
             intConnectionOpen = OpenConnection(conData, vGStr_ReportForDomains)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             intConnectionOpen = OpenDBConnectionEx(conData, vGStr_ReportForDomains)
         End If
 
 
         If intConnectionOpen Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                 rsData = CreateObject("ADODB.Recordset")
                 blnRsData = OpenRecordSet(rsData, SqlDomScan, conData, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRsData = mGlob.OpenRecordsetEx(conData, rsData, SqlDomScan)
             End If
 
@@ -217,7 +217,7 @@ LoadErrHandler:
                                         SqlDomScan = "Select * from [" & ADConnectionManager.GetSQLTablesName() & GStr_Table & "tblDomainSummaryHostsList] where [Domain Name] = " & Quotes(strDomainName) & " and [TaskName]=" & Quotes(GStr_TaskName)
                                     End If
 
-                                    If ADConnectionManager.BackEndDatabase = 0 Then
+                                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                                         rsDataDomScan = CreateObject("ADODB.Recordset")
                                         blnRsDataDomScan = OpenRecordSet(rsDataDomScan, SqlDomScan, conData, CursorTypes.adOpenForwardOnly, LockTypes.adLockReadOnly)
@@ -249,7 +249,7 @@ LoadErrHandler:
 
                                         Loop
 
-                                        If ADConnectionManager.BackEndDatabase = 0 Then
+                                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                                             Call CloseRecordset(rsDataDomScan, True)
@@ -284,7 +284,7 @@ LoadErrHandler:
                     rsData.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                     Call CloseRecordset(rsData, True)
@@ -296,7 +296,7 @@ LoadErrHandler:
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                 Call CloseConnection(conData)
@@ -388,13 +388,13 @@ LoadErrHandler:
 
         ' Tasks read the "Schedule" database and schedules read "TempScheduleInfo". GStr_DBResName
         ' gets a table prefix only when BackEndDatabase is 1; otherwise it stays empty.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If gblnIsForSchdule = False Then
                 GStr_Table = StartupModule.GObj_DataHandler.DbName("Schedule")
             Else
                 GStr_Table = StartupModule.GObj_DataHandler.DbName("TempScheduleInfo")
             End If
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If gblnIsForSchdule = False Then
                 GStr_Table = StartupModule.GObj_DataHandler.SingleSQLDbName("Schedule")
                 GStr_DBResName = StartupModule.GObj_DataHandler.GetTableResName("Schedule")
@@ -540,23 +540,23 @@ LoadErrHandler:
             GStr_SqlQuery = "Select [Folder Path],[Folder Level], [Include subFolders] from [" & ADConnectionManager.GetSQLTablesName() & GStr_DBResName & "tblSharedFoldersList] where [ReportID] = " & Quotes(vGStr_ReportID)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
             conData = CreateObject("ADODB.Connection")
             intConnectionOpen = OpenConnection(conData, GStr_Table)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             intConnectionOpen = OpenDBConnectionEx(conData, GStr_Table)
         End If
 
 
         If intConnectionOpen Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rsData = CreateObject("ADODB.Recordset")
                 boolRecOpen = OpenRecordSet(rsData, GStr_SqlQuery, conData, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 boolRecOpen = mGlob.OpenRecordsetEx(conData, rsData, GStr_SqlQuery)
             End If
 
@@ -595,7 +595,7 @@ LoadErrHandler:
                     rsData.MoveNext()
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call CloseRecordset(rsData, True)
                 Else
                     CloseRecordsetEx(rsData)
@@ -604,7 +604,7 @@ LoadErrHandler:
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 Call CloseConnection(conData)
             Else
                 CloseDBConnectionEx(conData)
@@ -635,25 +635,25 @@ LoadErrHandler:
             GStr_SqlQuery = "Select [Account Name] from [" & ADConnectionManager.GetSQLTablesName() & GStr_DBResName & "tblAccountsList] where [ReportID] = " & Quotes(vGStr_ReportID)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
             conData = CreateObject("ADODB.Connection")
             intConnectionOpen = OpenConnection(conData, GStr_Table)
 
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             intConnectionOpen = OpenDBConnectionEx(conData, GStr_Table)
         End If
 
 
         If intConnectionOpen Then
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 rsData = CreateObject("ADODB.Recordset")
                 blnRsData = OpenRecordSet(rsData, GStr_SqlQuery, conData, CursorTypes.adOpenDynamic, LockTypes.adLockPessimistic)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 blnRsData = mGlob.OpenRecordsetEx(conData, rsData, GStr_SqlQuery)
 
             End If
@@ -673,7 +673,7 @@ LoadErrHandler:
 
                 Loop
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                     Call CloseRecordset(rsData, True)
@@ -685,7 +685,7 @@ LoadErrHandler:
 
             End If
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
 
                 Call CloseConnection(conData)

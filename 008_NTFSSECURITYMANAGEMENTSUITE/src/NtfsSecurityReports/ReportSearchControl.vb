@@ -116,7 +116,7 @@ Friend Class ReportSearchControl
             If Not SearchSettingsObject Is Nothing Then
                 ' BackEndDatabase 0 uses an Access file through ADO and 1 uses SQL Server. Any
                 ' other value does nothing.
-                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                     oConnection = CreateObject("ADODB.Connection")
                     If ReportHelpers.OpenConnection(oConnection, Me.MDBFullPath) Then
 
@@ -212,7 +212,7 @@ Friend Class ReportSearchControl
                             mDestDBObj = ""
                         End If
                     End If
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     If Database.OpenSQLConnectionEx(Me.SQLDBName, Me.oSQlCon, "", "") Then
                         ' mIsAuditorDB is set only here, on the SQL Server path. CollectDataFromDB
                         ' reads it to pick the table names, so this method must run first.
@@ -374,7 +374,7 @@ Friend Class ReportSearchControl
         Dim oDtadpt As OleDbDataAdapter = Nothing
 
         Try
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 If ReportHelpers.OpenOLEDBConnection(oCnn, Me.MDBFullPath) Then
 
                     Me.Invoke(New StatusCallback(Sub() Me.ProcessStatus.OnProcessStatusUpdate("Preparing to finalize the report. Please wait...")))
@@ -482,7 +482,7 @@ Friend Class ReportSearchControl
                 Me.SQLExportQuery = Me.SQLExportQuery.Trim
 
                 Return Me.oTable
-            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 If Database.OpenSQLConnectionEx(Me.SQLDBName, oSQlCon, "", "") Then
 
                     Me.Invoke(New StatusCallback(Sub() Me.ProcessStatus.OnProcessStatusUpdate("Preparing to finalize the report. Please wait...")))
@@ -659,7 +659,7 @@ Friend Class ReportSearchControl
                     ' ID. When SelectEntireDB is set, no date filter is added.
                     sbWhere.Append(String.Format("({0}) AND ({1})", eidQuery, sHostQuery))
                 Else
-                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+                    If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                         ' Access takes #MM/dd/yyyy HH:mm:ss# literals. InvariantCulture keeps the
                         ' month and day order from following the machine locale. The upper bound
                         ' is ToDate plus one day and is exclusive, so a ToDate at midnight of day
@@ -700,7 +700,7 @@ Friend Class ReportSearchControl
         Dim s_Query_3 As String
         Try
 
-            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0) Then
+            If (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess) Then
                 ObjConnection = CreateObject("ADODB.Connection")
                 If ReportHelpers.OpenConnection(ObjConnection, Me.MDBFullPath) Then
                     sChangeDumps = "NTFS_Change_Events_Dumps"
@@ -728,7 +728,7 @@ Friend Class ReportSearchControl
                         ObjConnection.execute(s_Query_3, , adExecuteNoRecords)
                     End If
                 End If
-            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1) Then
+            ElseIf (NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer) Then
                 If Database.OpenSQLConnectionEx(Me.SQLDBName, Me.oSQlCon, "", "") Then
 
                     If (String.Equals(Me.SQLDBName, NTFSSecurityManagementSuiteCommon.mGlob.NTFS_AUDITOR, StringComparison.InvariantCultureIgnoreCase)) Then

@@ -181,9 +181,9 @@ Partial Friend Class ReportWizardForm
                 Dim blnSQLDBCreationType As Boolean = False
                 ' BackEndDatabase 0 means MDB and 1 means SQL. Any other value leaves the type
                 ' empty.
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strrepdbtype = "MDB"
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strrepdbtype = "SQL"
                     If ADConnectionManager.SQLDatabaseCreation = 0 Then
                         blnSQLDBCreationType = True
@@ -266,7 +266,7 @@ Partial Friend Class ReportWizardForm
                         ' Saved accounts are reloaded only in Edit mode and only when
                         ' IsMailEnabled is false.
                         If gTaskSettings.Mode = "Edit" And Not IsMailEnabled Then
-                            ReportHelpers.LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
+                            ReportHelpers.LoadAccountsListForScanProfilePowerExport(grdSelectedAccounts, Trim(TxtTaskName.Text), tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"))
                             RefreshAccountsList()
                         End If
                     End If
@@ -275,11 +275,11 @@ Partial Friend Class ReportWizardForm
                     ' IIf evaluates both branches, so DbName and SingleSQLDbName are both called
                     ' whichever back end is in use. When the enumerated shares have changed, the
                     ' old selection is cleared before the grid is reloaded.
-                    Dim blnRefreshShares As Boolean = IsShareListChanged(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    Dim blnRefreshShares As Boolean = IsShareListChanged(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     If blnRefreshShares Then
                         ClearShareSelection(tvwReports.SelectedNode.Name)
                     End If
-                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     ' The saved share selection is applied only on the first visit; later visits
                     ' skip it.
                     If Not IsFolderSelected Then
@@ -300,11 +300,11 @@ Partial Friend Class ReportWizardForm
             Case 3
                 If Me.IsShareReport Then
                     Cursor.Current = Cursors.WaitCursor
-                    Dim blnRefreshShares As Boolean = IsShareListChanged(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    Dim blnRefreshShares As Boolean = IsShareListChanged(tvwReports.SelectedNode.Name, "Reports-Enumeration-Shares", IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     If blnRefreshShares Then
                         ClearShareSelection(tvwReports.SelectedNode.Name)
                     End If
-                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                    LoadShareList(grdFolders, tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator")), SelectedAccountsCollection, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
                     If Not IsFolderSelected Then
                         LoadSelectedShares(grdFolders, tvwReports.SelectedNode.Name, SelectedAccountsCollection)
                         IsFolderSelected = True
@@ -407,7 +407,7 @@ Partial Friend Class ReportWizardForm
                     End If
                     ' chkValidateError is stored as "Y"/"N", and optCollectData is stored inverted:
                     ' checked saves "N".
-                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
+                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
                     ShowSummary()
                     Me.fraSummary.Visible = True
                     Me.txtSchedule.Focus()
@@ -444,8 +444,8 @@ Partial Friend Class ReportWizardForm
                     End If
 
 
-                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
-                    ReportHelpers.SaveReportDisplayOptions(Trim(Me.TxtTaskName.Text), Me.tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), Me.chkHideIdenticalPermissions.Checked)
+                    ReportHelpers.SaveFolderPermBuiltinReportLevelOptions(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), Me.tvwReports.SelectedNode.Name, (chkHideIdenticalPermissions.CheckState = System.Windows.Forms.CheckState.Checked), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), (Me.chkIncludeMembership.CheckState = System.Windows.Forms.CheckState.Checked), (Me.chkIncludeSid.CheckState = System.Windows.Forms.CheckState.Checked), IIf(Me.chkValidateError.Checked, "Y", "N"), IIf(Me.optCollectData.Checked = True, "N", "Y"), Me.ValidationMailServer, Me.ValidationMailSubject, Me.ValidationMailBody, Me.ValidationFromAddress, Me.ValidationToAddress, blnIsHighlight, Me.SelectedErrors, Me.SelectedPermissions, Me.SelectedAccountcategory, Me.chkIncludeErrors.Checked, Me.chkExcludeInheritedPermissions.Checked, Me.FilterConditions, Me.CustomFields, Me.chkIncludeMember.CheckState = System.Windows.Forms.CheckState.Checked, Me.UnknownAccounts, Me.DisabledAccounts, Me.ExpiredAccounts, Me.chkIncludefiles.CheckState = System.Windows.Forms.CheckState.Checked)
+                    ReportHelpers.SaveReportDisplayOptions(Trim(Me.TxtTaskName.Text), Me.tvwReports.SelectedNode.Name, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("TempScheduleInfo"), StartupModule.GObj_DataHandler.SingleSQLDbName("TempScheduleInfo")), StartupModule.GObj_DataHandler.GetTableResName("TempScheduleInfo"), Me.chkHideIdenticalPermissions.Checked)
                     ShowSummary()
                     Me.fraSummary.Visible = True
                     Me.txtSchedule.Focus()

@@ -119,9 +119,9 @@ Partial Friend Class ReportWizardForm
                 strDBConnString = String.Empty
                 IsSharepointDatabase = False
                 'chk Backend database
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     strDBConnString = "MDB"
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strDBConnString = "SQL"
                     ' This is True only for a SQL back end that keeps all data in a single database.
                     If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.SingleDB Then

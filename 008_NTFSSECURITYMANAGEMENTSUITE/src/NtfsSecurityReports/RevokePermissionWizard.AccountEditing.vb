@@ -13,16 +13,16 @@ Partial Friend Class RevokePermissionWizard
         Dim strGetAccount As String = [String].Empty
         Dim adoConn As Object = Nothing
         Dim adoRs As Object = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Stored server names carry a leading "\\", so the query matches "\\" + strServerName.
             ' For example, FS01 is matched as \\FS01.
             strGetAccount = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " + Quotes("\\" + strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' For BackEndDatabase 1 the table is qualified with the database name and dbo schema.
             ' For any other value the query stays empty and neither branch below runs.
             strGetAccount = "Select [Account Name],[Account Type],[ServerName] from [" + strDBName + "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = " + Quotes("\\" + strServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             adoConn = CreateObject("ADODB.Connection")
             adoRs = CreateObject("ADODB.Recordset")
             If OpenConnection(adoConn, strDBName) Then
@@ -44,7 +44,7 @@ Partial Friend Class RevokePermissionWizard
                 End If
             End If
             CloseConnection(adoConn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(adoConn, strDBName) Then
                 If OpenRecordsetEx(adoConn, adoRs, strGetAccount) Then
                     Do While Not adoRs.EOF

@@ -18,9 +18,9 @@ Partial Friend Class RevokePermissionWizard
 
         ' Back end 0 reads from the table in the database opened by name. Back end 1 uses a
         ' three-part SQL Server name and parameter.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = ?"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             ' Doubling "]" keeps a database name that contains "]" from closing the bracketed
             ' identifier early.
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblDCAllAccounts] where [ServerName] = @ServerName"
@@ -42,7 +42,7 @@ Partial Friend Class RevokePermissionWizard
         ' the previous server's rows.
         objgrdview.DataSource = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If ReportHelpers.OpenOLEDBConnection(objConn, strDBName) Then
                 objAdp = New OleDb.OleDbDataAdapter(strQuery, objConn)
                 ' OLE DB binds parameters by position to the "?" placeholder, so the name given
@@ -55,7 +55,7 @@ Partial Friend Class RevokePermissionWizard
                 objgrdview.DataSource = objDs.Tables("ResultTable")
             End If
             ReportHelpers.CloseOLEDBConnection(objConn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
             If ReportHelpers.OpenSQLConnection(SQLConn, "") Then
                 sqlAdp = New SqlClient.SqlDataAdapter(strQuery, SQLConn)
@@ -92,10 +92,10 @@ Partial Friend Class RevokePermissionWizard
                     For Each skey In SelectedDC.Keys()
                         ' IIf evaluates both name lookups on every iteration. Only the one
                         ' matching the back end is used.
-                        AddDCAllAccountsListToListView(skey, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddDCAllAccountsListToListView(skey, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                     For Each skey In SelectedWk.Keys()
-                        AddAllWksAccountsListToListView(skey, IIf(ADConnectionManager.BackEndDatabase = 0, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
+                        AddAllWksAccountsListToListView(skey, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
                     Next
                 Case "AddProfileShares"
                     AddSharesFromProfile(SourceGrid, _shareDomains)
@@ -434,15 +434,15 @@ Partial Friend Class RevokePermissionWizard
         objConn = Nothing
         objrs = Nothing
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' Stored server names carry a leading "\\", so a plain name such as SRV01 is matched
             ' as "\\SRV01".
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & Replace(strDBName, "]", "]]") & "].dbo.[EnumerationtblAllAccounts] where [ServerName]= " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("\\" & ServerName)
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ' The ADO objects are created late-bound, so the ADODB COM classes must be registered
             ' on the machine.
             objConn = CreateObject("ADODB.Connection")
@@ -473,7 +473,7 @@ Partial Friend Class RevokePermissionWizard
                 End If
             End If
             ReportHelpers.CloseConnection(objConn)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
 
             If ReportHelpers.OpenDBConnectionEx(objConn, strDBName) = True Then

@@ -18,15 +18,15 @@ Namespace NtfsSecurityReports
             Try
                 ' Only back-end values 0 and 1 are handled. Any other value leaves isConnected
                 ' False, and nothing is saved or recorded.
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     connection = CreateObject("ADODB.Connection")
                     isConnected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     isConnected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")) 'Open the Database for Permission Manager
                 End If
                 If isConnected Then
                     reportName = taskName
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ' Existing rows for this task and object type are deleted first, so saving
                         ' again replaces the entry instead of adding a duplicate. 128 is ADO's
                         ' adExecuteNoRecords, so the delete returns no recordset.
@@ -35,7 +35,7 @@ Namespace NtfsSecurityReports
                         ' "where 1=2" matches no rows, so the recordset opens empty and serves
                         ' only to give the table's columns for AddNew.
                         isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                    ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskName) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                         isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                     End If
@@ -50,7 +50,7 @@ Namespace NtfsSecurityReports
                         recordset("HostOption") = hostOption
                         recordset("ProfileName") = profileName
                         recordset.Update()
-                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                        If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                             ReportHelpers.CloseRecordset(recordset, True)
                         Else
                             ReportHelpers.CloseRecordsetEx(recordset)
@@ -58,7 +58,7 @@ Namespace NtfsSecurityReports
                         isRecordsetOpen = False
                     End If
                     ' Each back end must be closed with the helper matching how it was opened.
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(connection)
                     Else
                         ReportHelpers.CloseDBConnectionEx(connection)
@@ -71,14 +71,14 @@ Namespace NtfsSecurityReports
             Catch ex As Exception
                 Call NTFSSecurityManagementSuiteCommon.mGlob.WriteToLog(Err.Number, Err.Description, "NTFSMANAGER-Main-frmRevokePermissionWizard", "AddServersForPermissionsReportsInDBInteractive")
                 If isRecordsetOpen Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
                 If isConnected Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseConnection(connection)
                     Else
                         ReportHelpers.CloseDBConnectionEx(connection)
@@ -188,10 +188,10 @@ Namespace NtfsSecurityReports
 
             isConnected = False
             Dim isRecordsetOpen As Boolean = False
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 connection = CreateObject("ADODB.Connection")
                 isConnected = ReportHelpers.OpenConnection(connection, StartupModule.GObj_DataHandler.DbName("Permission Manager"))
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 isConnected = ReportHelpers.OpenDBConnectionEx(connection, StartupModule.GObj_DataHandler.SingleSQLDbName("Permission Manager")) 'Open the Database for Permission Manager
             End If
             If isConnected Then
@@ -200,11 +200,11 @@ Namespace NtfsSecurityReports
                 taskValue = taskName
                 Dim hostValue As String
                 Dim serverName As String
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     connection.Execute("Delete from [tblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                     recordset = CreateObject("ADODB.Recordset")
                     isRecordsetOpen = ReportHelpers.OpenRecordSet(recordset, "Select * from tblRevokeHostsListForObjectEnum" & " where 1=2", connection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     connection.Execute("Delete from [PermissionManagertblRevokeHostsListForObjectEnum] where [TaskName] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(taskValue) & " and [Enum Object Type] = " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(enumObjectType), , adExecuteNoRecords)
                     isRecordsetOpen = NTFSSecurityManagementSuiteCommon.mGlob.OpenRecordsetEx(connection, recordset, "Select * from [PermissionManagertblRevokeHostsListForObjectEnum]" & " where 1=2")
                 End If
@@ -226,13 +226,13 @@ Namespace NtfsSecurityReports
                 End If
                 Finally
                 If isRecordsetOpen Then
-                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                    If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                         ReportHelpers.CloseRecordset(recordset, True)
                     Else
                         ReportHelpers.CloseRecordsetEx(recordset)
                     End If
                 End If
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.CloseConnection(connection)
                 Else
                     ReportHelpers.CloseDBConnectionEx(connection)
@@ -397,7 +397,7 @@ Namespace NtfsSecurityReports
                             ' IIf is a function, so both DbName and SingleSQLDbName are evaluated
                             ' on every call whatever the back end is. Only the chosen result is
                             ' passed on.
-                            Call ScanActiveDirectoryForSecurityPrincipals(strDCQuery, TargetGrid, strSearchDC, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                            Call ScanActiveDirectoryForSecurityPrincipals(strDCQuery, TargetGrid, strSearchDC, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                         End If
 
                     ElseIf SearchKey = 1 Then
@@ -408,7 +408,7 @@ Namespace NtfsSecurityReports
                             ReportHelpers.GetComputerListView(SelectProfile, ListOfComputers)
 
                             Dim ListOfAccounts As New List(Of String)
-                            Call CollectServersWithoutStatus(ListOfComputers, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), ListOfAccounts, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
+                            Call CollectServersWithoutStatus(ListOfComputers, "Reports-Enumeration-UserGroups", CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), ListOfAccounts, StartupModule.GObj_DataHandler.GetTableResName("Enumerator"))
 
                             If ListOfAccounts.Count > 0 Then Call PrepareEnumerationTables(ListOfAccounts)
 
@@ -419,7 +419,7 @@ Namespace NtfsSecurityReports
                         ' This must stay after the key 1 branch above, because it reads
                         ' ListOfComputers as that branch filled it. With the placeholder profile
                         ' the list is still empty when passed here.
-                        Call BuildAccountTypeFilter(TargetGrid, ListOfComputers, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
+                        Call BuildAccountTypeFilter(TargetGrid, ListOfComputers, CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, StartupModule.GObj_DataHandler.DbName("Enumerator"), StartupModule.GObj_DataHandler.SingleSQLDbName("Enumerator"))), IsUser, IsLocalGroup, isGlobalGroup)
                     End If
                 Next
 
@@ -455,9 +455,9 @@ Namespace NtfsSecurityReports
                     hostName = Mid(hostName, InStr(hostName, "\") + 1)
                 End If
                 hostNames(index) = hostName
-                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+                If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     Call StartupModule.GObj_DataHandler.CheckDb("Enumerator")
-                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     Call StartupModule.GObj_DataHandler.CheckSQLDBTables("Enumerator")
                 End If
 

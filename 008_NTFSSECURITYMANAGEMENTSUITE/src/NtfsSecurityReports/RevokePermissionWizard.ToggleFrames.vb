@@ -109,9 +109,9 @@ Partial Friend Class RevokePermissionWizard
 
                         ' blnSetupDB is True only for a SQL back end created at install time. Any
                         ' other BackEndDatabase value leaves the server name empty.
-                        If ADConnectionManager.BackEndDatabase = 0 Then 'Access
+                        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 'Access
                             strSQLServerName = "MDB"
-                        ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL
+                        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL
                             strSQLServerName = "SQL"
                             If ADConnectionManager.SQLDatabaseCreation = mGlob.SQLDatabaseCreation.ALREADY_EXISTS Then
                                 blnSetupDB = True

@@ -367,7 +367,7 @@ EH:
 
         ' BackEndDatabase 1 means SQL Server and 0 means the local .mdb files. The SQL names are
         ' computed before any SQL table check in this routine.
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             mGlob.TempDBNameforSQL = mGlob.GetTempDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             ' CurrentAuthMode 0 is Windows authentication, so True is passed as the Windows flag.
@@ -426,7 +426,7 @@ EH:
 
 
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             mGlob.DBNameforSQL = mGlob.GetDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             mGlob.TempDBNameforSQL = mGlob.GetTempDBNameForSQL(ADConnectionManager.SQLDatabaseCreation)
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
@@ -451,10 +451,10 @@ EH:
         objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
         objARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objARKInfo.IsMDB = True
             objARKInfo.GetDomainList(mGlob.CurrentPath("NTFSSAMain.lst", True))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 objARKInfo.IsMDB = False
 
@@ -472,7 +472,7 @@ EH:
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseRecordsetEx(lRs)
             ReportHelpers.CloseDBConnectionEx(lCon)
         End If
@@ -501,7 +501,7 @@ EH:
         Gobj_Manager_DataHandler.CheckDb("Power Search")
         Gobj_Manager_DataHandler.CheckDb("Manager Power Search")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ' Clears the SQL copies of the four tables cleared in NTFSSAMain.lst above.
                 ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName, "")
@@ -944,9 +944,9 @@ EH:
         strDBType = FindDatabase(strFilePath, blnIsWindows, ADConnectionManager.SQLServerName, ADConnectionManager.SQLServerUserName, blnIsMultipleDb)
         Select Case strDBType
             Case "MDB"
-                ADConnectionManager.BackEndDatabase = 0
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
             Case Else
-                ADConnectionManager.BackEndDatabase = 1
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
         End Select
         ' A True flag from the file maps to SingleDB and False maps to MultipleDB. FindDatabase
         ' sets True when the file has five or fewer columns.
@@ -964,7 +964,7 @@ EH:
             ADConnectionManager.CurrentAuthMode = 0
         End If
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If Not blnIsWindows Then
                 ' If the server name, user name or password is empty, the first-time setup flag is
                 ' raised so that the connection details are asked for again.
@@ -991,7 +991,7 @@ EH:
         ReportHelpers.DeleteTableRows(bttbl, mGlob.CurrentPath("NTFSSAMain.lst", True), "")
         bttbl = "tblADServers"
         ReportHelpers.DeleteTableRows(bttbl, mGlob.CurrentPath("NTFSSAMain.lst", True), "")
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
 
                 GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -1008,10 +1008,10 @@ EH:
         objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
         objARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objARKInfo.IsMDB = True
             objARKInfo.GetDomainList(mGlob.CurrentPath("NTFSSAMain.lst", True))
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 objARKInfo.IsMDB = False
                 GObj_DataHandler.CheckSQLDBTables("DomainList")
@@ -1025,7 +1025,7 @@ EH:
             End If
         End If
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             ReportHelpers.CloseRecordsetEx(lRs)
             ReportHelpers.CloseDBConnectionEx(lCon)
         End If
@@ -1056,7 +1056,7 @@ EH:
         Gobj_Manager_DataHandler.CheckDb("Power Search")
         Gobj_Manager_DataHandler.CheckDb("Manager Power Search")
 
-        If ADConnectionManager.BackEndDatabase = 1 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If ReportHelpers.IsValidDBInputs(ADConnectionManager.SQLServerName, IIf(ADConnectionManager.CurrentAuthMode = 0, True, False), ADConnectionManager.SQLServerUserName, ADConnectionManager.SQLServerUserPassword) Then
                 ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "MainDBtblDomains]", ADConnectionManager.GetSQLDBName, "")
                 ReportHelpers.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName & "MainDBtblServers]", ADConnectionManager.GetSQLDBName, "")

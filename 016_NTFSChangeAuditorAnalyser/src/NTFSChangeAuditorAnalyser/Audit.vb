@@ -267,7 +267,7 @@ Public Class Audit
                     "[Category] Text(100), [Event ID]  Text(5), [Computer]  Text(255), [Description]  MEMO)"
                     ' 128 is the ADO adExecuteNoRecords option, so the DDL runs without building a
                     ' recordset. cn is late bound, so this call is resolved at run time.
-                    cn.Execute(strShareStr, , 128S)
+                    cn.Execute(strShareStr, , adExecuteNoRecords)
                 End If
                 If DataHandler.TableExists(strDataBasePath, strComputerNameForFileTable) = False Then
                     strFileEventsStr = "CREATE TABLE [" & strComputerNameForFileTable & "](" & _
@@ -277,7 +277,7 @@ Public Class Audit
                     "[Process Name] MEMO, [Accesses] Text(150), [Accesses Description] Text(255), " & _
                     "[Change Type] Text(30), [Source] Text(255), " & _
                     "[Category]  Text(100), [Event ID]  Text(10), [Computer]  Text(255), [Description]  MEMO)"
-                    cn.Execute(strFileEventsStr, , 128S)
+                    cn.Execute(strFileEventsStr, , adExecuteNoRecords)
                 End If
                 If DataHandler.TableExists(strDataBasePath, strComputerNameForTable) = False Then
                     strSecEventsStr = "CREATE TABLE [" & strComputerNameForTable & "](" & _
@@ -287,7 +287,7 @@ Public Class Audit
                     "[Property Name] Text(50), [Old Value] MEMO, [New Value] MEMO, " & _
                     "[Change Type] Text(30), [Source] Text(255), " & _
                     "[Category]  Text(100), [Event ID]  Text(10), [Computer]  Text(255), [Description]  MEMO)"
-                    cn.Execute(strSecEventsStr, , 128S)
+                    cn.Execute(strSecEventsStr, , adExecuteNoRecords)
                 End If
                 If DataHandler.TableExists(strDataBasePath, strComputerNameForListenerServiceLogsTable) = False Then
                     strCreationQueryForInfoTable = String.Format("CREATE TABLE [{0}] " & _
@@ -295,7 +295,7 @@ Public Class Audit
                     "[{2}] Text(255)," & _
                     "[{3}] Text(255)," & _
                     "[{4}] Text(20))", strComputerNameForListenerServiceLogsTable, "Host Name", "Domain Name", "Status", "Log Path Name")
-                    cn.Execute(strCreationQueryForInfoTable, , 128S)
+                    cn.Execute(strCreationQueryForInfoTable, , adExecuteNoRecords)
                 End If
                 ' AUTOINCREMENT makes Record Number a counter that the Access engine fills in,
                 ' matching IDENTITY on SQL Server.
@@ -310,7 +310,7 @@ Public Class Audit
                     "[{7}] Text(255)," & _
                     "[{8}] DateTime)", strComputerNameForAlerts, "Record Number", "Host Name", "Domain Name", "Event ID", _
                     "Log Path Name", "Event Message", "Mail Alert Status", "ReportGenerated Date")
-                    cn.Execute(strCreationQueryForAlertsTable, , 128S)
+                    cn.Execute(strCreationQueryForAlertsTable, , adExecuteNoRecords)
                 End If
             End If
         Catch ex As Exception

@@ -105,17 +105,17 @@ Public Class DataHandler
                         If Not ResourceTableExists(AObj_ObjSqlConnection, GetSQLTablesName & AStr_ResourceName) Then
                             ' 128 is ADO's adExecuteNoRecords: the statement runs without building
                             ' a recordset.
-                            AObj_ObjSqlConnection.Execute("Create Table  [" & GetSQLTablesName & AStr_ResourceName & "tblShares] ([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , 128S)
+                            AObj_ObjSqlConnection.Execute("Create Table  [" & GetSQLTablesName & AStr_ResourceName & "tblShares] ([DomainName] nvarchar(255), [ServerName] nvarchar(255), [Share Name] nvarchar(255), [Share Path] nvarchar(255))", , adExecuteNoRecords)
                             MakeDefaultSQLTablesWithRes(AObj_ObjSqlConnection, AStr_DBName, AStr_ResourceName)
                         End If
                     Case "DomainList"
                         ' Only tables already under the "MainDB" prefix block creation, so all
                         ' four tables are created together or not at all.
                         If Not ResourceTableExists(AObj_ObjSqlConnection, GetSQLTablesName & AStr_ResourceName) Then
-                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblDomains]([Domain Name] nvarchar(255))", , 128S)
-                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblServers]([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Server Type] nvarchar(255))", , 128S)
-                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblADDomains]([Domain Name] nvarchar(255),[Forest Name] nvarchar(100))", , 128S)
-                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblADServers]([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Server Type] nvarchar(255))", , 128S)
+                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblDomains]([Domain Name] nvarchar(255))", , adExecuteNoRecords)
+                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblServers]([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Server Type] nvarchar(255))", , adExecuteNoRecords)
+                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblADDomains]([Domain Name] nvarchar(255),[Forest Name] nvarchar(100))", , adExecuteNoRecords)
+                            AObj_ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & AStr_ResourceName & "tblADServers]([Domain Name] nvarchar(255), [Host Name] nvarchar(255), [Server Type] nvarchar(255))", , adExecuteNoRecords)
                         End If
                 End Select
                 CheckSQLDBTables = True
@@ -159,9 +159,9 @@ Public Class DataHandler
     Public Sub MakeDefaultSQLTablesWithRes(ByRef ObjSqlConnection As Object, ByVal stDBName As String, ByVal strResourceName As String)
         Try
             ' One Try covers all three statements, so if one fails, the ones after it are not run.
-            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , 128S)
-            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , 128S)
-            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblComparison] (Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , 128S)
+            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblError]  (Src nvarchar(255), ReportName nvarchar(255), ErrorNumber bigint, ErrorItemName nvarchar(255), ErrorMessage nvarchar(max))", , adExecuteNoRecords)
+            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblStatus] (Src nvarchar(255), ReportName nvarchar(255), ReportStatus nvarchar(2),[ReportDate] nvarchar(100))", , adExecuteNoRecords)
+            ObjSqlConnection.Execute("Create Table [" & GetSQLTablesName & strResourceName & "tblComparison] (Category nvarchar(255), Property nvarchar(255), Value1 nvarchar(max), Value2 nvarchar(max), Value3 nvarchar(max), Value4 nvarchar(max), Value5 nvarchar(max), Value6 nvarchar(max), Sno Integer)", , adExecuteNoRecords)
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, MStr_Filer, "MakeDefaultSQLTablesWithRes")
         End Try
@@ -292,19 +292,19 @@ L0:
                 If Not TableExists(strDBPath, StrChangeShareEvent_TablesName) Then
 
                     StrCreateQuery = "CREATE TABLE [" & StrChangeShareEvent_TablesName & "]([Host Name] Text(255), [Domain Name] Text(25), [ReportGenerated Date] DateTime, [Change made by] Text(255), [Change made on] DateTime, [Share Name] MEMO, [Local Path] MEMO, [Object Type] Text(50), [Change Type] Text(30), [Client Address] Text(40), [Property Name] Text(50), [Old Value] MEMO, [New Value] MEMO, [Source] Text(255), [Category] Text(100), [Event ID]  Text(5), [Computer]  Text(255), [Description]  MEMO)"
-                    MDBConnection.execute(StrCreateQuery, , 128S)
+                    MDBConnection.execute(StrCreateQuery, , adExecuteNoRecords)
                 End If
 
                 If Not TableExists(strDBPath, StrAccessFileEvents_TablesName) Then
 
                     StrCreateQuery = "CREATE TABLE [" & StrAccessFileEvents_TablesName & "]([Host Name] Text(255), [Domain Name] Text(25), [ReportGenerated Date] DateTime, [Change made by] Text(255), [Change made on] DateTime, [Object Name] MEMO, [Local Path] MEMO, [Object Type] Text(50), [Process Name] MEMO, [Accesses] Text(150), [Accesses Description] Text(255), [Change Type] Text(30), [Source] Text(255), [Category]  Text(100), [Event ID]  Text(10), [Computer]  Text(255), [Description]  MEMO)"
-                    MDBConnection.execute(StrCreateQuery, , 128S)
+                    MDBConnection.execute(StrCreateQuery, , adExecuteNoRecords)
                 End If
 
                 If Not TableExists(strDBPath, StrChangeEvent_TablesName) Then
 
                     StrCreateQuery = "CREATE TABLE [" & StrChangeEvent_TablesName & "]([Host Name] Text(255), [Domain Name] Text(25), [ReportGenerated Date] DateTime, [Change made by] Text(255), [Change made on] DateTime, [Object Name] MEMO, [Local Path] MEMO, [Object Type] Text(50), [Property Name] Text(50), [Old Value] MEMO, [New Value] MEMO, [Change Type] Text(30), [Source] Text(255), [Category]  Text(100), [Event ID]  Text(10), [Computer]  Text(255), [Description]  MEMO)"
-                    MDBConnection.execute(StrCreateQuery, , 128S)
+                    MDBConnection.execute(StrCreateQuery, , adExecuteNoRecords)
                 End If
 
                 If Not TableExists(strDBPath, StrChangeInfo_TablesName) Then
@@ -318,7 +318,7 @@ L0:
                                                      "Domain Name", _
                                                      "Status", _
                                                      "Log Path Name")
-                    MDBConnection.execute(StrCreateQuery, , 128S)
+                    MDBConnection.execute(StrCreateQuery, , adExecuteNoRecords)
                 End If
 
                 If Not TableExists(strDBPath, StrChangeAlert_TablesName) Then
@@ -335,7 +335,7 @@ L0:
                                                    "Event Message", _
                                                    "Mail Alert Status", _
                                                    "ReportGenerated Date")
-                    MDBConnection.execute(StrCreateQuery, , 128S)
+                    MDBConnection.execute(StrCreateQuery, , adExecuteNoRecords)
                 End If
                 CheckForServiceTables = True
             End If

@@ -75,7 +75,7 @@ Public Class Enumerator
                     objARK_a.EnumerateObjectsEx(Str_ServerNm_3, .CollectionKey, .DbName(MODULE_NAME), objDUNPInfo_3.UserName, objDUNPInfo_3.Password)
 
                     UpdateSharesWithDomainInfo(Str_ServerNm_3, .CollectionKey, _
-                                                           IIf(ADConnectionManager.BackEndDatabase = 0, .DbName(MODULE_NAME), .SingleSQLDbName(MODULE_NAME)), _
+                                                           IIf(ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, .DbName(MODULE_NAME), .SingleSQLDbName(MODULE_NAME)), _
                                                            objDUNPInfo_3.DomainName, "Enumeration")
                 Next
 
@@ -96,7 +96,7 @@ Public Class Enumerator
                 Select Case Replace(.GStr_Tab, "Reports-", String.Empty)
                     Case "Enumeration-UserGroups"
                         ReDim Arr_TableNames(0)
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
                             Arr_TableNames(0) = "[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblAllAccounts]"
 
                         Else
@@ -105,7 +105,7 @@ Public Class Enumerator
                         End If
                     Case ENUMERATION_SHARES
                         ReDim Arr_TableNames(0)
-                        If ADConnectionManager.BackEndDatabase = 1 Then
+                        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
                             Arr_TableNames(0) = "[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblShares]"
 
                         Else

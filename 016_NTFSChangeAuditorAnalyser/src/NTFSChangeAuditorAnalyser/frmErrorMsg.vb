@@ -133,11 +133,11 @@ DeleteDBError:
         GrdErr.Rows.Clear()
         ' 0 opens the database as a Jet file at mstr_DbName, and 1 goes through
         ' OpenDBConnectionEx.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
             lsdApp = CreateObject("ADODB.Connection")
             lsdRec = CreateObject("ADODB.Recordset")
             lsdApp.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & mstr_DbName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
             OpenDBConnectionEx(lsdApp, mstr_DbName)
         End If
 

@@ -452,7 +452,7 @@ ErrorHandler:
                 .Columns.Add(colDataSource)
 
                 ' Nothing at all is done unless BackEndDatabase is 1.
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strDBName = ADConnectionManager.GetSQLDBName()
                     strCredentialFile = mGlob.CurrentPath("SavedProfiles.dat", True)
                     ' The destination table is handed to ZapSQLTable before the source is opened,
@@ -582,7 +582,7 @@ ErrorHandler:
                 .Columns.Add(colVersion)
                 .Columns.Add(colObsolete)
 
-                If ADConnectionManager.BackEndDatabase = 1 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     strDBName = ADConnectionManager.GetSQLDBName()
                     strCredentialFile = mGlob.CurrentPath("SavedProfiles.dat", True)
                     mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "SCPRCOMPtblSavedProfiles]", strDBName, "")

@@ -17,14 +17,14 @@ Partial Public Class frmAccLoadDlg
         Dim objConnection, objRecordset As Object
         objConnection = Nothing
         objRecordset = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblDCAllAccounts] where [ServerName] = " & _
             mGlob.Quotes("\\" & strServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & _
                 "EnumerationtblDCAllAccounts] where [ServerName] = " & mGlob.Quotes("\\" & strServerName)
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If OpenConnection(objConnection, strDBName) Then
@@ -38,7 +38,7 @@ Partial Public Class frmAccLoadDlg
                 End If
             End If
             CloseConnection(objConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(objConnection, strDBName) Then
                 If OpenRecordsetEx(objConnection, objRecordset, strQuery) Then
                     Do While Not objRecordset.EOF
@@ -77,16 +77,16 @@ ErrHandler:
         Dim objConnection, objRecordset As Object
         objConnection = Nothing
         objRecordset = Nothing
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [tblAllAccounts] where [ServerName]= " & _
             mGlob.Quotes("\\" & ServerName)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & _
                 "EnumerationtblAllAccounts] where [ServerName]= " & mGlob.Quotes("\\" & ServerName)
         End If
 
 
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             objConnection = CreateObject("ADODB.Connection")
             objRecordset = CreateObject("ADODB.Recordset")
             If OpenConnection(objConnection, strDBName) Then
@@ -100,7 +100,7 @@ ErrHandler:
                 End If
             End If
             CloseConnection(objConnection)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If OpenDBConnectionEx(objConnection, strDBName) Then
                 If OpenRecordsetEx(objConnection, objRecordset, strQuery) Then
                     Do While Not objRecordset.EOF
@@ -124,9 +124,9 @@ ErrHandler:
         Dim strQuery As String = String.Empty
         Dim Mcon As OleDbConnection
         Dim MDataAdapter As OleDbDataAdapter
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name] from [tblDCAllAccounts] where [ServerName] in " & " (" & strServerName & ")"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             strQuery = "Select [Account Name],[Account Type],[ServerName] as [Server Name]  from [" & strDBName & "].dbo.[" & ADConnectionManager.GetSQLTablesName & "EnumerationtblDCAllAccounts] where [ServerName] in " & " (" & strServerName & ")"
         End If
         Dim sqlCon As SqlConnection
@@ -141,7 +141,7 @@ ErrHandler:
         Else
             objgrdview.DataSource = Nothing
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             If AppHelpers.OpenOLEDBConnection(Mcon, strDBName) Then
                 MDataAdapter = New OleDbDataAdapter(strQuery, Mcon)
                 dsResult = New DataSet()
@@ -152,7 +152,7 @@ ErrHandler:
                 objgrdview.DataSource = dsResult.Tables("ResultTable")
             End If
             AppHelpers.CloseOLEDBConnection(Mcon)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             If mGlob.OpenSQLConnection(sqlCon, "") Then
                 sqlAdapter = New SqlDataAdapter(strQuery, sqlCon)
                 dsResult = New DataSet()

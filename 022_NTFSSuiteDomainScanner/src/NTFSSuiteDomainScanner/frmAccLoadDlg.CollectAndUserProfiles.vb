@@ -67,7 +67,7 @@ L1:
             Dim objSession As Object
             Collect = True
             iIndex = -1
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
                 strStatusTable = "[" & GetSQLTablesName() & "Enumerationtblstatus]"
             Else
                 strStatusTable = "[tblstatus]"
@@ -76,7 +76,7 @@ L1:
             ' "Enumeration-UserGroups" report. A server that already has a row is skipped. With
             ' BackEndDatabase = 1 the query goes to the SQL database and its prefixed table;
             ' otherwise it goes to the local Enumeration.ark file.
-            If Not HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, CurrentPath(ENUMERATION, True), GetSQLDBName()))) Then
+            If Not HasData("Select [ReportStatus] from " & strStatusTable & " where [Src] = " & Quotes("\\" & varServers) & " And [ReportName] = " & Quotes("Enumeration-UserGroups"), CStr(IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, CurrentPath(ENUMERATION, True), GetSQLDBName()))) Then
                 iIndex = iIndex + 1
                 ReDim strServers(iIndex)
                 ReDim strUserNames(iIndex)
@@ -119,7 +119,7 @@ L1:
             objARKInfo.bstrInteractive = "Y"
             objARKInfo.ErrorLogFileName = CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True)
             objARKInfo.IsMDB = True
-            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 1 Then
+            If NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.SQLServer Then
                 ' "where 1=2" returns no rows, giving empty recordsets that carry each table's
                 ' columns for the enumerator to add to. If any of the three cannot be opened,
                 ' nothing is enumerated.
@@ -130,7 +130,7 @@ L1:
                 objARKInfo.rsSQLConnct = rsAccounts
                 objARKInfo.rsStatus = rsStatus
                 objARKInfo.rsErrorInfo = rsErrorInfo
-            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0 Then
+            ElseIf NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess Then
                 objARKInfo.IsMDB = True
             End If
             ' The arrays are sized to iIndex, which is at most 0 here, so this loop covers one

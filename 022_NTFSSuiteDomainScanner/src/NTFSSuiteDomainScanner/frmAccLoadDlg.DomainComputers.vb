@@ -28,9 +28,9 @@ Partial Public Class frmAccLoadDlg
         Dim UsemdbLocal As Boolean = False
         ' 0 is the local file and 1 is SQL Server. Any other value opens no recordset, so the
         ' first read of pRecordset raises and goes to the error handler.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             strQuery = "Select * from [tblServers]"
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL Server
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL Server
             strQuery = "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers]"
         End If
         ' The result is True from here on, and no later path, including the error path, sets it to
@@ -43,12 +43,12 @@ Partial Public Class frmAccLoadDlg
         Dim objARKInfo As Object
         ' The inventory is filled only when no row exists for this domain. HasData gets the local
         ' file path or the SQL database name, depending on the backend.
-        If Not (mGlob.HasData(SQLqueryGET, IIf(ADConnectionManager.BackEndDatabase = 0, mGlob.CurrentPath("NTFSSAMain.lst"), ADConnectionManager.GetSQLDBName()))) Then
+        If Not (mGlob.HasData(SQLqueryGET, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, mGlob.CurrentPath("NTFSSAMain.lst"), ADConnectionManager.GetSQLDBName()))) Then
             objARKInfo = CreateObject("NTFSSecSuiteSupport.ARKInfo")
             objARKInfo.ErrorLogFileName = mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objARKInfo.IsMDB = True
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL Server
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL Server
                 objARKInfo.IsMDB = False
                 ' The "where 1=2" query returns no rows but carries the table's column layout, and
                 ' it is handed to the support object as rsSQLConnct. If it cannot be opened, the
@@ -59,19 +59,19 @@ Partial Public Class frmAccLoadDlg
             ' The local file path is passed even when the backend is SQL Server.
             Call objARKInfo.GetComputersInDomain(domainName, mGlob.CurrentPath("NTFSSAMain.lst"), 0)
             ' Only the SQL branch opened pRecord and pRecordConnection, so only it closes them.
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                 mGlob.CloseRecordsetEx(pRecord)
                 mGlob.CloseDBConnectionEx(pRecordConnection)
             End If
             objARKInfo = Nothing
         End If
         ' The rows are read only after the optional fill, so computers just stored are included.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             pConnection = CreateObject("ADODB.Connection")
             pRecordset = CreateObject("ADODB.Recordset")
             Call mGlob.OpenConnection(pConnection, mGlob.CurrentPath("NTFSSAMain.lst"))
             Call mGlob.OpenRecordSet(pRecordset, "Select * from tblServers where [Domain Name]='" & Replace(domainName, "'", "''") & "'", pConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockReadOnly, mGlob.CursorLocationEnum.adUseClient)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL Server
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL Server
             If mGlob.OpenDBConnectionEx(pConnection, ADConnectionManager.GetSQLDBName()) Then
                 mGlob.OpenRecordsetEx(pConnection, pRecordset, "Select * from [" & ADConnectionManager.GetSQLTablesName() & "MainDBtblServers] where [Domain Name]='" & Replace(domainName, "'", "''") & "'")
             End If
@@ -222,7 +222,7 @@ Partial Public Class frmAccLoadDlg
 ' This point is reached both after a normal run and by Resume from the error handler. The
 ' recordset and connection are closed here with the calls that match the backend.
 ErrorHandler:
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             mGlob.CloseRecordset(pRecordset, True)
             mGlob.CloseConnection(pConnection)
         Else

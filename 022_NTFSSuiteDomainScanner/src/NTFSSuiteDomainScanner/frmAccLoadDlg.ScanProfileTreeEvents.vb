@@ -89,7 +89,7 @@ Partial Public Class frmAccLoadDlg
                             ' other value selects the SQL database name. IIf evaluates both
                             ' branches, so CurrentPath and GetSQLDBName are both called whichever
                             ' store is used.
-                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
                         Else
                             Dim Domain As String = String.Empty
                             If Not NodeTok.Parent.Parent Is Nothing Then
@@ -99,7 +99,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = cServer
                             ReferenceTreeNode = NodeTok
                             ISScanProfile = False
-                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
                         End If
                     ElseIf (NodeTok.Parent.Tag = WK_KEY) Then
                         Dim Domain As String = String.Empty
@@ -110,7 +110,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = NodeTok
                         ISScanProfile = False
-                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
 
                     End If
                 End If
@@ -136,7 +136,7 @@ Partial Public Class frmAccLoadDlg
                             Collect(cServer, Domain, NTFSSecurityManagementSuiteCommon.mGlob.RetrieveDataFromConfiguration, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             ReferenceTreeNode = NodeTok
                             ISScanProfile = True
-                            AddDCAllAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                            AddDCAllAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
                         Else
                             Dim Domain As String = String.Empty
                             If (Not NodeTok.Parent Is Nothing) Then
@@ -146,7 +146,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = cServer
                             ReferenceTreeNode = NodeTok
                             ISScanProfile = True
-                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                            AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
 
                         End If
 
@@ -159,7 +159,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = NodeTok
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
                     Else
                         Dim Domain As String = String.Empty
                         If (Not NodeTok.Parent Is Nothing) Then
@@ -169,7 +169,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = NodeTok
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                        AddAllWksAccountsListToListView(NodeTok, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
 
                     End If
 
@@ -285,7 +285,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = cServer
                             ReferenceTreeNode = oItem
                             ISScanProfile = False
-                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
                         Else
                             Dim Domain As String = String.Empty
                             If Not oItem.Parent.Parent Is Nothing Then
@@ -295,7 +295,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = cServer
                             ReferenceTreeNode = oItem
                             ISScanProfile = False
-                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
                         End If
                     ElseIf (oItem.Parent.Tag = WK_KEY) Then
                         Dim Domain As String = String.Empty
@@ -306,7 +306,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = oItem
                         ISScanProfile = False
-                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
+                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), False)
                     End If
                 End If
             End If
@@ -326,7 +326,7 @@ Partial Public Class frmAccLoadDlg
                             Collect(cServer, Domain, NTFSSecurityManagementSuiteCommon.mGlob.RetrieveDataFromConfiguration, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log", True))
                             ReferenceTreeNode = oItem
                             ISScanProfile = True
-                            AddDCAllAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                            AddDCAllAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
                         Else
                             Dim Domain As String = String.Empty
                             If Not oItem.Parent Is Nothing Then
@@ -336,7 +336,7 @@ Partial Public Class frmAccLoadDlg
                             ServerName = cServer
                             ReferenceTreeNode = oItem
                             ISScanProfile = True
-                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                            AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
 
                         End If
 
@@ -349,7 +349,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = oItem
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
 
 
                     Else
@@ -361,7 +361,7 @@ Partial Public Class frmAccLoadDlg
                         ServerName = cServer
                         ReferenceTreeNode = oItem
                         ISScanProfile = True
-                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = 0, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
+                        AddAllWksAccountsListToListView(oItem, cServer, IIf(NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess, NTFSSecurityManagementSuiteCommon.mGlob.CurrentPath(ENUMERATION, True), NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLDBName), True)
                     End If
                 End If
             End If

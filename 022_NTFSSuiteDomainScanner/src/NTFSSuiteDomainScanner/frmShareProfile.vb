@@ -837,8 +837,8 @@ Err_Handler:
             ' pick Access table names and connections, then set back to 1. If anything in between
             ' throws, the Finally sets it back to 1. This block runs only when
             ' ValidateInputs passed.
-            If ADConnectionManager.BackEndDatabase = 1 And blnValid = True Then
-                ADConnectionManager.BackEndDatabase = 0
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer And blnValid = True Then
+                ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                 Try
                 ' The Access copy is deleted before ValidateInputsforMDB runs, so its
                 ' duplicate-name check no longer finds this profile.
@@ -853,7 +853,7 @@ Err_Handler:
                     Me.DialogResult = DialogResult.OK
                 End If
                 Finally
-                    ADConnectionManager.BackEndDatabase = 1
+                    ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                 End Try
             End If
 
@@ -881,19 +881,19 @@ Err_Handler:
             ' 128 is ADO's adExecuteNoRecords option, so Execute builds no recordset for the
             ' DELETE.
             objConnection.Execute("DELETE FROM " & strTablename & " WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             End If
         End If
 L0:
         eReturn = eResult
         If Not (objRecordset Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordset)
             End If
         End If
         If Not (objConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             End If
         End If
@@ -967,19 +967,19 @@ L1:
     Private Function DeleteShareProfileInDB(ByVal strProfileName As String, ByVal strDbName As String, ByVal strErrorLogFile As String) As Boolean
         Dim objConnection As Object = Nothing
         Dim blnOpen As Boolean = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             blnOpen = OpenConnection(objConnection, strDbName)
         Else
             blnOpen = OpenDBConnectionEx(objConnection, strDbName)
         End If
         If blnOpen = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection.Execute("DELETE FROM [tblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             Else
                 objConnection.Execute("DELETE FROM [" & ADConnectionManager.GetSQLTablesName() & "SCPRSHAREtblShareSavedProfileDetails] WHERE [Profile Name] = " & Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         Else
             CloseDBConnectionEx(objConnection)
@@ -993,13 +993,13 @@ L1:
         Dim eResult As Boolean = False
         Dim blnOpen As Boolean = False
         Dim eReturn As Boolean = False
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             blnOpen = OpenConnection(objConnection, objToSaveinDb.DatabasePath)
         Else
             blnOpen = OpenDBConnectionEx(objConnection, objToSaveinDb.DatabasePath)
         End If
         If blnOpen = True Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' WHERE 1=2 returns no rows. This gives an empty recordset with the table's
                 ' columns, to which AddNew appends without reading existing data.
                 eReturn = OpenRecordSet(objRecordset, "SELECT * FROM [tblShareSavedProfileDetails] WHERE 1=2", objConnection, mGlob.CursorTypeEnum.adOpenForwardOnly, mGlob.LockTypeEnum.adLockOptimistic, mGlob.CursorLocationEnum.adUseClient)
@@ -1018,7 +1018,7 @@ L1:
                 Next
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         Else
             CloseDBConnectionEx(objConnection)
@@ -1026,14 +1026,14 @@ L1:
 L0:
         eReturn = eResult
         If Not (objRecordset Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordset)
             Else
                 CloseRecordsetEx(objRecordset)
             End If
         End If
         If Not (objConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             Else
                 CloseDBConnectionEx(objConnection)
@@ -1060,7 +1060,7 @@ L1:
         Try
 
             strFilter = "[Profile Name]=" & Quotes(strProfileName)
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 strProfileTable = "[tblShareSavedProfileDetails]"
             Else
                 strProfileTable = "[" & ADConnectionManager.GetSQLTablesName() & "SCPRSHAREtblShareSavedProfileDetails]"
@@ -1143,9 +1143,9 @@ L1:
                 .GStr_Domain = selectedDomainName
                 .GStr_Resource = "Domains"
                 .GStr_Tab = "Domains-Shares-Enum"
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     objDataHandler.CheckDb(".")
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                     CObj(objDataHandler).CheckSQLDBTables(".")
                 End If
 
@@ -1160,7 +1160,7 @@ L1:
                     ' For "Domains", the text of the selected node in the active MDI child's tree
                     ' becomes GStr_Domain, replacing the value taken from the dialog above.
                     Me.SetDomain_Host(CObj(MdiParent.ActiveMdiChild).tvwEnterprise, .GStr_Resource)
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         objDataHandler.Gstr_TableTimeStamp = SetTimeStamp(.GStr_Resource)
                     End If
                     If gobjConnectionMGR.GetConnectionObject(selectedDomainName, objconmgr) Then
@@ -1173,7 +1173,7 @@ L1:
                     End If
                     blnRetVal = True
                     objconmgr = True
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         .Gstr_TableTimeStamp = "StandardDom"
                     End If
                     If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
@@ -1210,9 +1210,9 @@ L1:
     Public Sub FillListview(ByVal objDomain)
         ' objDomain is late-bound; only its Query property is read. The query's rows give the path
         ' in column 0 and the domain in column 1.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             FillListViewMDB(grdFolders, objDomain.Query, objDataHandler.DbName("."), , False, True)
-        ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+        ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
             FillListViewSQL(grdFolders, objDomain.Query, objDataHandler.SingleSQLDbName("."), , False, True)
         End If
     End Sub
@@ -1452,39 +1452,39 @@ Err_Handler:
         Dim AStr_Query As String = String.Empty
         Try
             If strResource = "Resources-Folders" Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ' Folder and file status rows are keyed by "\\" plus the host; share status
                     ' rows by the domain name.
                     AStr_Query = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
                 Else
                     AStr_Query = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Folders")
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 Else
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 End If
             ElseIf strResource = "Resources-Files" Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AStr_Query = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                 Else
                     AStr_Query = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "ResourcetblStatus] Where Src=" & Quotes("\\" & objDataHandler.GStr_Host) & " And ReportName = " & Quotes("Files")
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 Else
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Resources"), objDataHandler.SingleSQLDbName("Resources")), ReportGenerated, Status)
                 End If
             ElseIf strResource = "Domains-Shares" Then
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     AStr_Query = "Select ReportStatus,ReportDate from tblStatus Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes("Shares")
                 Else
                     AStr_Query = "Select ReportStatus,ReportDate from [" & ADConnectionManager.GetSQLTablesName() & "StandardDomtblStatus] Where Src=" & Quotes(objDataHandler.GStr_Domain) & " And ReportName = " & Quotes("Shares")
                 End If
-                If ADConnectionManager.BackEndDatabase = 0 Then
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                 Else
-                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = 0, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
+                    Call GetReportStatusWithTableName(AStr_Query, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, objDataHandler.DbName("Domains"), objDataHandler.SingleSQLDbName("Domains")), ReportGenerated, Status)
                 End If
             End If
         Catch ex As Exception
@@ -1505,7 +1505,7 @@ Err_Handler:
         intIsTableExists = 0
         Dim strErrorDescription As String = String.Empty
         Try
-            If ADConnectionManager.BackEndDatabase = 0 Then 'MDB
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 'MDB
                 objConnection = CreateObject("ADODB.Connection")
                 objRecordset = CreateObject("ADODB.Recordset")
                 objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & Astr_DbName)
@@ -1515,9 +1515,9 @@ Err_Handler:
 
             ' ADO's State is nonzero when the object is open.
             If objConnection.State Then
-                If ADConnectionManager.BackEndDatabase = 0 Then 'MDB
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then 'MDB
                     objRecordset.Open(strQuery, objConnection, ScanConstants.CursorTypeEnum.adOpenForwardOnly, ScanConstants.LockTypeEnum.adLockReadOnly)
-                ElseIf ADConnectionManager.BackEndDatabase = 1 Then 'SQL
+                ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then 'SQL
                     OpenRecordsetEx(objConnection, objRecordset, strQuery)
                 End If
 
@@ -1627,18 +1627,18 @@ Err_Handler:
                 Next
             End If
         End If
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             CloseConnection(objConnection)
         End If
 L0:
         eReturn = eResult
         If Not (objRecordset Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseRecordset(objRecordset)
             End If
         End If
         If Not (objConnection Is Nothing) Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 CloseConnection(objConnection)
             End If
         End If

@@ -277,7 +277,7 @@ Public Class frmUserProfiles
             dtUserGroupSchedules.Columns.Add(AccountType)
             dtUserGroupSchedules.Columns.Add(HostName)
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' The SQL table is emptied before the Access source is opened. If the open or the
                 ' read fails, the SQL table stays empty.
@@ -399,7 +399,7 @@ Public Class frmUserProfiles
             dtUserGroupSchedules.Columns.Add(HostName)
             dtUserGroupSchedules.Columns.Add(DomainName)
 
-            If ADConnectionManager.BackEndDatabase = 1 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' The SQL table is emptied first here as well, so a failed read leaves it empty.
                 mGlob.ZapSQLTable("[" & ADConnectionManager.GetSQLTablesName() & "SCPRUSERtblUserSavedProfiles]", Me.UserProfileInfoObject.DatabasePath)
@@ -538,11 +538,11 @@ Public Class frmUserProfiles
                     ' DeleteProfileFromDB reads BackEndDatabase to choose its helpers and table
                     ' names, so the flag is switched to 0 for that call and set back to 1
                     ' afterwards.
-                    If ADConnectionManager.BackEndDatabase = 1 Then
+                    If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
                         'delete MDB Database tables too
-                        ADConnectionManager.BackEndDatabase = 0
+                        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
                         DeleteProfileFromDB(Me.UserProfileInfoObject.MDBDatabasePath, lstProfiles.SelectedItem.ToString(), Me.UserProfileInfoObject.ErrorLogFileName)
-                        ADConnectionManager.BackEndDatabase = 1
+                        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer
                     End If
                     ' Reloading resets the selection to the first profile.
                     Call ReLoadProfiles()
@@ -577,7 +577,7 @@ Public Class frmUserProfiles
 
         ' BackEndDatabase 0 means Access with plain table names; any other value uses the SQL
         ' connection helpers and the prefixed table names.
-        If ADConnectionManager.BackEndDatabase = 0 Then
+        If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
             'Deleting from mdb
             blnIsDBOpen = mGlob.OpenConnection(conDB, strDBName)
             strTableName = "[tblUserSavedProfileDetails]"
@@ -596,7 +596,7 @@ Public Class frmUserProfiles
             conDB.Execute("DELETE FROM " & strTableName & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , mGlob.adExecuteNoRecords)
             conDB.Execute("DELETE FROM " & strTableName1 & " WHERE [Profile Name] = " & mGlob.Quotes(strProfileName), , mGlob.adExecuteNoRecords)
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(conDB)
             Else
                 mGlob.CloseDBConnectionEx(conDB)
@@ -607,14 +607,14 @@ Public Class frmUserProfiles
 ExitandClose:
         DeleteProfileFromDB = blnRetVal
         If Not conProfiles Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseRecordset(conProfiles, True)
             Else
                 mGlob.CloseRecordsetEx(conProfiles)
             End If
         End If
         If Not conDB Is Nothing Then
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 mGlob.CloseConnection(conDB)
             Else
                 mGlob.CloseDBConnectionEx(conDB)

@@ -117,7 +117,7 @@ Public Class ListenerStatusInfo
             ' table name depends on it.
             SQLDBName = ADConnectionManager.GetSQLDBName
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 ' OleDb Connection
                 CurrentPath = mGlob.CurrentPath("ChangeAuditor.dat", True)
 
@@ -228,7 +228,7 @@ Public Class ListenerStatusInfo
 
         Try
 
-            If ADConnectionManager.BackEndDatabase = 0 Then
+            If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                 sourceTable = "NTFS_Listener_Info"
 
@@ -241,7 +241,7 @@ Public Class ListenerStatusInfo
                 If (ListenerStatusInfo IsNot Nothing) AndAlso (ListenerStatusInfo.Count > 0) Then
 
                     ' 128 is ADO adExecuteNoRecords, so the DELETE returns no recordset.
-                    CNN.Execute("DELETE FROM [" & sourceTable & "]", , 128S)
+                    CNN.Execute("DELETE FROM [" & sourceTable & "]", , adExecuteNoRecords)
 
                     For Each ListenerStatusInfoRow In ListenerStatusInfo
 
@@ -256,7 +256,7 @@ Public Class ListenerStatusInfo
                                                 Replace(.Status, "'", "''"), Replace(.LogPathName, "'", "''"))
                         End With
 
-                        CNN.Execute(CMD, , 128S)
+                        CNN.Execute(CMD, , adExecuteNoRecords)
 
                     Next
 
@@ -264,9 +264,9 @@ Public Class ListenerStatusInfo
 
                 End If
 
-                CNN.Execute("DELETE FROM [" & sourceTable & "]", , 128S)
+                CNN.Execute("DELETE FROM [" & sourceTable & "]", , adExecuteNoRecords)
 
-            ElseIf ADConnectionManager.BackEndDatabase = 1 Then
+            ElseIf ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 
                 ' Only back end 1 is handled here. This branch uses SQLDBName as last set
                 ' elsewhere; this method does not refresh it.
@@ -351,7 +351,7 @@ Public Class ListenerStatusInfo
             ' A Nothing argument does nothing and returns False.
             If Not ListenerDatum Is Nothing Then
 
-                If ADConnectionManager.BackEndDatabase = 0 Then
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
 
                     CurrentPath = mGlob.CurrentPath("ChangeAuditor.dat", True)
 
@@ -363,7 +363,7 @@ Public Class ListenerStatusInfo
                     query = String.Format("UPDATE [{0}] SET [Status] = {1} WHERE [Host Name] = {2} ", sourceTable, _
                             Quotes(ListenerDatum.Status), Quotes(ListenerDatum.HostName))
 
-                    CNN.Execute(query, , 128S)
+                    CNN.Execute(query, , adExecuteNoRecords)
 
 
                 ElseIf OpenSQLConnection(SqlConnection, SQLDBName) = True Then
