@@ -85,6 +85,37 @@ Partial Public Class RunnerTests
         Assert.Equal({"""TaskName"",""Account Name""", """<Revoke permissions>"",""CORP\hr-staff"""}, strLines.Skip(strLines.Length - 2))
     End Sub
 
+    <Fact>
+    Public Sub ManagerScheduler_EachReportOfATaskTakesItsOwnReportName()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        Dim objSchedule As New NTFSManagerAnalyser.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"),
+                "Insert into [tblManagerScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format]) values ('Revoke HR', 'Report211', 'Y', '" & strExport & "', 'CSV')",
+                "Insert into [tblManagerScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format]) values ('Revoke HR', 'Report222', 'Y', '" & strExport & "', 'CSV')")
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objSchedule.DbName("Schedule"))
+        Dim objReports As Object = CreateObject("ADODB.Recordset")
+        objReports.Open("Select * From tblManagerScheduledReports Where TaskName = 'Revoke HR'", objConnection, 0, 1)
+        Dim objRun As New NTFSManagerAnalyser.DataHandler
+
+        ' The task's run over its two report rows, as the runner's window starts it.
+        Dim tForm As Type = GetType(NTFSManagerSchedule.FennodexProgressControl).Assembly.GetType("NTFSManagerSchedule.frmManagerExport")
+        Using frmExport As Form = CType(Activator.CreateInstance(tForm, True), Form)
+            tForm.GetField("objExport", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmExport, objRun)
+            tForm.GetField("objADORecordsetExport", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmExport, objReports)
+            tForm.GetField("strTaskName", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(frmExport, "Revoke HR")
+            tForm.GetMethod("RunRevokePermissionsTask", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frmExport, Nothing)
+        End Using
+        objConnection.Close()
+
+        ' The second report is named after its own report, not after the first one.
+        Assert.Equal("Revoke Permissions", objRun.GStr_FileName)
+    End Sub
+
     ''' <summary>
     ''' The main program's start on the data folder (its task databases and My.Forms), the Revoke
     ''' wizard's steps up to Run later, then Run later as task "Revoke HR" (run as CORP\admin, under a

@@ -35,6 +35,7 @@ Partial Friend Class frmManagerExport
             ' Every record of objADORecordsetExport is one report. All reports in a run share the dated folder set
             ' above.
             While Not objADORecordsetExport.EOF
+                Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
                 Lobj_NTFSPermission.GObj_DataHandler = objExport
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
@@ -197,6 +198,7 @@ Partial Friend Class frmManagerExport
                 Directory.CreateDirectory(.Gstr_ExportPath)
             End If
             While Not objADORecordsetExport.EOF
+                Lobj_NTFSPermission = New NTFSManagerAnalyser.PermissionAnalyser()
                 Lobj_NTFSPermission.GObj_DataHandler = objExport
                 ADConnectionManager.BackEndDatabase = BackEndDatabase
                 ADConnectionManager.SQLServerName = SQLServerName
