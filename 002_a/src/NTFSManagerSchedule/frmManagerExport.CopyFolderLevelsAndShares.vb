@@ -148,9 +148,9 @@ Partial Friend Class frmManagerExport
         Else
             isConnectionOpenedSource = OpenDBConnectionEx(objmun, ADConnectionManager.GetSQLDBName)
             isConnectionOpenedNTFSAudit = OpenDBConnectionEx(objSecond, objExport.SingleSQLDbName("Permission Manager"))
-            ' On SQL Server the source is InfotblGrantSharedFoldersList, filtered by task name
+            ' On SQL Server the source is InfotblManagerSharedFoldersList, filtered by task name
             ' only, so it must expose the same seven columns copied below.
-            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblGrantSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName))
+            isRecordSetOpenedSource = OpenRecordsetEx(objmun, rsSource, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & "InfotblManagerSharedFoldersList] WHERE TaskName = " & Quotes(Me.strTaskName))
             ' WHERE 1=2 yields an empty destination recordset used only to append rows.
             isRecordSetOpenedDestination = OpenRecordsetEx(objSecond, rsDestination, "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName & objExport.Gstr_TableTimeStamp & "tblManagerSharedFoldersList] WHERE 1=2")
         End If
