@@ -279,14 +279,14 @@ Partial Friend Class frmManagerExport
 				If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
 					' The table stamp is 14 characters: an 8-digit date followed by a 6-digit
 					' time.
-					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "HHmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunGrantPermissionsTask()
 				CreateReportFromSQLtoExcel(objExport.Gstr_ExportPath, "<Grant permissions>", dtRunStart)
 			Case "Revoke Permissions"
 				If BackEndDatabase = mGlob.backendDatabase.SQLServer Then
-					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "hhmmss")
+					objExport.Gstr_TableTimeStamp = Format(Today, "yyyyMMdd").Trim() & Format(TimeOfDay, "HHmmss")
 					SQLExportTimeStamp = DateTime.Now.ToString()
 				End If
 				RunRevokePermissionsTask()
