@@ -287,4 +287,34 @@ Public Class AuditorTests
         Assert.Equal(vbTab & "Domain" & vbTab & "Server Name" & vbTab & "Service Pack", objReports.GetGridHeader)
     End Sub
 
+    ''' <summary>
+    ''' The effective file permissions of an account that is left with none (Access back end): one
+    ''' row for it, with empty permissions.
+    ''' </summary>
+    <Fact>
+    Public Sub EffectiveFilePermissionsWriteOneRowForAnAccountWithNone()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Reports")
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log"
+        objReports.DatabaseName = Path.GetFileName(objData.DbName("Reports"))
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("mstrPermissionTable", enFlags).SetValue(objReports, "[tblFiles-User-EffectivePermissionsSecurity]")
+
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("StoreEffectivePermissionForUser_File", enFlags).Invoke(objReports, New Object() {New Dictionary(Of String, String), "S-1-5-32-545", "", "data", "plan.txt", "\\SRV\data\plan.txt", "Explicitly assigned", "admin"})
+
+        Dim lstRows As New List(Of String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        Dim objRecords As Object = objConnection.Execute("Select [SecFolder/FileName], [Effective Permissions] from [tblFiles-User-EffectivePermissionsSecurity]")
+        Do Until objRecords.EOF
+            lstRows.Add(objRecords.Fields(0).Value & "|" & objRecords.Fields(1).Value)
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal(New List(Of String) From {"plan.txt|"}, lstRows)
+    End Sub
+
 End Class

@@ -532,8 +532,7 @@ Partial Public Class BuiltinReports
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 If IsArrayEmpty(permissions) AndAlso Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", inheritanceType, "", "", "", False, accountStatus)
-                End If
-                If IsFullControlPermission(permissions) Then
+                ElseIf IsFullControlPermission(permissions) Then
                     If Not mblnSkipAccountByStatus Then
                         StoreEffectivePermissionForUserOLEDB(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", inheritanceType, "", "", "", False, accountStatus)
                     End If
@@ -543,8 +542,7 @@ Partial Public Class BuiltinReports
             ElseIf ADConnectionManager.BackEndDatabase = NTFSAuditor_BackEnd_Type.SQLCE35DB Then
                 If IsArrayEmpty(permissions) AndAlso Not mblnSkipAccountByStatus Then
                     StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
-                End If
-                If IsFullControlPermission(permissions) Then
+                ElseIf IsFullControlPermission(permissions) Then
                     If Not mblnSkipAccountByStatus Then
                         StoreEffectivePermissionForUser(mstrPermissionTable, AssignedServerName, shareName, folderName, folderPath, accountName, "Full control", "", "", accountStatus, inheritanceType, "", "", "", reportedValues)
                     End If
