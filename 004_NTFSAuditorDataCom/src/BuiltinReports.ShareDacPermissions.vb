@@ -389,7 +389,7 @@ Partial Public Class BuiltinReports
                     For Each lstrDirectoryinfoIncludeupto In lstrSubDirectoryListArray
                         ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeupto, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeupto, strListFolderPermissionparentfolder) Then
-                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, lstrDirectoryinfoIncludeupto, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeOnlyon = True Then
@@ -397,7 +397,7 @@ Partial Public Class BuiltinReports
                     For Each lstrDirectoryinfoIncludeonly In lstrSubDirectoryListArray
                         ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeonly, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeonly, strListFolderPermissionparentfolder) Then
-                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, lstrDirectoryinfoIncludeonly, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeAfter = True Then
@@ -405,7 +405,7 @@ Partial Public Class BuiltinReports
                     For Each lstrDirectoryinfoIncludeAfter In lstrSubDirectoryListArray
                         ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeAfter, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeAfter, strListFolderPermissionparentfolder) Then
-                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, lstrDirectoryinfoIncludeAfter, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 ElseIf IncludeLeaf = True Then
@@ -413,7 +413,7 @@ Partial Public Class BuiltinReports
                     For Each lstrDirectoryinfoIncludeLeaf In lstrSubDirectoryListArray
                         ShowDetailedProgressTrack(strListFolderPermissionparentfolder, lstrDirectoryinfoIncludeLeaf, "", False, False)
                         If Not String.Equals(lstrDirectoryinfoIncludeLeaf, strListFolderPermissionparentfolder) Then
-                            GetFolderAppliedDACPermissions(strServerName, strListFolderPermissionparentfolder, blnHideIdenticalPermission, strDomainName)
+                            GetFolderAppliedDACPermissions(strServerName, lstrDirectoryinfoIncludeLeaf, blnHideIdenticalPermission, strDomainName)
                         End If
                     Next
                 End If
