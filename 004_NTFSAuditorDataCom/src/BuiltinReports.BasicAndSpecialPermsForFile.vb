@@ -537,7 +537,7 @@ Partial Public Class BuiltinReports
                         Dim NotReceivedAdvancedPermissions As New List(Of String)
                         ' The advanced-rights text is "#"-separated. Empty pieces are dropped and
                         ' repeated names are kept once.
-                        Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
+                        Dim AdvancedAttributes() As String = GetAceRights(ad.FileSystemRights).Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
                         If IsArrayEmpty(AdvancedAttributes) = False Then
                             For Each AdvancedAttribute As String In AdvancedAttributes
@@ -636,7 +636,7 @@ Partial Public Class BuiltinReports
                         Dim ReceivedAdvancedPermissions As New List(Of String)
                         Dim exactMatch As Boolean = False
                         Dim NotReceivedAdvancedPermissions As New List(Of String)
-                        Dim AdvancedAttributes() As String = AccessMask.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
+                        Dim AdvancedAttributes() As String = GetAceRights(ap.FileSystemRights).Split(Separator, StringSplitOptions.RemoveEmptyEntries)
 
                         If IsArrayEmpty(AdvancedAttributes) = False Then
                             For Each AdvancedAttribute As String In AdvancedAttributes
