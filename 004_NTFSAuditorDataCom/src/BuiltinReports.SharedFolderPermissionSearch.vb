@@ -253,6 +253,7 @@ Partial Public Class BuiltinReports
                 ' instance shares it.
                 mstrPermissionTable = strTableName1
                 SearchResultTableName = strTableName2
+                mblnHideIdenticalPermissions = blnHideIdenticalPermissons
                 Dim enumerator1 As String = String.Empty
 
                 ' With no share list, nothing is scanned and no error is raised.
