@@ -91,6 +91,7 @@ Partial Public Class BuiltinReports
         End If
 
         'Recurse into subdirectories of this directory.
+        Err.Clear()    ' A file-listing failure above is already reported; the check below is for this listing.
         subdirectoryEntries = System.IO.Directory.GetDirectories(targetDirectory)
         If Err.Number() Then
             Dim strError3 As String = String.Empty
