@@ -170,6 +170,7 @@ Partial Public Class BuiltinReports
                                 mblnStopRequested = True
                                 Exit Sub    'Report Generation Terminated
                             End If
+                            subtf = Nothing
                             subtf = System.IO.Directory.GetFiles(subdirectory)
                             If subtf IsNot Nothing Then
                                 For Each subentry In subtf
