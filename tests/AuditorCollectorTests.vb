@@ -186,4 +186,44 @@ Public Class AuditorCollectorTests
         Assert.Contains("Modify", WindowRowOfOneRule(objCollector, objData, strFolder, "Report224", System.Security.AccessControl.AccessControlType.Allow, "ProcessUserAndGroupsFromAceList", "data", "data", "hr", strFolder, "SRV", "admin", "")("Effective Permissions"))
     End Sub
 
+    ''' <summary>
+    ''' The compare's result rows (ComparisonTable into the compare database): an account with two
+    ''' entries that both first pair as "Modified [Permissions]", then the second pairs with its identical
+    ''' counterpart. Each source entry keeps one row: the first stays Modified, the second is Matched.
+    ''' </summary>
+    <Fact>
+    Public Sub CompareKeepsEachEntryOfAnAccountOnceWhenOneOfThemMatches()
+        Dim strDataFolder As String = TestData.NewSuiteDataFolder("collector")
+        ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        Dim objData As New NTFSAuditorManager.DataHandler()
+        objData.GStr_Path = strDataFolder & Path.DirectorySeparatorChar
+        objData.CheckDb("Comparison")
+        Dim objCollector As New NTFSAuditorDataCom.BuiltinReports() With {.ErrorLogFileName = objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log", .DatabaseName = "NTFSSACR.ark"}
+        Dim enFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetField("strCompResultTableName", enFlags).SetValue(objCollector, "[tblCompare-FolderSecurity]")
+        Dim dtSource As New Data.DataTable
+        Dim dtTarget As New Data.DataTable
+        For intColumn As Integer = 0 To 8
+            dtSource.Columns.Add("c" & intColumn, GetType(String))
+            dtTarget.Columns.Add("c" & intColumn, GetType(String))
+        Next
+        dtSource.Rows.Add("SRC", "data", "hr", "\\SRC\data\hr", "DOM\ann", "Read", "Allow", "No", "This folder only")
+        dtSource.Rows.Add("SRC", "data", "hr", "\\SRC\data\hr", "DOM\ann", "Write", "Allow", "No", "This folder only")
+        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data\hr", "DOM\ann", "Modify", "Allow", "No", "This folder only")
+        dtTarget.Rows.Add("DST", "data", "hr", "\\DST\data\hr", "DOM\ann", "Write", "Allow", "No", "This folder only")
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("ComparisonTable", enFlags).Invoke(objCollector, New Object() {dtSource, dtTarget})
+
+        Dim lstRows As New List(Of String)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Comparison"))
+        Dim objRecords As Object = objConnection.Execute("Select [Permissions], [Change Type] From [tblCompare-FolderSecurity] Where [Host Name] = 'SRC'")
+        Do Until objRecords.EOF
+            lstRows.Add(CStr(objRecords.Fields(0).Value) & "|" & CStr(objRecords.Fields(1).Value & ""))
+            objRecords.MoveNext()
+        Loop
+        objConnection.Close()
+        lstRows.Sort()
+        Assert.Equal(New List(Of String) From {"Read|Modified [Permissions]", "Write|Matched"}, lstRows)
+    End Sub
+
 End Class

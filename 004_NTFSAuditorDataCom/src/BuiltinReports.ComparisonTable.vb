@@ -155,12 +155,11 @@ Partial Public Class BuiltinReports
                                 Dim ChangeType As String = FilteredRowsContinuefinaltable(0).ItemArray(9).ToString()
                                 If Not String.Equals(ChangeType, "Matched", StringComparison.InvariantCultureIgnoreCase) Then
                                     Dim FoundRow1 As DataRow = Nothing
-                                    ' This search always finds at least the row the filter
-                                    ' returned, because that row has the same ChangeType and the
-                                    ' same column 4. FoundRow1 is therefore set before Remove. The
-                                    ' first such row in table order is the one replaced.
+                                    ' This search finds the row the filter returned, so FoundRow1
+                                    ' is set before Remove. Another entry of the same account
+                                    ' stored with the same label is left in place.
                                     For Each row As DataRow In FinalTable.Rows
-                                        If row(9).ToString() = ChangeType AndAlso String.Equals(FilteredRowsContinuefinaltable(0).ItemArray(4).ToString(), row(4).ToString(), StringComparison.InvariantCultureIgnoreCase) Then
+                                        If row Is FilteredRowsContinuefinaltable(0) Then
                                             FoundRow1 = row
                                             Exit For
                                         End If
@@ -185,10 +184,10 @@ Partial Public Class BuiltinReports
                                 If Not String.Equals(ChangeType1, "Matched", StringComparison.InvariantCultureIgnoreCase) Then
                                     Dim FoundRow As DataRow = Nothing
 
-                                    ' As on the source side, the filtered row itself satisfies
-                                    ' this test, so FoundRow is set before Remove.
+                                    ' As on the source side, the search finds the filtered row
+                                    ' itself, so FoundRow is set before Remove.
                                     For Each row As DataRow In FinalTable1.Rows
-                                        If row(9).ToString() = ChangeType1 AndAlso String.Equals(FilteredRowsContinuefinaltable1(0).ItemArray(4).ToString(), row(4).ToString(), StringComparison.InvariantCultureIgnoreCase) Then
+                                        If row Is FilteredRowsContinuefinaltable1(0) Then
                                             FoundRow = row
                                             Exit For
                                         End If
