@@ -12,6 +12,8 @@ Partial Public Class BuiltinReports
     Dim DomainPassword As String
     Dim IsAnalysisStopped As Boolean
     Dim strAccount As String
+    ' SIDs of the groups whose members are being enumerated on the current nesting path.
+    Dim EnumeratingGroupSids As New HashSet(Of String)
 #Region "Internal Functions"
     Private Function EnumerateDomainGroupMembersForMemberServers1(TopUser As DirectoryEntry, AllUser As DirectoryEntry, ByVal dirGroup As DirectoryEntry, ByVal GroupSid As SecurityIdentifier, ByVal level As Integer, ByVal strServer As String)
         Dim member As Object = Nothing
@@ -126,6 +128,8 @@ Partial Public Class BuiltinReports
         Dim strGroupAccountName As String = String.Empty
         Dim strAccountName As String = String.Empty
         Dim strGroupName As String = String.Empty
+        ' A group nested back inside itself (A member of B, B member of A) is not entered again.
+        If Not EnumeratingGroupSids.Add(GroupSid.Value) Then Exit Function
         Try
             Dim strUrl As String = String.Format("LDAP://{0}/<SID={1}>", AssignedDomainController, GroupSid.Value)
             Using dirGroupEntry As DirectoryEntry = New DirectoryEntry(strUrl)
@@ -233,6 +237,7 @@ Partial Public Class BuiltinReports
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "EnumerateDomainGroupMembersForMemberServers")
         Finally
             If cResults IsNot Nothing Then cResults.Dispose()
+            EnumeratingGroupSids.Remove(GroupSid.Value)
         End Try
     End Function
     Private Function DoesGroupExist(ByVal path As String, ByVal strUserName As String, ByVal strPassword As String, ByRef accname As String) As Boolean
