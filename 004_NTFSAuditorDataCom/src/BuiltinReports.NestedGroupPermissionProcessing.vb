@@ -338,7 +338,7 @@ Partial Public Class BuiltinReports
                         offset = 0
                         ' In this branch user members are reported without looking up their
                         ' account status, so they appear as plain "User".
-                        sTATUS = NTFSSecurityManagementSuiteCommon.Utilities.NetLocalGroupGetMembers(ServerName, GroupName, 2, bufptr, -1, totalentries, entriesread, 0)
+                        sTATUS = NTFSSecurityManagementSuiteCommon.Utilities.NetLocalGroupGetMembers(ServerName, CurrentGroup, 2, bufptr, -1, totalentries, entriesread, 0)
                         If sTATUS = 0 Then
                             ' Records lie back to back in the buffer, so each one starts one
                             ' structure size after the previous one.
