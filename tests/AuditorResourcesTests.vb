@@ -38,4 +38,15 @@ Public Class AuditorResourcesTests
         Assert.Contains("GetFolderObjectPermissions", CollectReport("Report211"))
     End Sub
 
+    ''' <summary>The DAC report's SDDL parser reads an access rule on its first call.</summary>
+    <Fact>
+    Public Sub SddlParserReadsTheAccessRuleOnItsFirstCall()
+        Dim tParser As Type = GetType(NTFSAuditorDataCom.BuiltinReports).GetNestedType("SddlParser", Reflection.BindingFlags.NonPublic)
+        Dim objParser As Object = Activator.CreateInstance(tParser, True)
+
+        Dim lstParsed As List(Of String) = CType(tParser.GetMethod("DACParse").Invoke(objParser, New Object() {"O:BAG:SYD:(A;;FA;;;SY)"}), List(Of String))
+
+        Assert.Equal("Type: Access Allowed#Permissions: File All Access (Full Control)#Trustee:Local System#", Assert.Single(lstParsed))
+    End Sub
+
 End Class

@@ -20,9 +20,15 @@ Partial Public Class BuiltinReports
         ''' <summary>
         ''' Codes repeat between tables with different meanings (AU is both a type and a trustee, FA
         ''' both a flag and a right), so each field must be looked up only in its own table.
-        ''' Dictionary.Add throws on a repeated key, so this must run only once.
+        ''' The tables are made here, and the callers run this only while AceTypeNames is Nothing.
         ''' </summary>
         Private Shared Sub LoadMappings()
+            AceTypeNames = New Dictionary(Of String, String)
+            AceFlagNames = New Dictionary(Of String, String)
+            AceRightNames = New Dictionary(Of String, String)
+            AccessMaskNames = New Dictionary(Of String, String)
+            AccessMaskOrder = New List(Of String)
+            TrusteeNames = New Dictionary(Of String, String)
             AceTypeNames.Add("A", "Access Allowed")
             AceTypeNames.Add("D", "Access Denied")
             AceTypeNames.Add("OA", "Object Access Allowed")
