@@ -588,7 +588,7 @@ Partial Public Class BuiltinReports
                                 ' Entries are packed back to back. Entry n is read at base plus n
                                 ' times the structure size, and the offset grows by one structure
                                 ' size per entry.
-                                lpInfo = New IntPtr(lpMemberInfo.ToInt32 + PtrVal)
+                                lpInfo = New IntPtr(lpMemberInfo.ToInt64 + PtrVal)
                                 Dim oi As Object = Marshal.PtrToStructure(lpInfo, GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
 
                                 LocalGrpInfo2 = CType(oi, NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2)
@@ -665,7 +665,7 @@ Partial Public Class BuiltinReports
                     ' Every entry is in this one buffer, so totEntries also bounds the read.
                     For i = 0 To totEntries - 1
 
-                        lpBuffer = New IntPtr(lpMemberInfo.ToInt32 + BufferOffset)
+                        lpBuffer = New IntPtr(lpMemberInfo.ToInt64 + BufferOffset)
 
                         Dim oi As Object = Marshal.PtrToStructure(lpBuffer, GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
 
