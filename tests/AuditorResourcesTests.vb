@@ -49,4 +49,42 @@ Public Class AuditorResourcesTests
         Assert.Equal("Type: Access Allowed#Permissions: File All Access (Full Control)#Trustee:Local System#", Assert.Single(lstParsed))
     End Sub
 
+    ''' <summary>A report collector of 004 logging into a data folder of the test's own; strLog gets the log's path.</summary>
+    Private Shared Function NewCollector(ByRef strLog As String) As NTFSAuditorDataCom.BuiltinReports
+        Dim objReports As New NTFSAuditorDataCom.BuiltinReports()
+        objReports.ErrorLogFileName = Path.Combine(TestData.NewSuiteDataFolder("resources"), "PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+        strLog = objReports.CurrentPath("PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+        Return objReports
+    End Function
+
+    ''' <summary>libc's mkdir, which takes the folder's name as it is.</summary>
+    <Runtime.InteropServices.DllImport("libc", SetLastError:=True)>
+    Private Shared Function mkdir(ByVal strPath As String, ByVal intMode As Integer) As Integer
+    End Function
+
+    ''' <summary>
+    ''' The leaf-folder walk of the vulnerability reports lists every leaf folder of a share when one
+    ''' sub-folder among them cannot be listed (here a name holding a backslash, which the path
+    ''' mapping reads as two folders): that one is logged and its siblings are still listed.
+    ''' </summary>
+    <Fact>
+    Public Sub LeafFolderWalkListsTheSiblingsOfAFolderThatCannotBeListed()
+        Dim strLog As String = Nothing
+        Dim objReports As NTFSAuditorDataCom.BuiltinReports = NewCollector(strLog)
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "leaves" & Guid.NewGuid().ToString("N"))
+        Dim lstExpected As New List(Of String)
+        For Each strName As String In {"a", "d", "g", "m", "q", "z"}
+            lstExpected.Add(Path.Combine(strRoot, strName))
+            Directory.CreateDirectory(lstExpected.Last())
+        Next
+        ' Made past the path mapping, which would make two folders of it.
+        Assert.Equal(0, mkdir(Path.Combine(strRoot, "b\c"), &O755))
+        Dim lstFolders As New List(Of String)
+
+        GetType(NTFSAuditorDataCom.BuiltinReports).GetMethod("ProcessSVFolderLeafNLevels", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objReports, New Object() {strRoot, lstFolders})
+
+        lstFolders.Sort()
+        Assert.Equal(lstExpected, lstFolders.Where(Function(f) Not f.Contains("\")).ToList())
+    End Sub
+
 End Class

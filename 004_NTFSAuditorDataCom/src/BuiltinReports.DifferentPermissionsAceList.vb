@@ -351,9 +351,9 @@ Partial Public Class BuiltinReports
         ' when IncludeFile is set, and only from leaf folders. Each folder is added before its
         ' files, and the whole tree is walked.
         Dim subDirectories As String()
-        subDirectories = IO.Directory.GetDirectories(rootPath)
 
         Try
+            subDirectories = IO.Directory.GetDirectories(rootPath)
             If subDirectories.Count = 0 Then
                 folderList.Add(rootPath)
                 If IncludeFile Then
