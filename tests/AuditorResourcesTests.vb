@@ -87,4 +87,25 @@ Public Class AuditorResourcesTests
         Assert.Equal(lstExpected, lstFolders.Where(Function(f) Not f.Contains("\")).ToList())
     End Sub
 
+    ''' <summary>
+    ''' Effective folder permissions of two shares, the first with its sub-folders and the second
+    ''' without: each folder walked reads its ACL (refused here, one log entry a folder), so the
+    ''' first share, its sub-folder and the second share give three entries, not the second's
+    ''' sub-folder too.
+    ''' </summary>
+    <Fact>
+    Public Sub EffectiveFolderReportWalksSubFoldersOnlyOfTheShareThatAsksForThem()
+        Dim strLog As String = Nothing
+        Dim objReports As NTFSAuditorDataCom.BuiltinReports = NewCollector(strLog)
+        Dim strRoot As String = Path.Combine(Path.GetTempPath(), "shares" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(strRoot, "one", "sub"))
+        Directory.CreateDirectory(Path.Combine(strRoot, "two", "sub"))
+
+        ' Run off this thread, as the collector tests do: its awaits need no message loop.
+        Task.Run(Function() objReports.GetShareFolderPermissions({Path.Combine(strRoot, "one"), Path.Combine(strRoot, "two"), Nothing}, {True, False, Nothing}, {False, False, Nothing}, "[tblFolders-Users-EffectivePermissions]", "[tblFolders-Users-EffectivePermissionsSecurity]", False, {"", "", Nothing})).Wait()
+
+        Assert.Equal(3, File.ReadAllLines(strLog).Count(Function(l) l.Contains("GetFolderObjectEffectivePermission ")))
+        Directory.Delete(strRoot, True)
+    End Sub
+
 End Class

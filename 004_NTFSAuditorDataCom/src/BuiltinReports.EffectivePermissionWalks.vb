@@ -81,6 +81,7 @@ Partial Public Class BuiltinReports
 
                 ' Either flag turns on subfolder enumeration. lngLevel is never assigned, so
                 ' lngSubLevel becomes 1.
+                blnEnumSubFolder = False
                 If (blnSubFolderLevel = False) Then
                 Else
                     lngSubLevel = lngLevel + 1
@@ -1077,6 +1078,7 @@ Partial Public Class BuiltinReports
 
                 CountShare(intTotal, intProcessed, intLastIndex)
 
+                blnEnumSubFolder = False
                 If (blnSubFolderLevel = False) Then
                 Else
                     lngSubLevel = lngLevel + 1
