@@ -507,6 +507,7 @@ Partial Public Class BuiltinReports
         Dim gName As String
         Dim lpBuffer As IntPtr
         Dim ResumeHandle As Integer
+        Dim SubGroupOrder As String
 
         Try
 
@@ -623,22 +624,23 @@ Partial Public Class BuiltinReports
                                     If Not String.IsNullOrEmpty(TraversalOrder) Then
 
                                         ' Nested group paths are joined with " ->". "Admins" then
-                                        ' "Ops" gives "Admins ->Ops".
-                                        TraversalOrder += " ->" & MemberName
+                                        ' "Ops" gives "Admins ->Ops". Each subgroup's path is
+                                        ' built from this group's, without its earlier siblings.
+                                        SubGroupOrder = TraversalOrder & " ->" & MemberName
 
                                     Else
 
-                                        TraversalOrder += MemberName
+                                        SubGroupOrder = TraversalOrder & MemberName
 
                                     End If
 
                                     If Me.IsLocalGroupForMembership(MemberName) = False Then
 
-                                        Call GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities(MemberName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, False)
+                                        Call GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities(MemberName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, SubGroupOrder, TraversalGroups, DomainName, False)
 
                                     Else
 
-                                        GetLocalCustomGroupMemberhipForNestedGroupsInVulnerabilities(ServerName, MemberName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName)
+                                        GetLocalCustomGroupMemberhipForNestedGroupsInVulnerabilities(ServerName, MemberName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, SubGroupOrder, TraversalGroups, DomainName)
 
                                     End If
 
@@ -731,21 +733,21 @@ Partial Public Class BuiltinReports
 
                             If Not String.IsNullOrEmpty(TraversalOrder) Then
 
-                                TraversalOrder += " ->" & gName
+                                SubGroupOrder = TraversalOrder & " ->" & gName
 
                             Else
 
-                                TraversalOrder += gName
+                                SubGroupOrder = TraversalOrder & gName
 
                             End If
 
                             If IsLocalGroupForMembership(gName) = False Then
 
-                                GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities(gName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, False)
+                                GetMembershipForGroupFromDCForNestedGroupsInVulnerabilities(gName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, SubGroupOrder, TraversalGroups, DomainName, False)
 
                             Else
 
-                                GetLocalCustomGroupMemberhipForNestedGroupsInVulnerabilities(ServerName, gName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName)
+                                GetLocalCustomGroupMemberhipForNestedGroupsInVulnerabilities(ServerName, gName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, SubGroupOrder, TraversalGroups, DomainName)
 
                             End If
 
