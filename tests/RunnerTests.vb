@@ -169,6 +169,32 @@ Partial Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub ReportScheduler_EachVulnerabilityReportOfATaskTakesItsOwnLevelOptions()
+        Dim strHome As String = Nothing
+        Dim strData As String = NewDataFolder(strHome)
+        Dim strExport As String = Path.Combine(strHome, "Export")
+        Dim strFolder As String = Directory.CreateDirectory(Path.Combine(strHome, "Shares", "A")).FullName
+        mGlob.CheckandCreateTaskSettings(Path.Combine(strData, "Schedules.XML"), "Vulns", "MDB", True)
+        Dim objSchedule As New NTFSAuditorManager.DataHandler
+        objSchedule.GStr_Path = strData & Path.DirectorySeparatorChar
+        objSchedule.CheckDb("Schedule")
+        Execute(objSchedule.DbName("Schedule"), "Insert into [tblScheduleMain] ([TaskName], [TaskType]) values ('Vulns', 'Security Vulnerabilities')")
+        ' Two reports of one task: only the first asks for its shares to be validated first.
+        For Each strReport As String In {"Report231", "Report232"}
+            Execute(objSchedule.DbName("Schedule"),
+                    "Insert into [tblScheduledReports] ([TaskName], [Report Name], [Export], [Export Path], [Export Format], [Print], [Printer], [Email], [Email Format], [To Address], [From Address], [Mail Subject], [Mail Body], [SMTP Server], [Is Zip]) values ('Vulns', '" & strReport & "', 'Y', '" & strExport & "', 'CSV', 'N', '', 'N', '', '', '', '', '', '', 'N')",
+                    "Insert into [tblSharedFoldersList] ([TaskName], [ReportID], [ServerName], [Folder Path], [Folder Level], [Include subFolders]) values ('Vulns', '" & strReport & "', 'SRV', '" & strFolder & "', 0, True)",
+                    "Insert into [tblFolderPermReportLevelOptions] ([TaskName], [ReportID], [Hide Identical Permissions], [Include Membership], [Include SID], [CanValidate], [SkipCollection], [CanHighlight], [IncludeErrors], [ExcludeInheritance], [Include Member], [Unknown], [Disabled], [Expired], [Include Files]) values ('Vulns', '" & strReport & "', 'N', 'N', 'N', '" & If(strReport = "Report231", "Y", "N") & "', 'N', 'F', 'True', 'F', 'N', False, False, False, 'N')")
+        Next
+
+        RunScheduler("NTFSAuditorSchedule.exe", "Vulns", strHome)
+
+        ' The task's shares were validated for the first report only.
+        Dim strValidation As String = Path.Combine(Directory.GetDirectories(Path.Combine(strExport, "Vulns")).Single(), "Validation Info.txt")
+        Assert.Equal(1, Regex.Matches(File.ReadAllText(strValidation), "^Validation started at", RegexOptions.Multiline).Count)
+    End Sub
+
+    <Fact>
     Public Sub ReportScheduler_EndsWithoutExportForATaskMissingFromSchedulesXml()
         Dim strHome As String = Nothing
         Dim strData As String = NewDataFolder(strHome)

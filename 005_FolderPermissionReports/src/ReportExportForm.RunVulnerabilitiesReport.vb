@@ -37,12 +37,14 @@ Partial Friend Class ReportExportForm
             If blnRetVal Then
                 strCriteria = vbNullString
                 strSQL = "SELECT * FROM [" & ADConnectionManager.GetSQLTablesName() & strResName & "tblFolderPermReportLevelOptions] "
+                If Not ISEmpty(strReportID) Then
+                    strCriteria = " WHERE [ReportID] = " & Quotes(strReportID)
+                End If
                 If Not ISEmpty(strTaskName) Then
-                    ' strCriteria is always empty at this point, so the WHERE form is the one used
-                    ' and the query filters on task name only. With no task name there is no
-                    ' filter, and the first row returned is read.
+                    ' With a report ID the task name is added to its filter; without one the
+                    ' query filters on task name only.
                     If Not ISEmpty(strCriteria) Then
-                        strCriteria = " AND [TaskName] = " & Quotes(strTaskName)
+                        strCriteria = strCriteria & " AND [TaskName] = " & Quotes(strTaskName)
                     Else
                         strCriteria = " WHERE [TaskName] = " & Quotes(strTaskName)
                     End If
