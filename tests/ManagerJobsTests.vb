@@ -207,6 +207,22 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Copy_ClickingATargetFoldersPathLogsNoErrorAndTheLinkOpensTheSharePicker()
+        Dim strLog As String = Path.Combine(mDataFolder, "PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+        Dim lstShown As List(Of String) = RunTask("CopyPermissions", New Dictionary(Of String, Action(Of Form)) From {
+            {"FrmCopyPermissionsWizard", Sub(frmWizard As Form)
+                                             ' A target folder below the link row, its path cell clicked, then the link.
+                                             Dim objTargets As DataGridView = CType(Field(frmWizard, "TargetGrid"), DataGridView)
+                                             objTargets.Rows.Add(mShare, "Remove")
+                                             GetType(DataGridView).GetMethod("OnCellClick", Members).Invoke(objTargets, {New DataGridViewCellEventArgs(0, 1)})
+                                             GetType(DataGridView).GetMethod("OnCellClick", Members).Invoke(objTargets, {New DataGridViewCellEventArgs(0, 0)})
+                                             frmWizard.Visible = False
+                                         End Sub}})
+        Assert.False(File.Exists(strLog) AndAlso File.ReadAllText(strLog).Contains("grdTargetFolderPath_CellContentClick"))
+        Assert.Contains(lstShown, Function(s) s.StartsWith("frmShareSelection:"))
+    End Sub
+
+    <Fact>
     Public Sub AccountSelection_TheAccountBoxAndItsButtonsAreInFrontAndEscapeCancels()
         Using frmSelection As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.frmAccountSelection")), Form)
             For Each strControl As String In {"AccountNameTextBox", "AdUserAccountsButton", "BrowseButton"}

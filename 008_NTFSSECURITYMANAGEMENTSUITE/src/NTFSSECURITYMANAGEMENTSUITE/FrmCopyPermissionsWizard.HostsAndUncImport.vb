@@ -562,7 +562,7 @@ Errorhandler:
                         DeselectAllButton.Enabled = False
                     End If
                 End If
-            ElseIf e.ColumnIndex = 0 And SourceGrid.Rows(e.RowIndex).Cells(1).Value = "Click here to add shared folder" Then
+            ElseIf e.ColumnIndex = 0 And TargetGrid.Rows(e.RowIndex).Cells(0).Value = "Click here to add shared folder" Then
                 ReportHelpers.IsInputAlreadyGiven = True
                 Dim objfrmshareselection As New frmShareSelection
                 objfrmshareselection.FileServerNotRequire = True
