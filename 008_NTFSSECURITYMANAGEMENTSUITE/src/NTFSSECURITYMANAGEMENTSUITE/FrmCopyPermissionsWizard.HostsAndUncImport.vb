@@ -445,14 +445,14 @@ Errorhandler:
                                 GoTo NextLine
                             End If
                             GetActiveGrid(TargetGrid2)
-                            AddFolderRowSafe(TargetGrid2, strValue, CollectedShares, strDomainName, False)
+                            AddFolderRowSafe(TargetGrid2, strValue, CollectedShares, strDomainName, TargetGrid2 Is TargetGrid)
                         Else
                             If Not Directory.Exists(strValue) And Not File.Exists(strValue) Then
                                 MsgBox("Unable to access """ & strValue & """", MsgBoxStyle.Exclamation, NTFSSecurityManagementSuiteCommon.mVariables.GStr_MsgCap)
                                 GoTo NextLine
                             End If
                             GetActiveGrid(TargetGrid2)
-                            AddFolderRowSafe(TargetGrid2, strValue, CollectedShares, "", False)
+                            AddFolderRowSafe(TargetGrid2, strValue, CollectedShares, "", TargetGrid2 Is TargetGrid)
                         End If
 
                         ' The import counts as completed when at least one path reaches the grid,
