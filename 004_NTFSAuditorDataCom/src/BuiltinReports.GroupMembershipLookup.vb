@@ -36,7 +36,7 @@ Partial Public Class BuiltinReports
                                 ' Entries sit one after another as fixed-size structures, so entry
                                 ' k starts at base + k * SizeOf. For example, with a 16-byte
                                 ' structure, index 2 begins 32 bytes in.
-                                Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + intOffset)
+                                Dim itPtr As New IntPtr(ptrBuffer.ToInt64() + intOffset)
                                 grpInfo = Marshal.PtrToStructure(itPtr, GetType(LOCALGROUP_USERS_INFO_0))
                                 intOffset += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
                                 ' List.Contains on strings is case-sensitive, so names that differ
@@ -54,7 +54,7 @@ Partial Public Class BuiltinReports
                 intRet = NetUserGetLocalGroups(strServername, strUserName, 0, 1, ptrBuffer, 1024, intEntriesRead, intTotalEntries)
                 If (intRet = 0) Then
                     For It As Integer = 0 To intEntriesRead - 1
-                        Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + intOffset)
+                        Dim itPtr As New IntPtr(ptrBuffer.ToInt64() + intOffset)
                         grpInfo = Marshal.PtrToStructure(itPtr, GetType(LOCALGROUP_USERS_INFO_0))
                         intOffset += Marshal.SizeOf(GetType(LOCALGROUP_USERS_INFO_0))
                         If strBufGrp.Contains(grpInfo.GroupName) = False Then
@@ -370,7 +370,7 @@ Partial Public Class BuiltinReports
                         intRet = NetGroupGetUsers(ServerName, GroupName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                         If (intRet = 0) Then
                             For a As Integer = 0 To (intEntriesRead - 1)
-                                Dim itPtr As New IntPtr(ptrBuffer.ToInt32() + offset)
+                                Dim itPtr As New IntPtr(ptrBuffer.ToInt64() + offset)
                                 newStruct = Marshal.PtrToStructure(itPtr, GetType(LOCALGROUP_MEMBERS_INFO_3))
                                 offset += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
                                 ' Duplicates are dropped by case-sensitive comparison, the same as
@@ -391,7 +391,7 @@ Partial Public Class BuiltinReports
                 intRet = NetGroupGetUsers(ServerName, strGrpName, 0, ptrBuffer, -1, intEntriesRead, intTotalEntries, IntPtr.Zero)
                 If (intRet = 0) Then
                     For a As Integer = 0 To (intEntriesRead - 1)
-                        ndx2 = New IntPtr(ptrBuffer.ToInt32() + offset2)
+                        ndx2 = New IntPtr(ptrBuffer.ToInt64() + offset2)
                         newStruct2 = Marshal.PtrToStructure(ndx2, GetType(LOCALGROUP_MEMBERS_INFO_3))
                         offset2 += Marshal.SizeOf(GetType(LOCALGROUP_MEMBERS_INFO_3))
                         If lstMembers.Contains(newStruct2.strname) = False Then

@@ -343,7 +343,7 @@ Partial Public Class BuiltinReports
                             ' Records lie back to back in the buffer, so each one starts one
                             ' structure size after the previous one.
                             For i = 0 To totalentries - 1
-                                Dim newIntPtr As New IntPtr(bufptr.ToInt32 + offset)
+                                Dim newIntPtr As New IntPtr(bufptr.ToInt64 + offset)
                                 tmpbuf = Marshal.PtrToStructure(newIntPtr, GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
                                 offset += Marshal.SizeOf(GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
                                 DomainandName = Marshal.PtrToStringUni(tmpbuf.DomainAndName)
@@ -399,7 +399,7 @@ Partial Public Class BuiltinReports
                 If (sTATUS = 0) Then
 
                     For i = 0 To totalentries - 1
-                        Dim newIntPtr As New IntPtr(bufptr.ToInt32 + offset)
+                        Dim newIntPtr As New IntPtr(bufptr.ToInt64 + offset)
                         tmpbuf = Marshal.PtrToStructure(newIntPtr, GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
                         offset += Marshal.SizeOf(GetType(NTFSSecurityManagementSuiteCommon.Utilities.LOCALGROUP_MEMBERS_INFO_2))
                         DomainandName = Marshal.PtrToStringUni(tmpbuf.DomainAndName)
