@@ -216,12 +216,15 @@ Partial Friend Class ReportExportForm
                 strASQL = Nothing
 
                 strSQL = "SELECT * FROM [" & NTFSSecurityManagementSuiteCommon.ADConnectionManager.GetSQLTablesName() & strResName & "tblFolderPermReportLevelOptions] "
-                ' With no task name there is no WHERE clause, so the first row of the whole table
-                ' supplies the options.
+                If ISEmpty(strReportID) = False Then
+                    strASQL = " WHERE [ReportID] = " & Quotes(strReportID)
+                End If
+                ' With a report ID the task name is added to its filter; without one the query
+                ' filters on task name only.
                 If ISEmpty(strTaskName) = False Then
                     If Not (ISEmpty(strASQL)) Then
 
-                        strASQL = " AND [TaskName] = " & Quotes(strTaskName)
+                        strASQL = strASQL & " AND [TaskName] = " & Quotes(strTaskName)
                     Else
                         strASQL = " WHERE [TaskName] = " & Quotes(strTaskName)
                     End If
