@@ -567,6 +567,26 @@ Public Class AuditorJobsTests
         Assert.True(objInfo.IsDialogCancelled)
     End Sub
 
+    ''' <summary>The scan-profile option with its profile list unselected leaves Next off.</summary>
+    <Fact>
+    Public Sub BuiltinResourcesReport_ProfileOptionWithNoProfileSelectedLeavesNextOff()
+        Dim exError As Exception = Nothing
+        Dim blnNext As Boolean = True
+        RunTask("BuiltinResourcesReport", Sub(frmWizard)
+                                             Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReports")
+                                             tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes(0)
+                                             Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                             CType(Field(frmWizard, "optDomServers2"), RadioButton).Checked = True
+                                             CType(Field(frmWizard, "ProfileComboBox"), ComboBox).SelectedIndex = -1
+                                             ' The profile list's handler (by its signature: a step method shares its name).
+                                             Dim objHandler As MethodInfo = frmWizard.GetType().GetMethod("UpdateCancelButtonState", BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {GetType(Object), GetType(EventArgs)}, Nothing)
+                                             exError = Record.Exception(Sub() objHandler.Invoke(frmWizard, {Nothing, EventArgs.Empty}))
+                                             blnNext = CType(Field(frmWizard, "cmdCancel"), Button).Enabled
+                                         End Sub)
+        Assert.Null(exError)
+        Assert.False(blnNext)
+    End Sub
+
     ''' <summary>
     ''' The vulnerability window (232) on two of this computer's shares shows the rows its table
     ''' holds for the collected shares (stored as the collector writes them, the ACL read being

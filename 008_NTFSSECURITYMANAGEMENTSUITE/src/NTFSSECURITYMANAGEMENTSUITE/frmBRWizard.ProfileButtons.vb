@@ -24,12 +24,12 @@ Partial Public Class frmBRWizard
     End Sub
     ''' <summary>
     ''' Acts only when optDomServers2 is checked and the list has items. Otherwise the button keeps
-    ''' its current state.
+    ''' its current state. With no item selected no profile is chosen, so the button is disabled.
     ''' </summary>
     Private Sub UpdateCancelButtonState(ByVal sender As Object, ByVal e As System.EventArgs)
         If optDomServers2.Checked = True Then
             If (ProfileComboBox.Items.Count > 0) Then
-                If (ProfileComboBox.SelectedItem.ToString <> "--Select a Profile--" And ProfileComboBox.SelectedItem.ToString <> "") Then
+                If (ProfileComboBox.SelectedItem IsNot Nothing AndAlso ProfileComboBox.SelectedItem.ToString <> "--Select a Profile--" AndAlso ProfileComboBox.SelectedItem.ToString <> "") Then
                     cmdCancel.Enabled = True
                 Else
                     cmdCancel.Enabled = False
