@@ -678,6 +678,29 @@ Public Class AuditorJobsTests
         Assert.True(blnServerStepShown)
     End Sub
 
+    ''' <summary>Customize on a report being edited opens on the report's own columns, all checked.</summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_CustomizeOnAnEditedReportListsItsColumnsChecked()
+        Dim arrChecked As Boolean() = {}
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "FieldSelectionForm")
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       arrChecked = CType(Field(frmDialog, "FieldList"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Checked).ToArray()
+                                       frmDialog.DialogResult = DialogResult.Cancel
+                                   End Sub
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Find("Report211", False)(0)
+                                              CObj(frmWizard).blnIsEditTask = True
+                                              tmrDialog.Start()
+                                              Call_(frmWizard, "ShowCustomFieldsDialog", Nothing, EventArgs.Empty)
+                                          End Sub, Function(f) f.GetType().Name = "FieldSelectionForm")
+        ' Report 211's ten columns.
+        Assert.Equal(Enumerable.Repeat(True, 10), arrChecked)
+    End Sub
+
     ''' <summary>
     ''' Finish on the folder step with no folder (asks for one), then with a folder: the report's
     ''' columns name the SID column (checked) once.

@@ -415,9 +415,8 @@ L1:      'If error occurs in this function
                 SetCustomFields = "[Full Path],[Folder/File Path], [Folder/File Name], [Folder/File Type], [Owner]"
 
         End Select
-        ' An unknown report ID leaves an empty list. Splitting it still yields one empty entry, so
-        ' Fields then holds a single empty name.
-        If Not String.IsNullOrWhiteSpace(CustomFields) Then
+        ' An unknown report ID leaves an empty list, and Fields is then left as it was.
+        If Not String.IsNullOrWhiteSpace(SetCustomFields) Then
 
             Fields.Clear()
             ' Each name is trimmed, stripped of its brackets, then trimmed again. For example
@@ -430,9 +429,8 @@ L1:      'If error occurs in this function
                 Fields.Add(_Field.Trim())
             Next
         End If
-        ' Returns the CustomFields member, not the default list built above. The default list is
-        ' used only to refill Fields, and only when CustomFields is not blank.
-        Return CustomFields
+        ' Returns the report's default list built above.
+        Return SetCustomFields
     End Function
 
     Private Sub UpdateOptionVisibility()
