@@ -678,6 +678,36 @@ Public Class AuditorJobsTests
         Assert.True(blnServerStepShown)
     End Sub
 
+    ''' <summary>
+    ''' On the server step, the computer-profile option with its list unselected turns Next off
+    ''' and lists accounts of no profile; then the account-profile option with a profile chosen
+    ''' turns Next on: each reads its own list.
+    ''' </summary>
+    <Fact>
+    Public Sub BuiltinPermissionReport_ProfileOptionsSetNextFromTheirOwnList()
+        Dim exError As Exception = Nothing
+        Dim lstNext As New List(Of Boolean)
+        RunTask("BuitinPermissionsReport", Sub(frmWizard)
+                                              Dim tvwReports As TreeView = Field(frmWizard, "tvwBuiltinReport")
+                                              tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) CInt(n.Name.Replace("Report", "")) > 220)
+                                              Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                              CType(Field(frmWizard, "SettingsComboBox"), ComboBox).Items.Add("--Select a Profile--")
+                                              Dim cboAccounts As ComboBox = Field(frmWizard, "PermissionComboBox")
+                                              cboAccounts.Items.AddRange({"--Select a Profile--", "Finance"})
+                                              cboAccounts.SelectedIndex = 1
+                                              exError = Record.Exception(Sub()
+                                                                             CType(Field(frmWizard, "AllAccountsRadio"), RadioButton).Checked = True
+                                                                             lstNext.Add(CType(Field(frmWizard, "cmdCancel"), Button).Enabled)
+                                                                             CType(Field(frmWizard, "chkUser"), CheckBox).Checked = True
+                                                                             Call_(frmWizard, "EnumerateAccounts", Nothing, EventArgs.Empty)
+                                                                             CType(Field(frmWizard, "InheritRadio"), RadioButton).Checked = True
+                                                                             lstNext.Add(CType(Field(frmWizard, "cmdCancel"), Button).Enabled)
+                                                                         End Sub)
+                                          End Sub)
+        Assert.Null(exError)
+        Assert.Equal({False, True}, lstNext.ToArray())
+    End Sub
+
     ''' <summary>Customize on a report being edited opens on the report's own columns, all checked.</summary>
     <Fact>
     Public Sub BuiltinPermissionReport_CustomizeOnAnEditedReportListsItsColumnsChecked()

@@ -172,7 +172,7 @@ Partial Public Class frmBRWizardForPermission
         ' When the inherit option is off or the list is empty, cmdCancel keeps its current state.
         If ((InheritRadio.Checked = True) AndAlso (PermissionComboBox.Items.Count > 0)) Then
             ' The profile placeholder text must match the combo box entry exactly.
-            If PermissionComboBox.SelectedItem IsNot Nothing AndAlso ((PermissionComboBox.SelectedItem.ToString() <> "--Select a Profile--") And (SettingsComboBox.SelectedItem.ToString() <> "")) Then
+            If PermissionComboBox.SelectedItem IsNot Nothing AndAlso ((PermissionComboBox.SelectedItem.ToString() <> "--Select a Profile--") And (PermissionComboBox.SelectedItem.ToString() <> "")) Then
                 cmdCancel.Enabled = True
             Else
                 cmdCancel.Enabled = False

@@ -302,9 +302,9 @@ Partial Public Class frmBRWizardForPermission
 
         If AllAccountsRadio.Checked = True Then
             If SettingsComboBox.Items.Count > 0 Then
-                ' The placeholder text and an empty entry both count as no profile. With no radio
-                ' checked here or no items, cmdCancel is left as it was.
-                If Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" And Not Me.SettingsComboBox.SelectedItem.ToString = "" Then
+                ' No selection, the placeholder text and an empty entry all count as no profile.
+                ' With no radio checked here or no items, cmdCancel is left as it was.
+                If Me.SettingsComboBox.SelectedItem IsNot Nothing AndAlso Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" AndAlso Not Me.SettingsComboBox.SelectedItem.ToString = "" Then
                     cmdCancel.Enabled = True
                 Else
                     cmdCancel.Enabled = False

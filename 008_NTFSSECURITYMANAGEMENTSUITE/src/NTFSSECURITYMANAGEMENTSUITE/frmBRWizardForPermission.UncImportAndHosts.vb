@@ -48,9 +48,9 @@ Partial Public Class frmBRWizardForPermission
                 BuildAccountFilter(Me.lvwAccountsList, strSearchByName, IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator")))
             End If
         ElseIf AllAccountsRadio.Checked Then
-            ' The placeholder entry means no profile was chosen, so no computers are loaded and
-            ' the filter below gets an empty list.
-            If Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" Then
+            ' No selection or the placeholder entry means no profile was chosen, so no computers
+            ' are loaded and the filter below gets an empty list.
+            If Me.SettingsComboBox.SelectedItem IsNot Nothing AndAlso Me.SettingsComboBox.SelectedItem.ToString <> "--Select a Profile--" Then
                 Call GetComputerListView(Me.SettingsComboBox.SelectedItem.ToString, lststrComputerList)
                 Dim lststrTrusteesInReport As New List(Of String)
                 FindUnreportedHosts(lststrComputerList, "Reports-Enumeration-UserGroups", (IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), lststrTrusteesInReport)
