@@ -330,6 +330,35 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub SharePermissions_RemovingSpecificAccountsStoresTheCheckedAccountsForTheEvaluator()
+        Dim strShare As String = "\\" & Environment.MachineName & "\Share"
+        Dim objShare As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManageSharePermissionWizard", Sub(frmWizard As Form)
+                                                   Dim objShares As DataGridView = CType(Field(frmWizard, "_shareFoldersGrid"), DataGridView)
+                                                   objShares.Rows(objShares.Rows.Add(strShare)).Tag = Environment.UserDomainName
+                                                   Click(frmWizard, "cmdNext")
+                                                   ' The share's accounts as loading them lists them (share ACLs are absent here).
+                                                   For Each strAccount As String In {"Everyone", "builtin\users"}
+                                                       CType(Field(frmWizard, "_aceInformationList"), List(Of ACE_Information)).Add(New ACE_Information With {.SharePath = strShare, .UserName = strAccount, .Permission = "Read", .AllowORDeny = True})
+                                                       Run(frmWizard, "AddUserAccountsToTree", strShare, strAccount, "Read")
+                                                   Next
+                                                   CType(Field(frmWizard, "_accountTree"), TreeView).Nodes(strShare).Nodes("builtin\users").Checked = True
+                                                   CType(Field(frmWizard, "_domainComboBox"), ComboBox).SelectedIndex = 4
+                                                   NextToFinish(frmWizard, "cmdNext")
+                                               End Sub}}
+        RunTask("ManageSharePermissions", objShare)
+
+        ' The evaluator removes from the share the accounts stored for it.
+        Dim objDatabase As Type = GetType(NTFS_Permission_Evaluator.FrmPermission).Assembly.GetType("NtfsShareEvaluator.SharePermissionDatabase")
+        Dim objArgs As Object() = {New List(Of ACE_Information), Nothing}
+        objDatabase.GetMethod("ReadSpecifiedSharesFromDB").Invoke(Nothing, objArgs)
+        Assert.Equal("Remove Specific Accounts", objArgs(1))
+        Dim objAccounts As Object() = {Environment.MachineName, strShare, New List(Of ACE_Information)}
+        objDatabase.GetMethod("GetRemoveAccountsFromDB").Invoke(Nothing, objAccounts)
+        Assert.Equal({"builtin\users|Read|True"}, CType(objAccounts(2), List(Of ACE_Information)).Select(Function(a) a.UserName & "|" & a.Permission & "|" & a.AllowORDeny))
+    End Sub
+
+    <Fact>
     Public Sub ManagerPowerSearch_TheSearchIsSavedListedAndOpenedInTheViewer()
         Dim objSearch As New Dictionary(Of String, Action(Of Form)) From {
             {"frmManagerPowerSearchWizard", Sub(frmWizard As Form)

@@ -95,7 +95,7 @@ Partial Public Class frmManageSharePermissionWizard
     ''' Writes one row to tblDeleteAccountsList for each checked account node under each listed
     ''' share. Any earlier contents of the table are discarded.
     ''' </summary>
-    Private Sub RemoveAllAccountsDB()
+    Private Sub RemoveSpecificAccountsDB()
         Dim rs As Object = Nothing
         Dim cn As Object = Nothing
         Dim filename As String
@@ -177,9 +177,9 @@ Partial Public Class frmManageSharePermissionWizard
 
     ''' <summary>
     ''' Writes one row per listed share to tblDeleteAccountsList. This clears the same table as
-    ''' RemoveAllAccountsDB, so whichever of the two runs last decides its contents.
+    ''' RemoveSpecificAccountsDB, so whichever of the two runs last decides its contents.
     ''' </summary>
-    Private Sub RemoveSpecificAccountsDB()
+    Private Sub RemoveAllAccountsDB()
         Dim rs As Object = Nothing
         Dim cn As Object = Nothing
         Dim filename As String
