@@ -355,6 +355,40 @@ Public Class AuditorJobsTests
     End Sub
 
     ''' <summary>
+    ''' A folder row's Edit... opens the level dialog: a level picked and then cancelled leaves the
+    ''' row as it was, and the same level confirmed with OK is shown in the row.
+    ''' </summary>
+    <Fact>
+    Public Sub SecurityVulnerabilities_TheFolderLevelDialogChangesTheRowOnlyOnOK()
+        Dim strButton As String = ""
+        Dim lstLevels As New List(Of String)
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmSVFolderOptions)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       CType(Field(frmDialog, "IncludeOnlyRadio"), RadioButton).Checked = True
+                                       CType(Field(frmDialog, "UDOnlyOn"), NumericUpDown).Value = 3
+                                       CType(Field(frmDialog, strButton), Button).PerformClick()
+                                   End Sub
+        RunTask("SecurityVulnerabilities", Sub(frmWizard)
+                                               Dim tvwReports As TreeView = Field(frmWizard, "tvwSecurityReport")
+                                               tvwReports.SelectedNode = tvwReports.Nodes.Find("Report232", True)(0)
+                                               Call_(frmWizard, "GoToNextStep", Nothing, EventArgs.Empty)
+                                               Dim grdFolders As DataGridView = Field(frmWizard, "FolderGridView")
+                                               Call_(frmWizard, "AddSharedFolderToListview", grdFolders, LocalShare, Field(frmWizard, "SharedFolders"), "WORKGROUP")
+                                               For Each strButton In {"cmdCancel", "cmdOK"}
+                                                   grdFolders.Rows(1).Selected = True
+                                                   tmrDialog.Start()
+                                                   Call_(frmWizard, "SharedFoldersGridCellClick", Nothing, New DataGridViewCellEventArgs(3, 1))
+                                                   lstLevels.Add(CStr(grdFolders.Rows(1).Cells(2).Value))
+                                               Next
+                                           End Sub, Function(f) TypeOf f Is frmSVFolderOptions)
+
+        Assert.Equal({"All", "Only 3rd level"}, lstLevels)
+    End Sub
+
+    ''' <summary>
     ''' The power search job as a user runs it on a share of this computer, saving it under a name;
     ''' onFolderStep acts on the folder step once the share is listed.
     ''' </summary>

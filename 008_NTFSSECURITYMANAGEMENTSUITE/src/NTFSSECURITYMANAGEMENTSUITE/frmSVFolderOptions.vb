@@ -153,6 +153,7 @@ End Property
         ' temporary and copies it back. Levels up to 255 fit in a Short.
         ApplyFolderOptions(gSharedFolderInfo.IncludeSubFolders, Subfolderlevel, ApplyFoldersListView, gSharedFolderInfo.SourceSharedFoldersDataGridView, gSharedFolderInfo.SharedFoldersListCollection)
         ' Closing raises FormClosing, which applies the options to the grid a second time.
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 
@@ -399,11 +400,12 @@ End Property
         UDApplyUpto_ValueChanged(UDApplyUpto, New System.EventArgs)
     End Sub
     ''' <summary>
-    ''' This runs on every close, including Cancel and the title-bar close, so those routes also
-    ''' write the checked option to the grid rows. For leaf nodes, Subfolderlevel keeps its current
-    ''' value.
+    ''' This runs on every close, including Cancel and the title-bar close, but writes the checked
+    ''' option to the grid rows only when OK closed the form. For leaf nodes, Subfolderlevel keeps
+    ''' its current value.
     ''' </summary>
     Private Sub frmSVFolderOptions_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        If Me.DialogResult <> DialogResult.OK Then Exit Sub
         If rdoIncludeUpto.Checked = True Then
             IncludeUptoNlevel = True
             Subfolderlevel = UDApplyUpto.Value
