@@ -379,6 +379,30 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub ManagerPowerSearch_TheFolderLevelChosenInTheGridIsSaved()
+        Dim objSearch As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManagerPowerSearchWizard", Sub(frmWizard As Form)
+                                                ' A row with its level in the grid and no entry in the folder collection.
+                                                CType(Field(frmWizard, "ResultsGrid"), DataGridView).Rows.Add(mShare, True, "2", "Edit...", "Remove")
+                                                Run(frmWizard, "UpdateControlStates")
+                                                For intStep As Integer = 1 To 3
+                                                    Click(frmWizard, "cmdCancel")
+                                                Next
+                                                CType(Field(frmWizard, "SearchEndTextBox"), TextBox).Text = "Level search"
+                                                NextToFinish(frmWizard, "cmdCancel")
+                                            End Sub}}
+        RunTask("ManagerDACLPowerSearch", objSearch)
+
+        Dim objManagerData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler").GetValue(Nothing)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objManagerData.DbName("Manager Power Search"))
+        Dim objRows As Object = objConnection.Execute("Select [Folder Level], [Include subFolders] from [tblSharedFoldersList] where [TaskName] = 'Level search'")
+        Dim strSaved As String = objRows.Fields(0).Value & "|" & objRows.Fields(1).Value
+        objConnection.Close()
+        Assert.Equal("2|True", strSaved)
+    End Sub
+
+    <Fact>
     Public Sub Revoke_TheOrphanedSidScreenScansTheChosenFoldersAcls()
         Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
             {"RevokePermissionWizard", Sub(frmWizard As Form)

@@ -90,12 +90,11 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
                                 blnIncludeSubFolders = DG.Rows(arow).Cells(1).Value
                             End If
                             If DG.Columns.Count > 2 Then
-                                If DG.Rows(arow).Cells(2).Value = "All" Then
+                                If DG.Rows(arow).Cells(2).Value = "All" Or DG.Rows(arow).Cells(2).Value = "Not Applicable" Then
                                     intLevelForSubFolders = 0
                                 Else
                                     intLevelForSubFolders = DG.Rows(arow).Cells(2).Value
                                 End If
-                                intLevelForSubFolders = 0
                             End If
                         End If
                         objInnerDict.AddNew()
