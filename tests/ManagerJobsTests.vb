@@ -403,6 +403,26 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub ManagerPowerSearch_OnlyTickedPermissionsAreCollected()
+        Dim strCollected As String = Nothing
+        Dim objSearch As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmManagerPowerSearchWizard", Sub(frmWizard As Form)
+                                                ' A ticked permission, then a group whose permissions are left unticked.
+                                                Dim objTree As New TreeView()
+                                                objTree.Nodes.Add("Basic Read").Checked = True
+                                                Dim objGroup As TreeNode = objTree.Nodes.Add("Group")
+                                                objGroup.Nodes.Add("Basic Write")
+                                                objGroup.Nodes.Add("Advanced Delete")
+                                                frmWizard.GetType().GetMethod("CollectCheckedPermissions", Members).Invoke(frmWizard, {objTree})
+                                                strCollected = String.Join(",", CType(Field(frmWizard, "BasicPermissions"), List(Of String))) & "|" & String.Join(",", CType(Field(frmWizard, "AdvancedPermissions"), List(Of String)))
+                                                frmWizard.Visible = False
+                                            End Sub}}
+        RunTask("ManagerDACLPowerSearch", objSearch)
+
+        Assert.Equal("Basic Read|", strCollected)
+    End Sub
+
+    <Fact>
     Public Sub Revoke_TheOrphanedSidScreenScansTheChosenFoldersAcls()
         Dim objRevoke As New Dictionary(Of String, Action(Of Form)) From {
             {"RevokePermissionWizard", Sub(frmWizard As Form)

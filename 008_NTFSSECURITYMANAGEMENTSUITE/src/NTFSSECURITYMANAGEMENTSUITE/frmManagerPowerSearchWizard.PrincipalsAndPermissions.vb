@@ -303,8 +303,8 @@ Partial Public Class frmManagerPowerSearchWizard
     End Function
 
     ''' <summary>
-    ''' blncheck is shared by reference across the whole recursion. It is only ever set to True,
-    ''' never reset.
+    ''' blncheck is shared by reference across the whole recursion and tells the caller whether
+    ''' any node is checked; a child is added only when it is checked itself.
     ''' </summary>
     Private Sub CollectCheckedNodePermissions(ByVal srcNode As TreeNode, ByRef blncheck As Boolean)
 
@@ -328,7 +328,7 @@ Partial Public Class frmManagerPowerSearchWizard
         For Each trn As TreeNode In srcNode.Nodes
             CollectCheckedNodePermissions(trn, blncheck)
 
-            If blncheck Then
+            If trn.Checked Then
                 Dim strPermissions As String = trn.Text
                 If strPermissions.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
 
