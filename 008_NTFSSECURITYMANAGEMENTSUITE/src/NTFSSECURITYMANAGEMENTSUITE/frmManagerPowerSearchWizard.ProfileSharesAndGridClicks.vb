@@ -192,7 +192,7 @@ NEXTTSHARE:
         Try
             ' The back end decides both the connection type and the table name. A file back end
             ' uses tblPowerSearchFolderSearchoption; any other uses
-            ' PermissionManagertblPowerSearchFolderSearchoption.
+            ' ManagerPowerSearchtblPowerSearchFolderSearchoption.
             If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                 objConnection = CreateObject("ADODB.Connection", "")
                 blnConnection = ReportHelpers.OpenConnection(objConnection, StartupModule.Gobj_Manager_DataHandler.DbName("Manager Power Search"))
@@ -204,7 +204,7 @@ NEXTTSHARE:
                     objRecordset = CreateObject("ADODB.Recordset", "")
                     blnRecordset = ReportHelpers.OpenRecordSet(objRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & mGlob.Quotes(strTaskName), objConnection, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
-                    blnRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [PermissionManagertblPowerSearchFolderSearchoption] where [TaskName]=" & mGlob.Quotes(strTaskName))
+                    blnRecordset = mGlob.OpenRecordsetEx(objConnection, objRecordset, "Select * from [ManagerPowerSearchtblPowerSearchFolderSearchoption] where [TaskName]=" & mGlob.Quotes(strTaskName))
                 End If
                 If blnRecordset = True Then
                     If Err.Number = 0 Then

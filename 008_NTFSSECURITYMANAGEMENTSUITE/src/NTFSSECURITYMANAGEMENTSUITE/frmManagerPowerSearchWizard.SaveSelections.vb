@@ -387,7 +387,7 @@ Partial Public Class frmManagerPowerSearchWizard
                     bIsRecordsetOpen = ReportHelpers.OpenRecordSet(rsSaveFolderSearchoption, "Select * from [tblPowerSearchFolderSearchoption] where 1=2", cnSaveFolderSearchoption, ReportHelpers.CursorTypes.adOpenForwardOnly, ReportHelpers.LockTypes.adLockOptimistic)
                 Else
 
-                    bIsRecordsetOpen = OpenRecordsetEx(cnSaveFolderSearchoption, rsSaveFolderSearchoption, "Select * from [PermissionManagertblPowerSearchFolderSearchoption] where 1=2")
+                    bIsRecordsetOpen = OpenRecordsetEx(cnSaveFolderSearchoption, rsSaveFolderSearchoption, "Select * from [ManagerPowerSearchtblPowerSearchFolderSearchoption] where 1=2")
                 End If
 
                 If bIsRecordsetOpen Then

@@ -40,7 +40,7 @@ Partial Module ReportHelpers
                     lRecordset = CreateObject("ADODB.Recordset")
                     RetVal = OpenRecordSet(lRecordset, "Select * from [tblPowerSearchFolderSearchoption] where [TaskName]=" & Quotes(strTaskName), lConnection, CursorTypes.adOpenForwardOnly, LockTypes.adLockOptimistic)
                 Else
-                    RetVal = mGlob.OpenRecordsetEx(lConnection, lRecordset, "Select * from [PermissionManagertblPowerSearchFolderSearchoption] where [TaskName]=" & Quotes(strTaskName))
+                    RetVal = mGlob.OpenRecordsetEx(lConnection, lRecordset, "Select * from [ManagerPowerSearchtblPowerSearchFolderSearchoption] where [TaskName]=" & Quotes(strTaskName))
                 End If
 
                 If RetVal Then
