@@ -282,6 +282,36 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Templates_DeletingACapTemplateRemovesItAndLeavesARevokeTemplateOfTheSameName()
+        ' Saved Apply and Revoke CAP templates (the CAP wizards need Windows 8/2012) beside a Revoke
+        ' template that shares the Apply one's name.
+        Dim objData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        objData.CheckDb("Permission Manager")
+        RunnerTests.Execute(objData.DbName("Permission Manager"),
+                "Insert into [tblRevokeSearchReports] ([TaskName], [Description]) values ('HR', 'Revoke')",
+                "Insert into [tblApplyCAPSearchReports] ([TaskName], [Description]) values ('HR', 'Apply')",
+                "Insert into [tblRevokeCAPSearchReports] ([TaskName], [Description]) values ('Finance', 'Revoke CAP')")
+        ' Saved Templates: each CAP template selected, Delete, Yes.
+        Dim objDelete As New Dictionary(Of String, Action(Of Form)) From {
+            {"frmPermissionsTemplate", Sub(frmTemplates As Form)
+                                           For Each strCategory As String In {"ApplyCAP", "RevokeCAP"}
+                                               Dim objList As ListView = CType(Field(frmTemplates, "lstSavedReports"), ListView)
+                                               objList.SelectedItems.Clear()
+                                               objList.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(2).Text = strCategory).Selected = True
+                                               Click(frmTemplates, "DeleteButton")
+                                           Next
+                                           frmTemplates.Visible = False
+                                       End Sub},
+            {"MessageBoxForm", Sub(frmBox As Form) frmBox.DialogResult = DialogResult.Yes}}
+        RunTask("SavedTemplates", objDelete)
+        Dim strTemplates As String = String.Join("", RunTask("SavedTemplates", New Dictionary(Of String, Action(Of Form))))
+
+        Assert.Contains("|HR|Revoke|Revoke", strTemplates)
+        Assert.DoesNotContain("ApplyCAP", strTemplates)
+        Assert.DoesNotContain("RevokeCAP", strTemplates)
+    End Sub
+
+    <Fact>
     Public Sub CentralAccessPolicies_TheRecordedRunsAreShownInTheCapHistory()
         ' The CAP wizards need System.Activities (absent in Mono) and Windows 8/2012; the rows are
         ' written by what the jobs call after Collect("ApplyCAP"/"RevokeCAPRules").

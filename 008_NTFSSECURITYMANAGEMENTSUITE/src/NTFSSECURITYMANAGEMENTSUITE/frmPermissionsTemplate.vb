@@ -356,14 +356,18 @@ lblError:
                                              MessageBoxIcon.Question)
                 If LDlgResult = Windows.Forms.DialogResult.Yes Then
 
-                    ' Categories are compared ignoring case. Anything other than Grant, Copy or
-                    ' Replace goes to the last branch.
+                    ' Categories are compared ignoring case. Anything other than Grant, Copy,
+                    ' Replace, ApplyCAP or RevokeCAP goes to the last branch.
                     If String.Equals(LStrReportCategory, "Grant", StringComparison.InvariantCultureIgnoreCase) Then
                         RemoveGrantSearch(LStrSearchName)
                     ElseIf String.Equals(LStrReportCategory, "Copy", StringComparison.InvariantCultureIgnoreCase) Then
                         RemoveCopySearch(LStrSearchName)
                     ElseIf String.Equals(LStrReportCategory, "Replace", StringComparison.InvariantCultureIgnoreCase) Then
                         RemoveReplaceSearch(LStrSearchName)
+                    ElseIf String.Equals(LStrReportCategory, "ApplyCAP", StringComparison.InvariantCultureIgnoreCase) Then
+                        RemoveCAPSearch(LStrSearchName, New String() {"tblApplyCAPSharedFoldersList", "tblApplyCAPSearchReports"})
+                    ElseIf String.Equals(LStrReportCategory, "RevokeCAP", StringComparison.InvariantCultureIgnoreCase) Then
+                        RemoveCAPSearch(LStrSearchName, New String() {"tblRevokeCAPSharedFoldersList", "tblRevokeCAPOptions", "tblRevokeCAPSearchReports"})
                     Else
                         RemoveRevokeSearch(LStrSearchName)
                     End If
@@ -451,6 +455,38 @@ lblError:
                                                           "tblRevokeoptions",
                                                           "tblRevokeSelectedPermissions", "tblRevokeAccountEnumerationInfo"
                                                          }
+            For Each pTable As String In arrTableNames
+                If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
+                    ReportHelpers.DeleteTableRows(pTable,
+                           mGlob.CurrentPath("PermissionManager" & ".dat", True),
+                           "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
+                Else
+                    ReportHelpers.ZapSQLTable("PermissionManager" & pTable,
+                                   mGlob.NTFS_AUDITOR & "-" & My.Computer.Name,
+                                   "[TaskName]=" & NTFSSecurityManagementSuiteCommon.mGlob.Quotes(SearchName))
+                End If
+            Next
+
+            ReloadReports()
+            IsSearchLoaded = False
+
+            rboolRemoveSearch = True
+        Catch ex As Exception
+            ' Catch all kinds of exceptions here and log errors.
+            mGlob.WriteToLog(Err.Number, _
+                             Err.Description, _
+                             MODULE_NAME, _
+                             "RemoveSearch")
+        End Try
+        Return rboolRemoveSearch
+    End Function
+    ''' <summary>
+    ''' Same deletion pattern as RemoveReplaceSearch, over the given tables of a CAP template.
+    ''' </summary>
+    Public Function RemoveCAPSearch(SearchName As String, arrTableNames() As String) As Boolean
+        Dim rboolRemoveSearch As Boolean = False
+
+        Try
             For Each pTable As String In arrTableNames
                 If ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess Then
                     ReportHelpers.DeleteTableRows(pTable,
