@@ -238,7 +238,7 @@ Public Class ManagerJobsTests
     ''' folders and accounts given), the template name on its step 3. Finish with a template name saves
     ''' the template and Close leaves without applying it.
     ''' </summary>
-    Private Function ReplaceWizard(ByVal strTemplate As String, Optional ByVal arrFolders() As String = Nothing, Optional ByVal strFrom As String = "Everyone", Optional ByVal arrTo() As String = Nothing) As Dictionary(Of String, Action(Of Form))
+    Private Function ReplaceWizard(ByVal strTemplate As String, Optional ByVal arrFolders() As String = Nothing, Optional ByVal strFrom As String = "Everyone", Optional ByVal arrTo() As String = Nothing, Optional ByVal arrServers() As String = Nothing) As Dictionary(Of String, Action(Of Form))
         Return New Dictionary(Of String, Action(Of Form)) From {
             {"frmReplacePermissionsWizard", Sub(frmWizard As Form)
                                                 Dim objFolders As DataGridView = CType(Field(frmWizard, "PermissionsGrid"), DataGridView)
@@ -248,7 +248,9 @@ Public Class ManagerJobsTests
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "SearchTextBox"), TextBox).Text = strFrom
                                                 For Each strTo As String In If(arrTo, {"builtin\users"})
-                                                    CType(Field(frmWizard, "AccountsGrid"), DataGridView).Rows.Add(strTo, "Group", "")
+                                                    Dim objAccounts As DataGridView = CType(Field(frmWizard, "AccountsGrid"), DataGridView)
+                                                    ' The account picker keeps the server an account came from in its row's Tag.
+                                                    objAccounts.Rows(objAccounts.Rows.Add(strTo, "Group", "")).Tag = If(arrServers Is Nothing, Nothing, arrServers(Array.IndexOf(arrTo, strTo)))
                                                 Next
                                                 Click(frmWizard, "CancelButton")
                                                 CType(Field(frmWizard, "TargetTextBox"), TextBox).Text = strTemplate
@@ -279,6 +281,23 @@ Public Class ManagerJobsTests
 
         Assert.Contains("|Replace template||Replace|", strTemplates)
         Assert.DoesNotContain("Copy Account permissions", ActivityLog())
+    End Sub
+
+    <Fact>
+    Public Sub Replace_ASavedTemplateKeepsEachAccountsOwnServer()
+        RunTask("CopyAccountPermissions", ReplaceWizard("Two servers", arrTo:={"FS01\alice", "FS02\bob"}, arrServers:={"FS01", "FS02"}))
+
+        Dim objData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Permission Manager"))
+        Dim objRows As Object = objConnection.Execute("Select [Account Name], [ServerName] from [tblReplaceAccountsList] where [TaskName] = 'Two servers'")
+        Dim lstSaved As New List(Of String)
+        Do Until objRows.EOF
+            lstSaved.Add(objRows.Fields(0).Value & "|" & objRows.Fields(1).Value)
+            objRows.MoveNext()
+        Loop
+        objConnection.Close()
+        Assert.Equal({"FS01\alice|FS01", "FS02\bob|FS02"}, lstSaved)
     End Sub
 
     <Fact>

@@ -122,11 +122,11 @@ Partial Public Class frmReplacePermissionsWizard
                         If ((objListView.Rows(lngIndex).Cells(0).Value = "Click here to add user or group accounts")) Then Continue For
                         objList.AddNew()
                         If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(Trim(strTaskName)) = False Then objList("TaskName").Value = strTaskName
-                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
-                            ' When no host name is passed in, it is read from the row's Tag.
-                            strHostName = CStr(objListView.Rows(lngIndex).Tag)
-                        End If
                         objList("ServerName").Value = strHostName
+                        If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
+                            ' When no host name is passed in, it is read from each row's Tag.
+                            objList("ServerName").Value = CStr(objListView.Rows(lngIndex).Tag)
+                        End If
                         objList("Account Name").Value = objListView.Rows(lngIndex).Cells(0).Value
                         objList("ReportID").Value = strReportID
                         objList.Update()

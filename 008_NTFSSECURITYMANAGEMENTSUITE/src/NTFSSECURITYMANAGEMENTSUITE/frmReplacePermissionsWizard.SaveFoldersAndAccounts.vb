@@ -456,13 +456,11 @@ Partial Public Class frmReplacePermissionsWizard
                         objDBRecordset("TaskName").Value = strTaskName
                     End If
 
-                    ' strHostName is only filled while it is empty. Once the first row's Tag has
-                    ' set it, that value is reused for every later row.
-                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
-                        strHostName = objListView.Rows.Item(intCnt).Tag
-                    End If
-
+                    ' When no host name is passed in, each row's own Tag is saved.
                     objDBRecordset("ServerName").Value = strHostName
+                    If NTFSSecurityManagementSuiteCommon.mGlob.ISEmpty(strHostName) Then
+                        objDBRecordset("ServerName").Value = objListView.Rows.Item(intCnt).Tag
+                    End If
                     ' The account name is taken from the first cell, the same cell that is
                     ' compared with the prompt text.
                     objDBRecordset("Account Name").Value = objListView.Rows.Item(intCnt).Cells(0).Value
