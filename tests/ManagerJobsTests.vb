@@ -301,6 +301,24 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Replace_OnlyTickedPermissionsAndTheChildrenOfATickedOneAreCollected()
+        Using frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.frmReplacePermissionsWizard")), Form)
+            ' One basic permission ticked, the one after it not; an advanced group ticked as a whole.
+            Dim objTree As New TreeView With {.CheckBoxes = True}
+            Dim objBasic As TreeNode = objTree.Nodes.Add("Basic")
+            objBasic.Nodes.Add("b-Modify").Checked = True
+            objBasic.Nodes.Add("b-Read")
+            Dim objAdvanced As TreeNode = objTree.Nodes.Add("Advanced")
+            objAdvanced.Checked = True
+            objAdvanced.Nodes.Add("a-Delete")
+            frmWizard.GetType().GetMethod("CollectCheckedPermissions", Members, Nothing, {GetType(TreeView).MakeByRefType()}, Nothing).Invoke(frmWizard, {objTree})
+
+            Assert.Equal({"b-Modify"}, CObj(frmWizard).BasicPermissions)
+            Assert.Equal({"Advanced", "a-Delete"}, CObj(frmWizard).AdvancedPermissions)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Templates_DeletingACapTemplateRemovesItAndLeavesARevokeTemplateOfTheSameName()
         ' Saved Apply and Revoke CAP templates (the CAP wizards need Windows 8/2012) beside a Revoke
         ' template that shares the Apply one's name.

@@ -28,11 +28,11 @@ Partial Public Class frmReplacePermissionsWizard
                 End If
             End If
         End If
-        ' chkparent is ByRef and is never set back to False. Once any checked node is reached,
-        ' every child visited after it in this walk is added whether or not it is ticked itself.
+        ' chkparent is ByRef and tells the caller that some node was checked. The children of
+        ' a checked node are added with it; those of an unchecked node only when ticked.
         For Each node In ParentNode.Nodes
             CollectCheckedPermissions(node, chkparent)
-            If chkparent Then
+            If ParentNode.Checked Then
                 Dim permission As String
 
                 permission = node.Text
