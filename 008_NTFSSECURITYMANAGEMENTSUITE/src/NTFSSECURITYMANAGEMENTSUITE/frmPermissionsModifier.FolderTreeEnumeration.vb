@@ -73,6 +73,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             Dim strFolderPath As String = ""
             Dim strDomainName As String = ""
             Dim objprofilepath As Object = Nothing
+            strshareentry = Me.SearchTextBox.Text
 
             ' The trailing separator is dropped so the path matches keys of nodes built from
             ' Directory.GetDirectories, which returns paths without one.
