@@ -1059,6 +1059,27 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub SecurityViewer_AClickOrASpacePressTogglesTheInheritanceBoxesOnce()
+        Using frmViewer As Form = CType(Activator.CreateInstance(mShell.GetType("NTFSSECURITYMANAGEMENTSUITE.frmPermissionsModifier")), Form)
+            frmViewer.Show()
+            For Each strBox As String In {"ApplyToAllCheckBox", "InheritanceCheckBox"}
+                ' Enabled, as choosing an account does; the button and key messages as Windows sends them.
+                Dim chkBox As CheckBox = CType(Field(frmViewer, strBox), CheckBox)
+                chkBox.Enabled = True
+                Dim objSend As Action(Of Integer, Integer, Integer) = Sub(intMsg, intWParam, intLParam)
+                                                                          GetType(Control).GetMethod("WndProc", Members).Invoke(chkBox, {Message.Create(chkBox.Handle, intMsg, New IntPtr(intWParam), New IntPtr(intLParam))})
+                                                                      End Sub
+                objSend(&H201, 1, &H50005)
+                objSend(&H202, 0, &H50005)
+                Assert.True(chkBox.Checked, strBox)
+                objSend(&H100, Keys.Space, 1)
+                objSend(&H101, Keys.Space, 1)
+                Assert.False(chkBox.Checked, strBox)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ModifyPermissions_OpensFullyWhenNoScanProfileIsSaved()
         ' The start makes the scan profile file; no profile is saved in it yet.
         CObj(mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)).CheckDb("SavedProfiles")

@@ -706,6 +706,7 @@ Partial Class frmPermissionsModifier
         'ApplyToAllCheckBox
         '
         Me.ApplyToAllCheckBox.AutoSize = True
+        Me.ApplyToAllCheckBox.AutoCheck = False
         Me.ApplyToAllCheckBox.Enabled = False
         Me.ApplyToAllCheckBox.Location = New System.Drawing.Point(9, 36)
         Me.ApplyToAllCheckBox.Name = "chkAllowinheritance"
@@ -971,6 +972,7 @@ Partial Class frmPermissionsModifier
         'InheritanceCheckBox
         '
         Me.InheritanceCheckBox.AutoSize = True
+        Me.InheritanceCheckBox.AutoCheck = False
         Me.InheritanceCheckBox.Enabled = False
         Me.InheritanceCheckBox.Location = New System.Drawing.Point(15, 45)
         Me.InheritanceCheckBox.Name = "chkImmediateDir"

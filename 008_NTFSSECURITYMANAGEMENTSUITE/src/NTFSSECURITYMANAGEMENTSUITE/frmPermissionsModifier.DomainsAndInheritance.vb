@@ -618,10 +618,10 @@ Partial Public Class frmPermissionsModifier
 
 
     ''' <summary>
-    ''' This runs on both KeyDown and KeyUp, so a single Space press flips Checked once for each
-    ''' event.
+    ''' The box does not check itself (AutoCheck is off), so a Space press flips Checked here once,
+    ''' on KeyUp, and a click flips it in the MouseClick handler below.
     ''' </summary>
-    Private Sub ToggleCheckBoxOnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ApplyToAllCheckBox.KeyUp, ApplyToAllCheckBox.KeyDown
+    Private Sub ToggleCheckBoxOnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ApplyToAllCheckBox.KeyUp
 
         If e.KeyCode = Keys.Space Then
             If ApplyToAllCheckBox.Checked Then
@@ -642,7 +642,7 @@ Partial Public Class frmPermissionsModifier
 
 
     End Sub
-    Private Sub ToggleSecondCheckBoxOnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InheritanceCheckBox.KeyUp, InheritanceCheckBox.KeyDown
+    Private Sub ToggleSecondCheckBoxOnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles InheritanceCheckBox.KeyUp
 
         If e.KeyCode = Keys.Space Then
             If InheritanceCheckBox.Checked Then
