@@ -320,8 +320,8 @@ Partial Public Class frmBRWizardForPermission
     Private Sub ShowCustomFieldsDialog(sender As Object, e As EventArgs) Handles btnCustomize.Click
         Dim frmfields As New FieldSelectionForm
         If blnIsEditTask Then
-            ' In edit mode the columns are rebuilt from the report key before the dialog opens,
-            ' replacing the current CustomFields.
+            ' In edit mode the report's columns are rebuilt from its key before the dialog opens;
+            ' a blank CustomFields takes all of them.
             CustomFields = SetCustomFields(_reportSelection.ReportKey)
         End If
         frmfields.Field = Fields

@@ -429,8 +429,9 @@ L1:      'If error occurs in this function
                 Fields.Add(_Field.Trim())
             Next
         End If
-        ' Returns the report's default list built above.
-        Return SetCustomFields
+        ' Returns the CustomFields member; when it is blank, the report's default list built above.
+        If String.IsNullOrWhiteSpace(CustomFields) Then Return SetCustomFields
+        Return CustomFields
     End Function
 
     Private Sub UpdateOptionVisibility()
