@@ -304,7 +304,8 @@ Partial Public Class frmManagerPowerSearchWizard
 
     ''' <summary>
     ''' blncheck is shared by reference across the whole recursion and tells the caller whether
-    ''' any node is checked; a child is added only when it is checked itself.
+    ''' any node is checked. The children of a checked node are added with it; those of an
+    ''' unchecked node only when ticked.
     ''' </summary>
     Private Sub CollectCheckedNodePermissions(ByVal srcNode As TreeNode, ByRef blncheck As Boolean)
 
@@ -328,7 +329,7 @@ Partial Public Class frmManagerPowerSearchWizard
         For Each trn As TreeNode In srcNode.Nodes
             CollectCheckedNodePermissions(trn, blncheck)
 
-            If trn.Checked Then
+            If srcNode.Checked Then
                 Dim strPermissions As String = trn.Text
                 If strPermissions.StartsWith("b", StringComparison.InvariantCultureIgnoreCase) Then
 
