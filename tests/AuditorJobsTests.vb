@@ -539,6 +539,32 @@ Public Class AuditorJobsTests
         Assert.Equal(strFolder, CStr(objInfo.SharedFolderList(0)))
     End Sub
 
+    ''' <summary>The compare wizard's level options change on OK only, not on Cancel.</summary>
+    <Fact>
+    Public Sub Compare_TheFolderLevelDialogChangesTheLevelOnlyOnOK()
+        Dim strButton As String = ""
+        Dim lstLevels As New List(Of String)
+        Dim tmrDialog As New Timer With {.Interval = 50}
+        AddHandler tmrDialog.Tick, Sub()
+                                       Dim frmDialog As Form = Application.OpenForms.OfType(Of frmCompareFolderOptions)().FirstOrDefault(Function(f) f.Visible)
+                                       If frmDialog Is Nothing Then Exit Sub
+                                       tmrDialog.Stop()
+                                       CType(Field(frmDialog, "rdoCompareUpto"), RadioButton).Checked = True
+                                       CType(Field(frmDialog, "UDApplyUpto"), NumericUpDown).Value = 3
+                                       CType(Field(frmDialog, strButton), Button).PerformClick()
+                                   End Sub
+        Dim frmWizard As New frmCompareWizard With {.CRSelectionInfo = New CompareReportInputs}
+        RunAndDrive(MainWindow(), Sub() frmWizard.ShowDialog(),
+                    Sub(frmDriven)
+                        For Each strButton In {"cmdCancel", "cmdOK"}
+                            tmrDialog.Start()
+                            Call_(frmDriven, "EditLevelsButton_Click", Nothing, EventArgs.Empty)
+                            lstLevels.Add(frmWizard.Subfolderlevel & "|" & frmWizard.CompareSuffix)
+                        Next
+                    End Sub, Function(f) TypeOf f Is frmCompareFolderOptions)
+        Assert.Equal({"0|", "3|rd"}, lstLevels.ToArray())
+    End Sub
+
     <Fact>
     Public Sub SecurityViewer_AsksForAServerAndStopsAtBindingToIt()
         Dim frmMain As Form = RunTask("SecurityViewer", Sub(frmAny)

@@ -824,8 +824,8 @@ Public Class frmCompareWizard
 
     ''' <summary>
     ''' Preselects the options dialog from the current mode. The flags are tested in the order on,
-    ''' up to, after, leaf, so the first one set wins. All values are copied back whatever the
-    ''' dialog returns.
+    ''' up to, after, leaf, so the first one set wins. The values are copied back when the dialog
+    ''' returns OK.
     ''' </summary>
     Private Sub EditLevelsButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EditLevelsButton.Click
         Dim mobjcmpOptns As frmCompareFolderOptions = Nothing
@@ -846,14 +846,14 @@ Public Class frmCompareWizard
                 mobjcmpOptns.CompareLeafNodesRadio.Checked = True
             End If
 
-            mobjcmpOptns.ShowDialog()
-
-            Subfolderlevel = mobjcmpOptns.Subfolderlevel
-            mStrCompareSuffix = mobjcmpOptns.ReplaceSuffix
-            CompareUptoNlevel = mobjcmpOptns.CompareUptoNlevel
-            CompareafterNlevel = mobjcmpOptns.CompareafterNlevel
-            CompareonNlevel = mobjcmpOptns.CompareonNlevel
-            CompareLeafNodes = mobjcmpOptns.CompareLeafNodes
+            If mobjcmpOptns.ShowDialog() = DialogResult.OK Then
+                Subfolderlevel = mobjcmpOptns.Subfolderlevel
+                mStrCompareSuffix = mobjcmpOptns.ReplaceSuffix
+                CompareUptoNlevel = mobjcmpOptns.CompareUptoNlevel
+                CompareafterNlevel = mobjcmpOptns.CompareafterNlevel
+                CompareonNlevel = mobjcmpOptns.CompareonNlevel
+                CompareLeafNodes = mobjcmpOptns.CompareLeafNodes
+            End If
             mobjcmpOptns = Nothing
 
         Catch ex As Exception
@@ -885,14 +885,14 @@ Public Class frmCompareWizard
                 mobjcmpOptns.CompareLeafNodesRadio.Checked = True
             End If
 
-            mobjcmpOptns.ShowDialog()
-
-            Subfolderlevel = mobjcmpOptns.Subfolderlevel
-            mStrCompareSuffix = mobjcmpOptns.ReplaceSuffix
-            CompareUptoNlevel = mobjcmpOptns.CompareUptoNlevel
-            CompareafterNlevel = mobjcmpOptns.CompareafterNlevel
-            CompareonNlevel = mobjcmpOptns.CompareonNlevel
-            CompareLeafNodes = mobjcmpOptns.CompareLeafNodes
+            If mobjcmpOptns.ShowDialog() = DialogResult.OK Then
+                Subfolderlevel = mobjcmpOptns.Subfolderlevel
+                mStrCompareSuffix = mobjcmpOptns.ReplaceSuffix
+                CompareUptoNlevel = mobjcmpOptns.CompareUptoNlevel
+                CompareafterNlevel = mobjcmpOptns.CompareafterNlevel
+                CompareonNlevel = mobjcmpOptns.CompareonNlevel
+                CompareLeafNodes = mobjcmpOptns.CompareLeafNodes
+            End If
             mobjcmpOptns = Nothing
 
         Catch ex As Exception
