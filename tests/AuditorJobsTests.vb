@@ -881,4 +881,18 @@ Public Class AuditorJobsTests
         Assert.NotEqual(DialogResult.OK, dlgResult)
     End Sub
 
+    ''' <summary>
+    ''' The compare share picker: a saved share list that holds no share expands to no child and no
+    ''' error.
+    ''' </summary>
+    <Fact>
+    Public Sub CompareShares_ExpandingAnEmptySavedShareListLeavesItEmpty()
+        DataHandler.CheckDb("Reports")
+        Dim frmShares As New frmCompareShares
+        Dim nodList As TreeNode = CType(Field(frmShares, "ReportTree"), TreeView).Nodes.Add("Empty list", "Empty list", "ShareList", "ShareList")
+        nodList.Nodes.Add("#FOLDER#", "#FOLDER#").Tag = "#FOLDER#"
+        Call_(frmShares, "OnReportTreeAfterExpand", Field(frmShares, "ReportTree"), New TreeViewEventArgs(nodList))
+        Assert.Equal(0, nodList.Nodes.Count)
+    End Sub
+
 End Class

@@ -197,7 +197,7 @@ Partial Public Class frmCompareShares
         End If
         ' The trimmed text is taken as a UNC path. Enumeration runs only when the computer's
         ' domain resolves to a non-empty name.
-        If _currentNode.Tag = "ScanShares" And _
+        If _currentNode.Tag = "ScanShares" AndAlso _
                  _currentNode.FirstNode.Tag = "#FOLDER#" Then
             If _currentNode.Nodes.ContainsKey("#FOLDER#") = True Then _currentNode.Nodes("#FOLDER#").Remove()
             If NTFSSecurityManagementSuiteCommon.mGlob.GetComputerNameFromUncPath(strDomainName, strComputerName) = True Then
@@ -211,7 +211,7 @@ Partial Public Class frmCompareShares
                 End If
             End If
         End If
-        If _currentNode.Tag = "server" And _currentNode.FirstNode.Tag = "#SHARE#" Then
+        If _currentNode.Tag = "server" AndAlso _currentNode.FirstNode.Tag = "#SHARE#" Then
             If _currentNode.Nodes.ContainsKey("#SHARE#") = True Then _currentNode.Nodes("#SHARE#").Remove()
             If _currentNode.Nodes.ContainsKey("#USER_NAME#") = True Then _currentNode.Nodes("#USER_NAME#").Remove()
             My.Forms.MainForm.msg.Text = "Searching shares in" & "Workstations " & "'" & _currentNode.Text & "' ..."
