@@ -895,4 +895,22 @@ Public Class AuditorJobsTests
         Assert.Equal(0, nodList.Nodes.Count)
     End Sub
 
+    ''' <summary>
+    ''' The DAC wizard's domain step (no Active Directory): the checked domain is saved for the report
+    ''' with Match on, and collecting the selection clears the rows not yet given to a task.
+    ''' </summary>
+    <Fact>
+    Public Sub DacWizard_SavesTheCheckedDomainAndCollectingClearsTheUnassignedRows()
+        DataHandler.CheckDb("Reports")
+        ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = New BuiltinReportSelectionInfo With {.ReportKey = "Report216"}}
+        CType(Field(frmWizard, "tvwDomServers"), TreeView).Nodes.Add("WORKGROUP").Checked = True
+        Call_(frmWizard, "SaveReportDetails", "Report216", True, Nothing)
+        Assert.Equal("WORKGROUP", Scalar(DataHandler.DbName("Reports"), "Select [Detail1] from [tblReportConfig] where [ReportID] = 'Report216'"))
+
+        CType(Field(frmWizard, "optDomServers1"), RadioButton).Checked = True
+        Call_(frmWizard, "CollectReportData")
+        Assert.Equal(0, CInt(Scalar(DataHandler.DbName("Reports"), "Select Count(*) from [tblReportConfig] where [TaskName] is null")))
+    End Sub
+
 End Class

@@ -182,7 +182,15 @@ Partial Public Class frmDACWizardForPermission
             End If
 
 
-            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration Then
+            If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
+                If _domainCount > 0 Then
+                    Call ADTableZap(varDomain)
+                End If
+                If _serverCount > 0 Then
+                    Call ADTableZap(varComputerName)
+                End If
+            ElseIf ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.ADModeEnumeration And Not (_reportSelection.ReportKey = "Report1" Or
+                                                                                          _reportSelection.ReportKey = "Report4") Then
                 If (_reportSelection.ReportKey = "Report2" Or
                                 _reportSelection.ReportKey = "Report3" Or
                                 _reportSelection.ReportKey = "Report5" Or

@@ -131,7 +131,7 @@ Partial Public Class frmDACWizardForPermission
 
             Dim ObjTv As TreeView
             Dim iReportLevel As Int16
-            If Match Then
+            If Match AndAlso ObjTv IsNot Nothing Then
                 For iCounter = 0 To ObjTv.Nodes.Count - 1
                     If ObjTv.Nodes(iCounter).Checked Then
                         rst.AddNew()
