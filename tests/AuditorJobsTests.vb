@@ -913,4 +913,17 @@ Public Class AuditorJobsTests
         Assert.Equal(0, CInt(Scalar(DataHandler.DbName("Reports"), "Select Count(*) from [tblReportConfig] where [TaskName] is null")))
     End Sub
 
+    ''' <summary>
+    ''' The share picker's domain tree with no node selected (still empty): Space changes nothing
+    ''' and raises no error.
+    ''' </summary>
+    <Fact>
+    Public Sub ShareSelection_SpaceOnTheDomainTreeWithNoNodeSelectedDoesNothing()
+        Using frmDialog As New frmShareSelection
+            Dim tvwDomains As TreeView = Field(frmDialog, "PermissionTree")
+            Call_(tvwDomains, "OnKeyDown", New KeyEventArgs(Keys.Space))
+            Assert.Null(tvwDomains.SelectedNode)
+        End Using
+    End Sub
+
 End Class

@@ -306,7 +306,7 @@ Namespace NTFSSECURITYMANAGEMENTSUITE
             ' and Alt (&H40000) gives 4.
             Dim shift As Short = e.KeyData \ &H10000
             _ignoreKeyboardSelection = ReportHelpers.IgnoreKeyboardInputForNodeSelection(vbKey)
-            If _ignoreKeyboardSelection = False Then
+            If _ignoreKeyboardSelection = False AndAlso PermissionTree.SelectedNode IsNot Nothing Then
                 vbKey = 0
                 ' Checked is inverted before the synthetic click and inverted back after it, so
                 ' its net value is unchanged. The visible toggle comes only from the image keys
