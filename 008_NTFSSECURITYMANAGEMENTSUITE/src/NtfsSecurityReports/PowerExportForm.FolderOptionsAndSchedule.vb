@@ -78,8 +78,9 @@ Partial Friend Class PowerExportForm
                             grdFolders.Rows(rowIndex).Cells(0).Value = nameParts(0).Trim
                         End If
 
-                        ' If the name is not a key in sharedFolders, an error is raised. It jumps
-                        ' to ThisError and ends the save, and rows already added stay written.
+                        ' A name that is not a key in sharedFolders is skipped and the remaining
+                        ' rows are still saved.
+                        If Not sharedFolders.Contains(grdFolders.Rows(rowIndex).Cells(0).Value) Then Continue For
                         folderInfo = sharedFolders(grdFolders.Rows(rowIndex).Cells(0).Value)
 
                         ' The flags are stored as the text "True" or "False", not as booleans.
