@@ -98,6 +98,8 @@ Friend Class CriteriaSettingsForm
         ElseIf vReportID > 100 And vReportID < 300 Then
             vTreeView = tvwAccounts
             vIsAccount = True
+        Else
+            vTreeView = tvwCriteria2
         End If
 
         vTreeView.Nodes.Clear()
@@ -228,6 +230,8 @@ Friend Class CriteriaSettingsForm
         ElseIf vReportID > 100 And vReportID < 300 Then
             vTreeView = tvwAccounts
             vIsAccount = True
+        Else
+            vTreeView = tvwCriteria2
         End If
 
         For vCount = 0 To tvwCriteria1.Nodes.Count - 1
@@ -323,6 +327,8 @@ Friend Class CriteriaSettingsForm
             vTreeView = tvwCriteria2
         ElseIf vReportID > 100 And vReportID < 300 Then
             vTreeView = tvwAccounts
+        Else
+            vTreeView = tvwCriteria2
         End If
 
         vCriteria2Checked = 0
