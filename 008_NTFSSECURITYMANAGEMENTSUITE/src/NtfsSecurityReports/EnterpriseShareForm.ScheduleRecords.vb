@@ -193,7 +193,7 @@ Partial Friend Class frmEnterpriseWithShares
         Dim bFound As Boolean
         If _enumerateNodes Then
             For Each node In tree.Nodes
-                Dim sTag As String = CStr(node.Tag)
+                Dim sTag As String = CStr(node.Tag & "")
                 If node.ImageKey = "checked1" Then
                     If (node.Tag = "server" Or node.Tag = "scanserver" Or node.Tag = "domainname" Or node.Tag = "profilename" Or node.Tag = "ShareList" Or node.Tag = "rootscan" Or sTag.StartsWith("*$^&@")) Then
                         HasCheckedNodeWithTag = True
@@ -220,7 +220,7 @@ Partial Friend Class frmEnterpriseWithShares
     ''' </summary>
     Private Sub FindCheckedTarget(ByVal node As TreeNode, ByRef found As Boolean)
         Dim child As TreeNode
-        Dim sTag As String = CStr(node.Tag)
+        Dim sTag As String = CStr(node.Tag & "")
         If node.ImageKey = "checked1" Then
             If (node.Tag = "server" Or node.Tag = "scanserver" Or node.Tag = "domainname" Or node.Tag = "profilename" Or node.Tag = "ShareList" Or node.Tag = "rootscan" Or sTag.StartsWith("*$^&@")) Then
                 found = True
