@@ -708,6 +708,70 @@ Public Class CommonJobsTests
         Assert.False(CBool(Shell("ReportHelpers", "IsSavedAccountProfileExists", "Nobody")))
     End Sub
 
+    ''' <summary>The values of one column of a table of the task's working database (TempScheduleInfo).</summary>
+    Private Shared Function TempScheduleColumn(ByVal strSql As String) As List(Of String)
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        Dim objConn As Object = Nothing
+        Dim lstValues As New List(Of String)
+        Assert.True(mGlob.OpenConnection(objConn, objHandler.DbName("TempScheduleInfo")))
+        Dim objRs As Object = objConn.Execute(strSql)
+        Do While Not objRs.EOF
+            lstValues.Add(CStr(objRs(0).Value))
+            objRs.MoveNext()
+        Loop
+        objConn.Close()
+        Return lstValues
+    End Function
+
+    <Fact>
+    Public Sub HostSelection_TwoCheckedServersOfADomainAreItsHostsOnceEach()
+        ' The host selection's domain with two checked servers, applied for a domain report: the
+        ' domain's host list keeps each server once.
+        mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing).CheckDb("TempScheduleInfo")
+        Using frmHosts As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.EnterpriseSelectionForm")), Form)
+            CObj(frmHosts).gobjReportInfo = New SearchInfo With {.IsDomainReport = True}
+            Dim nodDomain As New TreeNode("CORP")
+            For Each strServer As String In {"FS01", "FS02"}
+                Dim nodServer As TreeNode = nodDomain.Nodes.Add("CORP\" & strServer, strServer)
+                nodServer.Tag = "server"
+                nodServer.Checked = True
+            Next
+            frmHosts.GetType().GetMethod("AddCheckedServersToSelected", ANY).Invoke(frmHosts, {nodDomain, True})
+        End Using
+        Assert.Equal({"FS01", "FS02"}, TempScheduleColumn("SELECT [Host Name] FROM [tblDomainSummaryHostsList] WHERE [Domain Name] = 'CORP' ORDER BY [Host Name]"))
+    End Sub
+
+    <Fact>
+    Public Sub ShareHostSelection_ACheckedNodeWithNoTagIsNoChoice()
+        ' The share host selection's tree with a checked node whose tag was never set (a group
+        ' node): it is not taken as a chosen host, and no error is raised.
+        Using frmShares As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.frmEnterpriseWithShares")), Form)
+            frmShares.GetType().GetField("_enumerateNodes", ANY).SetValue(frmShares, True)
+            Dim tvwHosts As TreeView = Field(frmShares, "tvwEnterprise")
+            tvwHosts.Nodes.Add("Configured File Servers", "Configured File Servers", "checked1")
+            Assert.False(CBool(frmShares.GetType().GetMethod("HasCheckedNodeWithTag", ANY).Invoke(frmShares, {tvwHosts})))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PowerExportFolderLevels_AFolderNotAmongTheSharesIsSkippedAndTheNextSaved()
+        ' The folder-level save with a grid row that is not among the picked shares, then one
+        ' that is: the second is still written.
+        Dim objHandler As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler", ANY).GetValue(Nothing)
+        objHandler.CheckDb("TempScheduleInfo")
+        Dim colShares As New Collection
+        colShares.Add(New SharedFolderInfo With {.SharedFolderName = "\\FS01\data"}, "\\FS01\data")
+        Using frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.PowerExportForm")), Form)
+            Dim grdFolders As DataGridView = Field(frmWizard, "grdFolders")
+            grdFolders.AllowUserToAddRows = False
+            If grdFolders.ColumnCount = 0 Then grdFolders.Columns.Add("Folder", "Folder")
+            grdFolders.Rows.Add("\\FS01\old")
+            grdFolders.Rows.Add("\\FS01\data")
+            frmWizard.GetType().GetMethod("SaveFolderLevelOptionsForSecurityVulnerabilities", ANY).Invoke(frmWizard, {CStr(objHandler.DbName("TempScheduleInfo")), "Weekly", "Report232", "", False, False, False, False, 0, "", colShares})
+        End Using
+        Assert.Equal({"\\FS01\data"}, TempScheduleColumn("SELECT [Folder Path] FROM [tblFolderPermSpecificLevels] WHERE [ReportID] = 'Report232'"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         DisposeOpenForms(mShell)
     End Sub

@@ -102,7 +102,7 @@ Partial Friend Class EnterpriseSelectionForm
                         ' "Dcorp.local\FS01" gives "FS01". With no backslash InStr returns 0 and
                         ' the whole name is kept.
                         If Not coll.Contains(Mid(subnode.Name, InStr(subnode.Name, "\") + 1)) Then
-                            coll.Add(Mid(subnode.Name, InStr(subnode.Name, "\") + 1))
+                            coll.Add(Mid(subnode.Name, InStr(subnode.Name, "\") + 1), Mid(subnode.Name, InStr(subnode.Name, "\") + 1))
                         End If
                     End If
                 End If
