@@ -552,7 +552,7 @@ Partial Public Class frmModifyPermissions
         ' later selection, including mouse selections.
         _checkToggleGuard = ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
-        If Not _checkToggleGuard Then
+        If Not _checkToggleGuard AndAlso FolderTree.SelectedNode IsNot Nothing Then
             KeyCode = 0
             ' Checked is flipped, the handler runs against the flipped state, and then it is
             ' flipped back, so the handler sees the toggled value while the node's own Checked

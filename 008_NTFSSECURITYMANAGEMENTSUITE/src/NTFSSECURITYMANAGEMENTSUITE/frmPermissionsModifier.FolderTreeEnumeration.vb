@@ -348,7 +348,7 @@ ErrHandler:
             ' the Enter handler reads the value set here.
             _ignoreKeyboardInput = ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
-            If _ignoreKeyboardInput = False Then
+            If _ignoreKeyboardInput = False AndAlso FolderTree.SelectedNode IsNot Nothing Then
                 KeyCode = 0
                 ' NodeMouseClick sees the node as if it had been toggled, and the second flip
                 ' restores the original Checked value. Each assignment still raises the tree's

@@ -43,7 +43,7 @@ Private Sub HandleTreeKeyDown(ByVal sender As Object, ByVal e As System.Windows.
 	Dim Shift As Short = e.KeyData \ &H10000
 	_isLoading = ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
 
-	If Not _isLoading Then
+	If Not _isLoading AndAlso tvwEnterprise.SelectedNode IsNot Nothing Then
 		KeyCode = 0
 		' Checked is flipped only for the ToggleNodeCheck call and is flipped back right after.
 		tvwEnterprise.SelectedNode.Checked = IIf(tvwEnterprise.SelectedNode.Checked = True, False, True)

@@ -343,7 +343,7 @@ ErrorHandler:
         ' Ctrl=2, Alt=4; for example, Ctrl+Space (&H20020) gives 2.
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         _ignoreNodeSelection = ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
-        If _ignoreNodeSelection = False Then
+        If _ignoreNodeSelection = False AndAlso tvwEnterprise.SelectedNode IsNot Nothing Then
 
             KeyCode = 0
             ' The check is flipped, the click handler runs against the flipped state, and then the

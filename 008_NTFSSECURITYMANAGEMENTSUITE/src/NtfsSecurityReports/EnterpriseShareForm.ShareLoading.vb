@@ -452,7 +452,7 @@ Partial Friend Class frmEnterpriseWithShares
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         _ignoreNodeSelection = ReportHelpers.IgnoreKeyboardInputForNodeSelection(KeyCode)
-        If Not _ignoreNodeSelection Then
+        If Not _ignoreNodeSelection AndAlso ReportTreeView.SelectedNode IsNot Nothing Then
             KeyCode = 0
             ' The check state is inverted before the synthetic click and restored after it. The
             ' net state is unchanged, but the click handler sees the toggled value.
