@@ -139,7 +139,7 @@ Partial Public Class DataHandler
 
                     If Not F_TableExists(DestFile, "tblRevokeManagerSharedFoldersList") Then
                         Conn.Execute("Create Table [tblRevokeManagerSharedFoldersList] " & _
-                                                     "([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] YesNo,  [Include Files] YesNo, [DomainName] nvarchar(255))", , 128S)
+                                                     "([TaskName] nvarchar(255), ReportID nvarchar(50), ServerName nvarchar(255),  [Folder Path] nvarchar(255), [Folder Level] Integer, [Include subFolders] Bit,  [Include Files] Bit, [DomainName] nvarchar(255))", , 128S)
                     End If
 
                     If Not F_TableExists(DestFile, "tblRevokeManagerAccountsList") Then
