@@ -64,6 +64,32 @@ Public Class AuditorTests
     End Sub
 
     <Fact>
+    Public Sub ReportConfigDetailRowsFilterTheAccountsAndServers()
+        NTFSSecurityManagementSuiteCommon.ADConnectionManager.BackEndDatabase = NTFSSecurityManagementSuiteCommon.mGlob.backendDatabase.MSAccess
+        Dim objData As New DataHandler()
+        objData.GStr_Path = NewDataFolder()
+        objData.CheckDb("Reports")
+        Dim objReports As New Reports()
+        objReports.GObj_DataHandler = objData
+
+        Dim objConnection As Object = CreateObject("ADODB.Connection")
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        objConnection.Execute("Insert into [tblReportConfig] ([ReportID], [Detail], [Detail1]) values ('Report2', 'alice', 'SRV1')")
+        objConnection.Execute("Insert into [tblOSDetails] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
+        objConnection.Execute("Insert into [tblDomainMaster] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
+        objConnection.Close()
+
+        Dim strFilter As Object = GetType(Reports).GetMethod("GetAccountFilter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objReports, Nothing)
+        Assert.Equal(" ((AccountName like " & NTFSSecurityManagementSuiteCommon.mGlob.Quotes("%\alice") & "))", strFilter)
+        objData.GStr_Tab = "Reports-Report2"
+        Dim strFrom As String = String.Empty
+        objReports.GetADFromQuery(strFrom)
+        objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
+        Assert.Equal(1, CInt(objConnection.Execute("Select Count(*)" & strFrom).Fields(0).Value))
+        objConnection.Close()
+    End Sub
+
+    <Fact>
     Public Sub ReportCatalogueSortsPermissionReportsIntoTheirCategory()
         Dim objReports As New Reports()
         Assert.Equal(2S, objReports.GetReportCategoryIDForReport("Report222"))

@@ -198,7 +198,7 @@ Partial Public Class Reports
         Dim rsConfig As Object = CreateObject("ADODB.Recordset")
         Dim objConn As Object = CreateObject("ADODB.Connection")
         objConn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objDataHandler.DbName("Reports"))
-        rsConfig.Open("Select detail from tblReportConfig where detail <> null", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+        rsConfig.Open("Select detail from tblReportConfig where detail is not null", objConn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         Dim strFilter As String = " ("
         Do Until rsConfig.EOF
             ' The " or " separator is left out only while the filter still equals the opening "
@@ -258,7 +258,7 @@ Partial Public Class Reports
             From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
             " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
             " And tblOSDetails.ServerName in " & _
-            " (Select detail1 from tblReportConfig Where detail1 <> null)"
+            " (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
             From = ""
             From = " From tblDomainMaster Where ServerName in " & _
@@ -269,18 +269,18 @@ Partial Public Class Reports
             From = ""
             From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
             " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
-            " And ( OSType in (Select Name from tblReportConfig Where Name <> null)" & _
+            " And ( OSType in (Select Name from tblReportConfig Where Name is not null)" & _
             " or OSType like 'Error%')" & _
             " And tblAppServers.ServerName in " & _
-            " (Select detail1 from tblReportConfig Where detail1 <> null)"
+            " (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
             From = ""
             From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
             " And tblService.ServerName = tblDomainMaster.ServerName" & _
-            " And ( OSType in (Select Name from tblReportConfig Where Name <> null)" & _
+            " And ( OSType in (Select Name from tblReportConfig Where Name is not null)" & _
             " or OSType like 'Error%')" & _
             " And tblService.ServerName in" & _
-            " (Select detail1 from tblReportConfig Where detail1 <> null)"
+            " (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
             From = ""
             ' Report7 also requires the AuditStatus to be selected in detail or to start with
@@ -288,10 +288,10 @@ Partial Public Class Reports
             From = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName" & _
             " And tblAudit.ServerName = tblDomainMaster.ServerName" & _
             " And tblAudit.ServerName in" & _
-            " (Select detail1 from tblReportConfig Where detail1 <> null)" & _
-            " And (Auditstatus in (Select detail from tblreportconfig where detail <> null)" & _
+            " (Select detail1 from tblReportConfig Where detail1 is not null)" & _
+            " And (Auditstatus in (Select detail from tblreportconfig where detail is not null)" & _
             " Or AuditStatus like 'Error%' or ostype like 'Error%')" & _
-            " And (OSType in (Select name from tblreportconfig where name <> null) or ostype like 'Error%')"
+            " And (OSType in (Select name from tblreportconfig where name is not null) or ostype like 'Error%')"
         End If
     End Sub
 
