@@ -254,6 +254,30 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub Reports_ReportConfigDetailRowsFilterTheAccountsAndServers()
+        Dim objData As New DataHandler()
+        objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar
+        objData.CheckDb("Reports")
+        Dim objReports As New Reports()
+        objReports.GObj_DataHandler = objData
+        Dim cn As Object = Nothing
+        Assert.True(mGlob.OpenConnection(cn, objData.DbName("Reports")))
+        cn.Execute("Insert into [tblReportConfig] ([ReportID], [Detail], [Detail1]) values ('Report2', 'alice', 'SRV1')")
+        cn.Execute("Insert into [tblOSDetails] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
+        cn.Execute("Insert into [tblDomainMaster] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
+        mGlob.CloseConnection(cn)
+
+        Dim strCriteria As Object = GetType(Reports).GetMethod("GetAccountCriteria", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objReports, Nothing)
+        Assert.Equal(" ((AccountName like " & mGlob.Quotes("%\alice") & "))", strCriteria)
+        objData.GStr_Tab = "Reports-Report2"
+        Dim strFrom As String = String.Empty
+        objReports.GetADFromQuery(strFrom)
+        Assert.True(mGlob.OpenConnection(cn, objData.DbName("Reports")))
+        Assert.Equal(1, CInt(cn.Execute("Select Count(*)" & strFrom).Fields(0).Value))
+        mGlob.CloseConnection(cn)
+    End Sub
+
+    <Fact>
     Public Sub CheckDb_MovesAnOldScheduleRowIntoTheReportTables()
         Dim objData As New DataHandler()
         objData.GStr_Path = mDataFolder & Path.DirectorySeparatorChar

@@ -165,7 +165,7 @@ Partial Public Class Reports
         rs = CreateObject("ADODB.Recordset")
         conn = CreateObject("ADODB.Connection")
         conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_objDataHandler.DbName("Reports"))
-        rs.Open("Select detail from tblReportConfig where detail <> null", conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
+        rs.Open("Select detail from tblReportConfig where detail is not null", conn, CursorTypeEnum.adOpenForwardOnly, LockTypeEnum.adLockReadOnly)
         criteria = " ("
         Do While Not rs.EOF
             ' The leading %\ matches the account under any domain prefix.
@@ -216,7 +216,7 @@ Partial Public Class Reports
             From = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
                     " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
                     " And tblOSDetails.ServerName in " & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                    " (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report3") Then
             From = ""
             ' The OSType like 'Error%' terms keep servers whose collection failed in the result.
@@ -227,22 +227,22 @@ Partial Public Class Reports
             From = ""
             From = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
                     " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
-                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblAppServers.ServerName in " & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                    " And ( OSType in (Select Name from tblReportConfig Where Name is not null) or OSType like 'Error%') And tblAppServers.ServerName in " & _
+                    " (Select detail1 from tblReportConfig Where detail1 is not null)"
 
         ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report6") Then
             From = ""
             From = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
                     " And tblService.ServerName = tblDomainMaster.ServerName" & _
-                    " And ( OSType in (Select Name from tblReportConfig Where Name <> null) or OSType like 'Error%') And tblService.ServerName in" & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                    " And ( OSType in (Select Name from tblReportConfig Where Name is not null) or OSType like 'Error%') And tblService.ServerName in" & _
+                    " (Select detail1 from tblReportConfig Where detail1 is not null)"
         ElseIf String.Equals(Replace(m_objDataHandler.GStr_Tab, "Reports-", ""), "Report7") Then
             From = ""
             From = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName And" & _
                     " tblAudit.ServerName = tblDomainMaster.ServerName" & _
-                    " And tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 <> null) And" & _
-                    " (Auditstatus in (Select detail from tblreportconfig where detail <> null) Or AuditStatus like 'Error%' or ostype like 'Error%') And" & _
-                    " (OSType in (Select name from tblreportconfig where name <> null) or ostype like 'Error%')"
+                    " And tblAudit.ServerName in (Select detail1 from tblReportConfig Where detail1 is not null) And" & _
+                    " (Auditstatus in (Select detail from tblreportconfig where detail is not null) Or AuditStatus like 'Error%' or ostype like 'Error%') And" & _
+                    " (OSType in (Select name from tblreportconfig where name is not null) or ostype like 'Error%')"
         End If
     End Sub
 
