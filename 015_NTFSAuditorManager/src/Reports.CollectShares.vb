@@ -217,7 +217,7 @@ Partial Public Class Reports
                                             m_SecurityShareList = New List(Of ACE_ShareInformation)
                                             m_ShareList = New List(Of ACE_ShareInformation)
 
-                                            If includeSummary = True Then
+                                            If includeSummary = True And reportIndex = 1 Then
                                                 sharePermissions.GetShareInfo(computerName, shareName, sharePath, m_ShareList)
                                                 sharePermissions.GetShareSecurityInfo(computerName, shareName, sharePath, m_SecurityShareList)
 
