@@ -75,6 +75,7 @@ Public Class AuditorTests
         Dim objConnection As Object = CreateObject("ADODB.Connection")
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
         objConnection.Execute("Insert into [tblReportConfig] ([ReportID], [Detail], [Detail1]) values ('Report2', 'alice', 'SRV1')")
+        objConnection.Execute("Insert into [tblReportConfig] ([ReportID], [Detail1]) values ('Report2', 'CORP')")
         objConnection.Execute("Insert into [tblOSDetails] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
         objConnection.Execute("Insert into [tblDomainMaster] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
         objConnection.Close()
@@ -86,6 +87,9 @@ Public Class AuditorTests
         objReports.GetADFromQuery(strFrom)
         objConnection.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & objData.DbName("Reports"))
         Assert.Equal(1, CInt(objConnection.Execute("Select Count(*)" & strFrom).Fields(0).Value))
+        ' The report's own query picks the servers of the chosen domains.
+        Dim strSql As Object = GetType(Reports).GetMethod("GetSQL", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(objReports, New Object() {""})
+        Assert.Equal(1, CInt(objConnection.Execute("Select Count(*)" & strSql).Fields(0).Value))
         objConnection.Close()
     End Sub
 

@@ -263,6 +263,7 @@ Public Class ManagerTests
         Dim cn As Object = Nothing
         Assert.True(mGlob.OpenConnection(cn, objData.DbName("Reports")))
         cn.Execute("Insert into [tblReportConfig] ([ReportID], [Detail], [Detail1]) values ('Report2', 'alice', 'SRV1')")
+        cn.Execute("Insert into [tblReportConfig] ([ReportID], [Detail1]) values ('Report2', 'CORP')")
         cn.Execute("Insert into [tblOSDetails] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
         cn.Execute("Insert into [tblDomainMaster] ([DomainName], [ServerName]) values ('CORP', 'SRV1')")
         mGlob.CloseConnection(cn)
@@ -274,6 +275,9 @@ Public Class ManagerTests
         objReports.GetADFromQuery(strFrom)
         Assert.True(mGlob.OpenConnection(cn, objData.DbName("Reports")))
         Assert.Equal(1, CInt(cn.Execute("Select Count(*)" & strFrom).Fields(0).Value))
+        ' The report's own query picks the servers of the chosen domains.
+        Dim strSql As Object = GetType(Reports).GetMethod("SelectClause", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objReports, New Object() {""})
+        Assert.Equal(1, CInt(cn.Execute("Select Count(*)" & strSql).Fields(0).Value))
         mGlob.CloseConnection(cn)
     End Sub
 

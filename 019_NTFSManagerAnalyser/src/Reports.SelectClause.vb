@@ -38,13 +38,13 @@ Partial Public Class Reports
             Case "Report1"
                 ' Trust rows are returned only for domains chosen in tblReportConfig.detail1.
                 SelectClause = " From tblTrust Where DomainName in " & _
-                    " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                    " (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report2"
                 ' OS details are joined to tblDomainMaster on domain and server name.
                 SelectClause = " From tblOSDetails,tblDomainMaster Where tblOSDetails.DomainName = tblDomainMaster.DomainName " & _
                 " And tblOSDetails.ServerName = tblDomainMaster.ServerName " & _
                 " And tblOSDetails.DomainName in " & _
-                " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                " (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report3"
                 ' The parentheses keep error rows within the chosen domains.
                 SelectClause = " From tblDomainMaster Where DomainName in " & _
@@ -66,26 +66,26 @@ Partial Public Class Reports
                 ' rows are kept only inside the chosen domains.
                 SelectClause = " From tblAppServers,tblDomainMaster Where tblAppServers.DomainName = tblDomainMaster.DomainName " & _
                 " And tblAppServers.ServerName = tblDomainMaster.ServerName " & _
-                " And ( OSType in (Select Name from tblReportConfig Where Name <> null)" & _
+                " And ( OSType in (Select Name from tblReportConfig Where Name is not null)" & _
                 " or OSType like 'Error%')" & _
                 " And tblAppServers.DomainName in " & _
-                " (Select detail1 from tblReportConfig Where detail1 <> null)"
+                " (Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report6"
                 ' Same join and limits as Report5, for service rows.
                 SelectClause = " From tblService,tblDomainMaster Where tblService.DomainName = tblDomainMaster.DomainName " & _
                 " And tblService.ServerName = tblDomainMaster.ServerName" & _
-                " And ( OSType in (Select Name from tblReportConfig Where Name <> null)" & _
+                " And ( OSType in (Select Name from tblReportConfig Where Name is not null)" & _
                 " or OSType like 'Error%') And tblService.DomainName in " & _
-                "(Select detail1 from tblReportConfig Where detail1 <> null)"
+                "(Select detail1 from tblReportConfig Where detail1 is not null)"
             Case "Report7"
                 ' Audit rows need a chosen domain. They also need a configured or error audit
                 ' status, and a configured or error OS type.
                 SelectClause = " From tblAudit,tblDomainMaster Where tblAudit.DomainName = tblDomainMaster.DomainName" & _
                 " And tblAudit.ServerName = tblDomainMaster.ServerName" & _
-                " And tblAudit.DomainName in (Select detail1 from tblReportConfig Where detail1 <> null)" & _
-                " And (Auditstatus in (Select detail from tblreportconfig where detail <> null)" & _
+                " And tblAudit.DomainName in (Select detail1 from tblReportConfig Where detail1 is not null)" & _
+                " And (Auditstatus in (Select detail from tblreportconfig where detail is not null)" & _
                 " Or AuditStatus like 'Error%' or ostype like 'Error%')" & _
-                " And (OSType in (Select name from tblreportconfig where name <> null)" & _
+                " And (OSType in (Select name from tblreportconfig where name is not null)" & _
                 " or ostype like 'Error%')"
             Case "Report8"
                 ' The array from GetCriteria1 is copied into a String array before it is scanned.
@@ -113,14 +113,14 @@ Partial Public Class Reports
                 ' SQL applies AND before OR here, so a row matches by its domain, or by its server
                 ' only when DomainName holds a single space. The same rule applies in every later
                 ' "DomainName in ... or ServerName in ... and DomainName = ' '" test.
-                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null)" & _
+                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name is not null)" & _
                                IIf(FldStrDetail = "", "", " or " & FldStrDetail) & ") And ReportID = 'Report8' And (DomainName in " & _
-                               "(Select detail1 from tblReportConfig where detail1 <> null) or ServerName in " & _
-                               "(Select detail1 from tblReportConfig where detail1 <> null)" & _
+                               "(Select detail1 from tblReportConfig where detail1 is not null) or ServerName in " & _
+                               "(Select detail1 from tblReportConfig where detail1 is not null)" & _
                                " and DomainName = ' ')"
             Case "Report9"
                 ' Same shape as Report8, but only the UserName error test is used.
-                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or UserName like 'Error:%') And ReportID = 'Report9' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null)" & _
+                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name is not null) or UserName like 'Error:%') And ReportID = 'Report9' And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null)" & _
                                    " and DomainName = ' ')"
             Case "Report10"
                 Criteria = CType(VB6.CopyArray(GetCriteria1), String())
@@ -132,25 +132,25 @@ Partial Public Class Reports
                 FldStrDetail = CStr(IIf(SecStr = "", "(Null)", "(" & SecStr & ")"))
                 ' Error rows are kept only when their Type is one of the "Info." values built
                 ' above. Non-error rows need a Type listed in tblReportConfig.name.
-                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name <> null) or (GroupName like 'Error%' and Type in " & FldStrDetail & ")" & _
-                    ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null)" & _
+                SelectClause = " From tbluser where (type in (Select name from tblReportConfig where name is not null) or (GroupName like 'Error%' and Type in " & FldStrDetail & ")" & _
+                    ") And ReportID = 'Report10' And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null)" & _
                                    " and DomainName = ' ')"
 
 
             Case "Report11"
                 SelectClause = " From tbluser where (DomainName in " & _
-                    "(Select detail1 from tblReportConfig where detail1 <> null) or ServerName in " & _
-                    "(Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')" & _
-                    " and (type in (Select name from tblReportConfig where name <> null) " & _
-                    "And Status in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%')" & _
+                    "(Select detail1 from tblReportConfig where detail1 is not null) or ServerName in " & _
+                    "(Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')" & _
+                    " and (type in (Select name from tblReportConfig where name is not null) " & _
+                    "And Status in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%')" & _
                     " And ReportID = 'Report11'"
             Case "Report12"
                 ' Same precedence as Report11: error rows skip the type and AccountStatus checks
                 ' but still need the domain or server match and the ReportID.
-                SelectClause = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                    "or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ') " & _
-                    "And (type in (Select name from tblReportConfig where name <> null) " & _
-                    "And AccountStatus in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%') " & _
+                SelectClause = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                    "or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ') " & _
+                    "And (type in (Select name from tblReportConfig where name is not null) " & _
+                    "And AccountStatus in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%') " & _
                     "And ReportID = 'Report12'"
 
             Case "Report13"
@@ -158,12 +158,12 @@ Partial Public Class Reports
                 ' domains or servers. One is error rows of any type; the other is rows whose type
                 ' and PwdStatus are both configured.
                 SelectClause = " From tbluser where (UserName like 'Error%' and ReportID = 'Report13' and " & _
-                    "(DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in " & _
-                    "(Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' '))" & _
-                    " or ((DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in" & _
-                    " (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')" & _
-                    " And type in (Select name from tblReportConfig where name <> null)" & _
-                    " And (PwdStatus in (Select detail from tblReportConfig where detail <> null)" & _
+                    "(DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in " & _
+                    "(Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' '))" & _
+                    " or ((DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in" & _
+                    " (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')" & _
+                    " And type in (Select name from tblReportConfig where name is not null)" & _
+                    " And (PwdStatus in (Select detail from tblReportConfig where detail is not null)" & _
                     " And ReportID = 'Report13'))"
             Case "Report114"
                 ' There are three alternatives, all limited to groups listed in detail and to the
@@ -172,29 +172,29 @@ Partial Public Class Reports
                 ' before it is compared with the configured values.
                 SelectClause = " From tbluser where (UserName = 'No members found' and ReportID = 'Report114' " & _
                                 "And trim(GroupName) in " & _
-                                "(Select detail from tblReportConfig where detail <> null) and " & _
-                             "(DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
+                                "(Select detail from tblReportConfig where detail is not null) and " & _
+                             "(DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
                              "or ServerName in " & _
-                             "(Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')) " & _
+                             "(Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')) " & _
                              "or (UserName like 'Error%' and ReportID = 'Report114' " & _
                              "And trim(GroupName) in " & _
-                             "(Select detail from tblReportConfig where detail <> null) and " & _
-                             "(DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
+                             "(Select detail from tblReportConfig where detail is not null) and " & _
+                             "(DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
                              "or ServerName in " & _
-                             "(Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')) " & _
+                             "(Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')) " & _
                              "or ((DomainName in" & _
-                             " (Select detail1 from tblReportConfig where detail1 <> null)" & _
-                             " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
+                             " (Select detail1 from tblReportConfig where detail1 is not null)" & _
+                             " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
                              "and DomainName = ' ') And type " & _
-                             "in (Select name from tblReportConfig where name <> null) " & _
-                             "And (trim(GroupName) in (Select detail from tblReportConfig where detail <> null)" & _
+                             "in (Select name from tblReportConfig where name is not null) " & _
+                             "And (trim(GroupName) in (Select detail from tblReportConfig where detail is not null)" & _
                              " And ReportID = 'Report114'))"
             Case "Report15"
                 ' Same precedence as Report11: error rows skip the type and Privilege checks.
-                SelectClause = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                    "or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')" & _
-                    " And (type in (Select name from tblReportConfig where name <> null) " & _
-                    "And Privilege in (Select detail from tblReportConfig where detail <> null) or UserName like 'Error%')" & _
+                SelectClause = " From tbluser where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                    "or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')" & _
+                    " And (type in (Select name from tblReportConfig where name is not null) " & _
+                    "And Privilege in (Select detail from tblReportConfig where detail is not null) or UserName like 'Error%')" & _
                     " And ReportID = 'Report15'"
             Case "Report16"
                 ' Only Report16, Report17, the folder and file reports and the saved searches have
@@ -209,8 +209,8 @@ Partial Public Class Reports
                                 " And (DomainName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where detail1 is not null) or ServerName in (Select detail1 from [" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblReportConfig] where [detail1] is not null) and [DomainName] = ' ')"
 
                 Else
-                    SelectClause = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name <> null) or ShareName like 'Error:%')" & _
-                               " And (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) or ServerName in (Select detail1 from tblReportConfig where detail1 <> null)" & _
+                    SelectClause = " From tblShare where ([ShareType] in (Select name from tblReportConfig where name is not null) or ShareName like 'Error:%')" & _
+                               " And (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) or ServerName in (Select detail1 from tblReportConfig where detail1 is not null)" & _
                                " and DomainName = ' ')"
                 End If
             Case "Report17"
@@ -232,10 +232,10 @@ Partial Public Class Reports
                                 "[" & mGlob.NTFS_AUDITOR & "-" & My.Computer.Name & "].dbo.[" & m_objDataHandler.Gstr_TableTimeStamp & "tblShareSecurity].[SecShareName]"
                 Else
                     ' Local form of the same share and share-security join.
-                    SelectClause = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name <> null) or [ShareName] like 'Error%') And " & _
+                    SelectClause = " From tblShare,tblShareSecurity where ([ShareType] in (Select name from tblReportConfig where name is not null) or [ShareName] like 'Error%') And " & _
                                 "(tblShare.DomainName in " & _
-                                "(Select detail1 from tblReportConfig where detail1 <> null) or tblShare.ServerName in " & _
-                                "(Select detail1 from tblReportConfig where detail1 <> null) and" & _
+                                "(Select detail1 from tblReportConfig where detail1 is not null) or tblShare.ServerName in " & _
+                                "(Select detail1 from tblReportConfig where detail1 is not null) and" & _
                                 " tblShare.DomainName = ' ') And" & _
                                 " tblShare.DomainName = tblShareSecurity.DomainName And" & _
                                 " tblShare.ServerName = tblShareSecurity.ServerName And" & _
@@ -413,23 +413,23 @@ Partial Public Class Reports
             Case "Report301"
                 ' Reports 301 to 318 use only the domain-or-standalone-server limit, with no type
                 ' or status filter.
-                SelectClause = " From tblLoggedOnUsers where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                            " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblLoggedOnUsers where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                            " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report302"
-                SelectClause = " From tblPrinter where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                        " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblPrinter where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                        " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report303"
-                SelectClause = " From tblDrive where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                       " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblDrive where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                       " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report304"
-                SelectClause = " From tblScheduledTasks where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                    " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblScheduledTasks where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                    " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report305"
-                SelectClause = " From tblInstalledApps where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                    " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblInstalledApps where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                    " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case "Report318"
-                SelectClause = " From tblPrivileges where (DomainName in (Select detail1 from tblReportConfig where detail1 <> null) " & _
-                   " or ServerName in (Select detail1 from tblReportConfig where detail1 <> null) and DomainName = ' ')"
+                SelectClause = " From tblPrivileges where (DomainName in (Select detail1 from tblReportConfig where detail1 is not null) " & _
+                   " or ServerName in (Select detail1 from tblReportConfig where detail1 is not null) and DomainName = ' ')"
             Case Else
                 ' Any tab not listed above is treated as a saved search when IsSearchReport is
                 ' set. Its rows are picked by TaskName = ReportName in the security table.
