@@ -126,6 +126,16 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub RightsNames_AReadMaskGivesItsNamesWithoutAnError()
+        Dim objManager As New PermissionManager With {.IsErrorFreeStatus = True}
+        Dim strRights As String = CStr(GetType(PermissionManager).GetMethod("CollectRights", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(objManager, {System.Security.AccessControl.FileSystemRights.Read}))
+
+        Assert.Equal("Read#List Folder / Read Data#Read Attributes#Read Extended Attributes#Read Permissions#", strRights)
+        Assert.True(objManager.IsErrorFreeStatus)
+        Assert.Empty(objManager.ErrorDescription)
+    End Sub
+
+    <Fact>
     Public Sub Modify_BasicAllowRightsOfOneAccountStopAtTheFoldersAcl()
         Dim objInfo As PermissionManagerinfo = Selection()
         objInfo.SharedFolder = mShare

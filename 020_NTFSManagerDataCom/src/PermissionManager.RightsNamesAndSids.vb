@@ -285,7 +285,7 @@ Partial Public Class PermissionManager
         Try
             Rights = collectAllpermissions(eRight)
             basicRights = SeperateBasicRights(Rights)
-            temprights = collectAllpermissions(CType(Rights, FileSystemRights))
+            temprights = collectAllpermissions(eRight)
 
         Catch Ex As Exception
             IsErrorFreeStatus = False
