@@ -162,9 +162,7 @@ Partial Public Class PermissionManager
                         End If
 
                         CollectAccessControl(CopyPermission.Items(ACENos).SubItems(1).Text)
-                        ' Unlike the directory methods, this text is not trimmed, so it must not
-                        ' begin with a space or its first name will not match.
-                        strCurrentPermission = CopyPermission.Items(ACENos).SubItems(2).Text
+                        strCurrentPermission = Microsoft.VisualBasic.Trim$(CopyPermission.Items(ACENos).SubItems(2).Text)
                         selectedRights = 0
                         ApplyPermissions.Clear()
                         Dim strarrForfolder() As String = strCurrentPermission.Split(",")
@@ -279,7 +277,7 @@ Partial Public Class PermissionManager
                     If FolderExistingAccount <> String.Empty Then
 
                         CollectAccessControl(CopyPermission.Items(ACENos).SubItems(1).Text)
-                        strCurrentPermission = CopyPermission.Items(ACENos).SubItems(2).Text
+                        strCurrentPermission = Microsoft.VisualBasic.Trim$(CopyPermission.Items(ACENos).SubItems(2).Text)
                         selectedRights = 0
                         ApplyPermissions.Clear()
                         Dim strarrForfolder() As String = strCurrentPermission.Split(",")
