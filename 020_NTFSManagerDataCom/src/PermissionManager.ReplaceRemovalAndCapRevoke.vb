@@ -206,17 +206,15 @@ Partial Public Class PermissionManager
                         Try
 
 
-                            ' SID strings are compared ignoring case. Exit For below limits each
-                            ' pass to one removed rule per account.
+                            ' SID strings are compared ignoring case. Every explicit rule of the
+                            ' account is removed, Allow and Deny alike.
                             If currentAccessrule.IsInherited = False And String.Equals(targetaccountsid, currentAccessrule.IdentityReference.ToString, StringComparison.InvariantCultureIgnoreCase) = True Then
                                 If currentAccessrule.AccessControlType = AccessControlType.Allow Then
                                     ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                     ACLchanged = True
-                                    Exit For
                                 ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
                                     ReplaceAClEntriesinFiles(foldername, CurrentFileSystemRight, FilecurrentACL, currentAccessrule, aFile, True)
                                     ACLchanged = True
-                                    Exit For
                                 End If
                             End If
 
@@ -378,11 +376,9 @@ Partial Public Class PermissionManager
                                 If currentAccessrule.AccessControlType = AccessControlType.Allow Then
                                     ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                     ACLchanged = True
-                                    Exit For
                                 ElseIf currentAccessrule.AccessControlType = AccessControlType.Deny Then
                                     ReplaceAClEntries(foldername, CurrentFileSystemRight, DirectorycurrentACL, currentAccessrule, aFolder, True)
                                     ACLchanged = True
-                                    Exit For
                                 End If
                             End If
 
