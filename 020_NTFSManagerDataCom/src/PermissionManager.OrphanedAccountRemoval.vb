@@ -555,7 +555,7 @@ Partial Public Class PermissionManager
                     ' trimmed.
                     If Not TargetADObjectAces.IsInherited And OrphanedSID.Contains(TargetADObjectAces.IdentityReference.ToString) And TargetADObjectAces.FileSystemRights = FileSystemRights.Synchronize Then
                         objRevokeAce = New FileSystemAccessRule(TargetADObjectAces.IdentityReference, TargetADObjectAces.FileSystemRights, TargetADObjectAces.InheritanceFlags, TargetADObjectAces.PropagationFlags, TargetADObjectAces.AccessControlType)
-                        objDirectorySecurity.RemoveAccessRuleAll(objRevokeAce)
+                        objDirectorySecurity.RemoveAccessRuleSpecific(objRevokeAce)
                         applypermission = True
                     End If
                 Next

@@ -106,10 +106,9 @@ Partial Public Class PermissionManager
                     ' Allow was chosen.
                     If AccessRule.IsInherited = False And AccessRule.FileSystemRights = FileSystemRights.Synchronize Then
                         NewAccessRule = New FileSystemAccessRule(AccessRule.IdentityReference, AccessRule.FileSystemRights, AccessRule.InheritanceFlags, AccessRule.PropagationFlags, AccessRule.AccessControlType)
-                        ' RemoveAccessRuleAll removes every rule of this identity and control type
-                        ' on the object, whatever rights those rules hold, not only the
-                        ' Synchronize one.
-                        objFileSecurity.RemoveAccessRuleAll(NewAccessRule)
+                        ' RemoveAccessRuleSpecific removes only the entry that holds exactly these
+                        ' rights and flags, so the identity's other rules on the object stay.
+                        objFileSecurity.RemoveAccessRuleSpecific(NewAccessRule)
                         HasSubinherited = True
                     End If
                 Next

@@ -349,7 +349,7 @@ Partial Public Class PermissionManager
                         ' only Synchronize.
                         If existingRule.FileSystemRights = FileSystemRights.Synchronize Then
                             targetRule = New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                            currentFolderAcl.RemoveAccessRuleAll(targetRule)
+                            currentFolderAcl.RemoveAccessRuleSpecific(targetRule)
                             blnRecheckInheritance = True
                         End If
                     End If

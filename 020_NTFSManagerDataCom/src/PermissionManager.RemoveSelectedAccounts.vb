@@ -111,7 +111,7 @@ Partial Public Class PermissionManager
                 For Each existingRule In currentFolderAcl.GetAccessRules(True, False, GetType(SecurityIdentifier))
                     If existingRule.IsInherited = False And existingRule.FileSystemRights = FileSystemRights.Synchronize Then
                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, existingRule.FileSystemRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
-                        currentFolderAcl.RemoveAccessRuleAll(ruleToRemove)
+                        currentFolderAcl.RemoveAccessRuleSpecific(ruleToRemove)
                         blnRecheckInheritance = True
                     End If
                 Next
