@@ -67,20 +67,16 @@ Partial Public Class PermissionManager
                                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
-                                        ' In the Allow and Deny modes only the first matching rule
-                                        ' per account is changed.
-                                        Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If existingRule.AccessControlType = AccessControlType.Deny Then
                                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
-                                        Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
-                                    ' The Both mode does not exit early, so every explicit rule of
-                                    ' the account is trimmed, Allow and Deny alike.
+                                    ' In the Both mode every explicit rule of the account is
+                                    ' trimmed, Allow and Deny alike.
                                     Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                     currentFolderAcl.RemoveAccessRule(ruleToRemove)
                                     blnRecheckInheritance = True
@@ -215,14 +211,12 @@ Partial Public Class PermissionManager
                                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
-                                        Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Deny")) Then
                                     If existingRule.AccessControlType = AccessControlType.Deny Then
                                         Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
                                         currentFileAcl.RemoveAccessRule(ruleToRemove)
                                         blnRecheckInheritance = True
-                                        Exit For
                                     End If
                                 ElseIf (SelectedAceTypelist.Contains("Both")) Then
                                     Dim ruleToRemove As New FileSystemAccessRule(existingRule.IdentityReference, selectedPermissionRights, existingRule.InheritanceFlags, existingRule.PropagationFlags, existingRule.AccessControlType)
