@@ -79,14 +79,14 @@ namespace NTFSChangeAuditorUtility
             {
                 // No wait is made on the process, so the exit code is never seen.
                 Process.Start(m_strCmdLine, GetCommandLineArgument(InstallerAction, RelativeArgumentinstance));
+                return true;
             }
             catch (Exception ex)
             {
                 ErrorMsg = ex.Message;
             }
 
-            // Always false, even when the process starts; success shows only as ErrorMessage
-            // staying null.
+            // False only when the process could not be started; the reason is in ErrorMessage.
             return false;
         }
 
