@@ -225,8 +225,8 @@ Namespace ComputerBrowser
                                 End If
                             End If
                         Else
-                            If Not ATTreeView.Nodes.ContainsKey(rs_DOMAIN("Domain Name").Value) Then
-                                ND_PARENT = ATTreeView.Nodes.Add("", rs_DOMAIN("Domain Name").Value, AStr_SelPict, AStr_SelPict)
+                            If Not ATTreeView.Nodes.ContainsKey(IIf(Not ABOnlyDomains AndAlso ATTreeView.FindForm().Name = "frmChooseComputers", "D", "") & rs_DOMAIN("Domain Name").Value) Then
+                                ND_PARENT = ATTreeView.Nodes.Add(rs_DOMAIN("Domain Name").Value, rs_DOMAIN("Domain Name").Value, AStr_SelPict, AStr_SelPict)
                             End If
                         End If
 
