@@ -76,6 +76,32 @@ Public Class ScannerTests
     End Sub
 
     <Fact>
+    Public Sub UserProfileEditedWithATypedInAccountKeepsItsRow()
+        ' Edit mode shows the accounts as the page stored them: a typed-in account has an empty list.
+        Dim strData As String = Path.Combine(Path.GetTempPath(), "scanner-" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(strData)
+        Dim objData As New DataHandler()
+        objData.GStr_Path = strData
+        Assert.True(objData.CheckDb("SavedUserProfile"))
+
+        Dim objInfo As New UserProfileInfo With {.DatabasePath = objData.DbName("SavedUserProfile"), .AppPath = strData, .OperationMode = 1, .ProfileName = "Admins"}
+        objInfo.SelectedUserAccounts.Add("BUILTIN\Administrators", New List(Of String))
+        Using frm As New frmAccountProfile(objInfo)
+            frm.Show()
+            Find(Of Button)(frm, "cmdNext").PerformClick()
+            Dim grdAccounts As DataGridView = Find(Of DataGridView)(frm, "grdSelectedAccounts")
+            Assert.Equal({"BUILTIN\Administrators", "", "Remove"}, grdAccounts.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)).ToArray())
+            Find(Of Button)(frm, "cmdFinish").PerformClick()
+            Assert.Equal(DialogResult.OK, frm.DialogResult)
+        End Using
+
+        Dim dctAccounts As New Dictionary(Of String, List(Of String))
+        Dim objProfile As New UserProfile With {.AppPath = strData}
+        Assert.True(objProfile.GetProfileDetails("Admins", dctAccounts))
+        Assert.Equal({"BUILTIN\Administrators"}, dctAccounts.Keys.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub AccountPickerFilledAgainListsEachDomainOnce()
         ' The account picker's network tree lists the domains of NTFSSAMain.lst under "Domains";
         ' filling it again, as Add domain's OK does, adds no second node for a domain.

@@ -843,19 +843,20 @@ L1:
     End Sub
 
     ''' <summary>
-    ''' strAccounType must hold at least two entries: the type for cell 1, then the value for the
-    ''' row Tag. Names already present in the grid are skipped.
+    ''' strAccounType holds the type for cell 1, then the value for the row Tag. StoreSelectedAccounts
+    ''' keeps a typed-in account with an empty list; its row then gets an empty type and no Tag, as
+    ''' cmdAddAccount_Click adds it. Names already present in the grid are skipped.
     ''' </summary>
     Public Sub LoadSelectedItems(ByRef objlistview As DataGridView, ByRef strAccountName As String, ByVal strAccounType As List(Of String))
         Try
             If ListItemPresentBR(objlistview, strAccountName) = False Then
                 Dim intRow As Integer = objlistview.Rows.Add()
                 objlistview.Rows(intRow).Cells(0).Value = strAccountName
-                objlistview.Rows(intRow).Cells(1).Value = strAccounType(0).ToString
+                objlistview.Rows(intRow).Cells(1).Value = If(strAccounType.Count > 0, strAccounType(0).ToString, "")
                 objlistview.Rows(intRow).Cells(2).Value = "Remove"
                 objlistview.Rows(intRow).Cells(2).Style.ForeColor = System.Drawing.Color.Blue
                 objlistview.Rows(intRow).Cells(2).Style.Font = New System.Drawing.Font("Microsoft Sans Serif", 8, System.Drawing.FontStyle.Underline)
-                objlistview.Rows(intRow).Tag = strAccounType(1).ToString
+                If strAccounType.Count > 1 Then objlistview.Rows(intRow).Tag = strAccounType(1).ToString
                 objlistview.ClearSelection()
             End If
         Catch ex As Exception
