@@ -319,6 +319,40 @@ Public Class ManagerJobsTests
     End Sub
 
     <Fact>
+    Public Sub Templates_TheAccountTypesTickedInASavedSearchAreReadBack()
+        ' Saved searches whose User, Local Group and Global Group boxes were ticked ("Y", as the
+        ' wizards store them), each read back by its reader over flags that start False.
+        Dim objData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("GObj_DataHandler").GetValue(Nothing)
+        Dim objManagerData As Object = mShell.GetType("NtfsSecurityReports.StartupModule").GetField("Gobj_Manager_DataHandler").GetValue(Nothing)
+        objManagerData.GStr_Path = mGlob.GStr_AppPath
+        objData.CheckDb("Permission Manager")
+        objData.CheckDb("Power Search")
+        objManagerData.CheckDb("Manager Power Search")
+        For Each strTable As String In {"Grant", "Replace", "Revoke", "Copy"}
+            RunnerTests.Execute(objData.DbName("Permission Manager"), "Insert into [tbl" & strTable & "SearchReports] ([TaskName], [User], [LocalGroup], [GlobalGroup]) values ('HR', 'Y', 'Y', 'Y')")
+        Next
+        Const SEARCH As String = "Insert into [tblSearchReports] ([TaskName], [Inheritance Mode], [User], [LocalGroup], [GlobalGroup]) values ('HR', 0, 'Y', 'Y', 'Y')"
+        RunnerTests.Execute(objData.DbName("Power Search"), SEARCH)
+        RunnerTests.Execute(objManagerData.DbName("Manager Power Search"), SEARCH)
+
+        Dim lstRead As New List(Of String)
+        For Each strReader As String In {"GetReportDetailsforGrant", "GetReportDetailsforReplace", "GetReportDetailsforRevoke", "GetReportDetailsforCopy", "GetReportDetails", "GetManagerReportDetails"}
+            Dim objMethod As MethodInfo = mShell.GetType("NtfsSecurityReports.ReportHelpers").GetMethod(strReader)
+            Dim objParams() As ParameterInfo = objMethod.GetParameters()
+            Dim objArgs() As Object = objParams.Select(Function(p) As Object
+                                                           Dim objType As Type = If(p.ParameterType.IsByRef, p.ParameterType.GetElementType(), p.ParameterType)
+                                                           If objType Is GetType(Boolean) Then Return False
+                                                           If objType Is GetType(Integer) Then Return 0
+                                                           Return "HR"
+                                                       End Function).ToArray()
+            objMethod.Invoke(Nothing, objArgs)
+            lstRead.Add(strReader & ": " & String.Join("|", {"User", "LocalGroup", "GlobalGroup"}.Select(Function(n) objArgs(Array.FindIndex(objParams, Function(p) p.Name = n)))))
+        Next
+
+        Assert.Equal({"GetReportDetailsforGrant: True|True|True", "GetReportDetailsforReplace: True|True|True", "GetReportDetailsforRevoke: True|True|True", "GetReportDetailsforCopy: True|True|True", "GetReportDetails: True|True|True", "GetManagerReportDetails: True|True|True"}, lstRead)
+    End Sub
+
+    <Fact>
     Public Sub Templates_DeletingACapTemplateRemovesItAndLeavesARevokeTemplateOfTheSameName()
         ' Saved Apply and Revoke CAP templates (the CAP wizards need Windows 8/2012) beside a Revoke
         ' template that shares the Apply one's name.

@@ -122,7 +122,7 @@ Partial Module ReportHelpers
     '<summary>
     'Read report details from the [tblSearchReports] table
     '</summary>
-    Public Sub GetManagerReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True, Optional ByRef ReportType As String = "DACL", Optional ByRef IsBasic As String = Nothing)
+    Public Sub GetManagerReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True, Optional ByRef ReportType As String = "DACL", Optional ByRef IsBasic As String = Nothing)
         Dim CnPSearch As Object = Nothing
         Dim RscnPSearch As Object = Nothing
         Dim flag As Boolean = False
@@ -157,6 +157,9 @@ Partial Module ReportHelpers
                         ' strType and UserProfileName have already been assigned by then, and the
                         ' later outputs keep the caller's values.
                         iInheritanceMode = CInt(RscnPSearch("Inheritance Mode").value.ToString)
+                        strUser = RscnPSearch("User").value.ToString
+                        strLocalGroup = RscnPSearch("LocalGroup").value.ToString
+                        strGlobalGroup = RscnPSearch("GlobalGroup").value.ToString
                         ' True only when the Type column holds exactly "Y".
                         blnIsAllUsers = CBool(IIf(strType = "Y", True, False))
                         User = CBool(IIf(strUser = "Y", True, False))
@@ -190,7 +193,7 @@ Partial Module ReportHelpers
     '<summary>
     'Read report details from the [tblSearchReports] table
     '</summary>
-    Public Sub GetReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True, Optional ByRef ReportType As String = "DACL", Optional ByRef IsBasic As String = Nothing, Optional ByRef ReportDescription As String = Nothing)
+    Public Sub GetReportDetails(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef iInheritanceMode As Integer, ByRef UserProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True, Optional ByRef ReportType As String = "DACL", Optional ByRef IsBasic As String = Nothing, Optional ByRef ReportDescription As String = Nothing)
         Dim CnPSearch As Object = Nothing
         Dim RscnPSearch As Object = Nothing
         Dim flag As Boolean = False
@@ -226,6 +229,9 @@ Partial Module ReportHelpers
                         ' Description, ReportDescription and UserProfileName set, and the later
                         ' outputs untouched.
                         iInheritanceMode = CInt(RscnPSearch("Inheritance Mode").value.ToString)
+                        strUser = RscnPSearch("User").value.ToString
+                        strLocalGroup = RscnPSearch("LocalGroup").value.ToString
+                        strGlobalGroup = RscnPSearch("GlobalGroup").value.ToString
                         blnIsAllUsers = CBool(IIf(ReportDescription = "Y", True, False))
                         User = CBool(IIf(strUser = "Y", True, False))
                         LocalGroup = CBool(IIf(strLocalGroup = "Y", True, False))

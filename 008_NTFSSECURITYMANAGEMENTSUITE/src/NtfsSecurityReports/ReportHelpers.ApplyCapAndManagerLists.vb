@@ -234,7 +234,7 @@ Partial Module ReportHelpers
     End Sub
 
 
-    Public Sub GetReportDetailsforCopy(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef SourceShareProfileName As String, ByRef TargetShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+    Public Sub GetReportDetailsforCopy(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef SourceShareProfileName As String, ByRef TargetShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
 
         Dim GobjDbConn As Object = Nothing
         Dim GobjRs As Object = Nothing
@@ -270,6 +270,9 @@ Partial Module ReportHelpers
                         ReportType = GobjRs("Type").value.ToString
                         SourceShareProfileName = GobjRs("SourceShareProfile").value.ToString
                         TargetShareProfileName = GobjRs("TargetShareProfile").value.ToString
+                        User1 = GobjRs("User").value.ToString
+                        LocalGroup1 = GobjRs("LocalGroup").value.ToString
+                        GlobalGroup1 = GobjRs("GlobalGroup").value.ToString
                         blnIsAllUsers = IIf(ReportType = "Y", True, False)
                         User = IIf(User1 = "Y", True, False)
                         LocalGroup = IIf(LocalGroup1 = "Y", True, False)

@@ -284,7 +284,7 @@ Partial Module ReportHelpers
     ''' nothing is read. The ReportName parameter shadows the module-level ReportName field, so that field is
     ''' neither read nor changed here.
     ''' </summary>
-    Public Sub GetReportDetailsforRevoke(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+    Public Sub GetReportDetailsforRevoke(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
 
         Dim oConnection
         Dim oRecordset
@@ -324,6 +324,9 @@ Partial Module ReportHelpers
                         isallusers = oRecordset("Type").value.tostring
                         UserProfileName = oRecordset("UserProfile").value.tostring
                         ShareProfileName = oRecordset("ShareProfile").value.tostring
+                        IsUser = oRecordset("User").value.tostring
+                        IslocalGroup = oRecordset("LocalGroup").value.tostring
+                        IsGlobalGroup = oRecordset("GlobalGroup").value.tostring
 
                         blnIsAllUsers = IIf(isallusers = "Y", True, False)
                         User = IIf(IsUser = "Y", True, False)

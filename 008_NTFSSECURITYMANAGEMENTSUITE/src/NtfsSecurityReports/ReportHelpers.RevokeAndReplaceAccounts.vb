@@ -304,8 +304,8 @@ Partial Module ReportHelpers
             ByRef UserProfileName As String, ByRef ShareProfileName As String, _
             Optional ByRef Description As String = Nothing, _
             Optional ByRef User As Boolean = True, _
-            Optional ByVal LocalGroup As Boolean = True, _
-            Optional ByVal GlobalGroup As Boolean = True)
+            Optional ByRef LocalGroup As Boolean = True, _
+            Optional ByRef GlobalGroup As Boolean = True)
 
         Dim cnDB As Object = Nothing
         Dim rsDB As Object = Nothing
@@ -342,6 +342,9 @@ Partial Module ReportHelpers
                         strType = rsDB("Type").value.ToString
                         UserProfileName = rsDB("UserProfile").value.ToString
                         ShareProfileName = rsDB("ShareProfile").value.ToString
+                        strUser = rsDB("User").value.ToString
+                        strLocalGroup = rsDB("LocalGroup").value.ToString
+                        strGlobalGroup = rsDB("GlobalGroup").value.ToString
                         ' Only the exact value "Y" in Type counts as all users. "y", "N", empty or
                         ' NULL (which ToString turns into "") all give False.
                         blnIsAllUsers = IIf(strType = "Y", True, False)

@@ -382,7 +382,7 @@ Partial Module ReportHelpers
     ''' This reads the first saved grant search report whose TaskName matches ReportName. The
     ''' ReportName parameter hides the module field of the same name inside this method.
     ''' </summary>
-    Public Sub GetReportDetailsforGrant(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByVal LocalGroup As Boolean = True, Optional ByVal GlobalGroup As Boolean = True)
+    Public Sub GetReportDetailsforGrant(ByVal ReportName As String, ByRef blnIsAllUsers As Boolean, ByRef UserProfileName As String, ByRef ShareProfileName As String, Optional ByRef Description As String = Nothing, Optional ByRef User As Boolean = True, Optional ByRef LocalGroup As Boolean = True, Optional ByRef GlobalGroup As Boolean = True)
 
         Dim objConnection As Object = Nothing
         Dim objRecordset As Object = Nothing
@@ -420,6 +420,9 @@ Partial Module ReportHelpers
                         blnIsAllUserstext = objRecordset("Type").value.ToString
                         UserProfileName = objRecordset("UserProfile").value.ToString
                         ShareProfileName = objRecordset("ShareProfile").value.ToString
+                        UserTypetext = objRecordset("User").value.ToString
+                        LocalGrouptext = objRecordset("LocalGroup").value.ToString
+                        GlobalGrouptext = objRecordset("GlobalGroup").value.ToString
 
                         ' The value is True only for an exact, case-sensitive "Y". A null Type
                         ' converts to an empty string and gives False.
