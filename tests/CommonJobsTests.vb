@@ -672,6 +672,38 @@ Public Class CommonJobsTests
     End Sub
 
     <Fact>
+    Public Sub PermissionReportTask_BackAndNextOnTheLastStepKeepsEachOptionalColumnOnce()
+        ' A built-in permissions task on a share report with the SID column ticked: Next to its last
+        ' step, Back, then Next again.
+        Dim objTask As Object = NewTask("Create", "Share columns")
+        objTask.TaskType = 1
+        objTask.ScheduledReportCategory = 2
+        Dim strFields As String = Nothing
+        RunJob(Sub(frmMain)
+                   Dim frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportWizardForm")), Form)
+                   CObj(frmWizard).gTaskSettings = objTask
+                   frmWizard.ShowDialog()
+               End Sub, "ReportWizardForm",
+               Sub(frmWizard)
+                   Dim cmdNext As Button = Field(frmWizard, "cmdNext")
+                   Dim tvwReports As TreeView = Field(frmWizard, "tvwReports")
+                   tvwReports.SelectedNode = tvwReports.Nodes(0).Nodes("Report222")
+                   CType(Field(frmWizard, "chkIncludeSid"), CheckBox).Checked = True
+                   ' The error kinds, as a saved task's options give them (the last step reads them).
+                   CObj(frmWizard).SelectedErrors = ""
+                   Do While cmdNext.Text <> "&Finish" AndAlso CShort(Field(frmWizard, "NextStepIndex")) < 8
+                       cmdNext.PerformClick()
+                   Loop
+                   CType(Field(frmWizard, "cmdBack"), Button).PerformClick()
+                   cmdNext.PerformClick()
+                   strFields = CObj(frmWizard).CustomFields
+                   frmWizard.Close()
+               End Sub)
+
+        Assert.EndsWith("[Apply To], [SID]", strFields)
+    End Sub
+
+    <Fact>
     Public Sub ScheduledTasks_TheAuditorsListReadsTheTasksPowerExportSaved()
         ' Power Export's Finish registers a new task in the auditor's database (NTFSSAInfo.src).
         Dim frmWizard As Form = CType(Activator.CreateInstance(mShell.GetType("NtfsSecurityReports.ReportWizardForm")), Form)

@@ -389,16 +389,17 @@ Partial Friend Class ReportWizardForm
                     If Me.chkFilterUsers.Checked = False Then Me.FilterConditions = String.Empty
                     ' Optional columns are appended in the order SID, membership columns, Member
                     ' of. Example: "[Name]" with SID and Member of checked becomes "[Name], [SID],
-                    ' [Member of]". An empty CustomFields gives a string starting with ", ".
-                    If Me.chkIncludeSid.Checked Then
+                    ' [Member of]". An empty CustomFields gives a string starting with ", ". A column
+                    ' already in the list (a visit before Back, or a saved task) is not added again.
+                    If Me.chkIncludeSid.Checked And Not CustomFields.Contains("[SID]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[SID]"
                     End If
-                    If Me.chkIncludeMember.Checked Then
+                    If Me.chkIncludeMember.Checked And Not CustomFields.Contains("[Members]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[Members], [Member Type], [Sub-Group Members]"
                     End If
-                    If Me.chkIncludeMembership.Checked Then
+                    If Me.chkIncludeMembership.Checked And Not CustomFields.Contains("[Member of]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[Member of]"
                     End If
@@ -430,15 +431,15 @@ Partial Friend Class ReportWizardForm
                     End If
 
                     If Me.chkFilterUsers.Checked = False Then Me.FilterConditions = String.Empty
-                    If Me.chkIncludeSid.Checked Then
+                    If Me.chkIncludeSid.Checked And Not CustomFields.Contains("[SID]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[SID]"
                     End If
-                    If Me.chkIncludeMember.Checked Then
+                    If Me.chkIncludeMember.Checked And Not CustomFields.Contains("[Members]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[Members], [Member Type], [Sub-Group Members]"
                     End If
-                    If Me.chkIncludeMembership.Checked Then
+                    If Me.chkIncludeMembership.Checked And Not CustomFields.Contains("[Member of]") Then
                         Me.CustomFields = CustomFields & ", "
                         Me.CustomFields = CustomFields & "[Member of]"
                     End If
