@@ -78,8 +78,8 @@ Partial Public Class BuiltinReports
             End If
 
             objDirectorySecuritys = Directory.GetAccessControl(strValidatePath)
-            ' When ExcludeInheritance is set, only explicit rules are read here.
-            ' GetDenyAccessSidDetails always reads inherited rules too.
+            ' When ExcludeInheritance is set, only explicit rules are read here, as in
+            ' GetDenyAccessSidDetails.
             If ExcludeInheritance Then
                 objAuthorizationRuleCollections = objDirectorySecuritys.GetAccessRules(True, False, GetType(SecurityIdentifier))
             Else
@@ -209,7 +209,8 @@ Partial Public Class BuiltinReports
             End If
             ' The value filled here is stored as the last path column of each summary row.
             GetRemainingPath(strValidatePath, strContainerPath)
-            objAuthorizationRuleCollections = objDirectorySecuritys.GetAccessRules(True, True, GetType(SecurityIdentifier))
+            ' Inherited rules are read here only when ExcludeInheritance is off, as in the caller.
+            objAuthorizationRuleCollections = objDirectorySecuritys.GetAccessRules(True, Not ExcludeInheritance, GetType(SecurityIdentifier))
             strShareFolderName = GetShareFolderNameFromUNCPath(strShareUNCPath)
             strShareFolderName = System.IO.Path.GetFileName(strShareFolderName)
             For Each objFileSystemAccessRule In objAuthorizationRuleCollections
