@@ -299,6 +299,7 @@ Partial Public Class BuiltinReports
         Dim actDtlsString As String
         Dim totalentries, i, offset As Integer
         Dim CurrentGroup As String = String.Empty
+        Dim MemberOrder As String
 
         Try
             ' If CancelTextBox holds non-blank text, mblnStopRequested is set and the group is not read or expanded.
@@ -358,9 +359,9 @@ Partial Public Class BuiltinReports
                                     End If
                                     ' A direct member is credited to this group alone, e.g.
                                     ' "Inherited from:Admins", with no space after the colon.
-                                    TraversalOrder = INHERITEDFRO & GroupName
-                                    StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
-                                    StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                                    MemberOrder = INHERITEDFRO & GroupName
+                                    StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", MemberOrder, False)
+                                    StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, MemberOrder)
                                 ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                                     ' Each nested group extends the chain, e.g. "Inherited
                                     ' from:Admins" with member "DOM\Ops" gives "Inherited
@@ -369,21 +370,21 @@ Partial Public Class BuiltinReports
                                     ' caller's string is unchanged.
                                     If (Not String.IsNullOrEmpty(TraversalOrder)) Then
                                         If (Not TraversalOrder.Contains(INHERITEDFRO)) Then
-                                            TraversalOrder = INHERITEDFRO & TraversalOrder & " ->" & DomainandName
+                                            MemberOrder = INHERITEDFRO & TraversalOrder & " ->" & DomainandName
                                         Else
-                                            TraversalOrder = TraversalOrder & " ->" & DomainandName
+                                            MemberOrder = TraversalOrder & " ->" & DomainandName
                                         End If
                                     Else
-                                        TraversalOrder = INHERITEDFRO
-                                        TraversalOrder = TraversalOrder & DomainandName
+                                        MemberOrder = INHERITEDFRO
+                                        MemberOrder = MemberOrder & DomainandName
                                     End If
                                     ' Domain groups are read from a domain controller and local
                                     ' groups from this server; both paths recurse back into member
                                     ' groups.
                                     If IsLocalGroupForMembership(DomainandName) = False Then
-                                        GetMembershipForGroupFromDCForNestedGroups(DomainandName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, strUserSidValue, False)
+                                        GetMembershipForGroupFromDCForNestedGroups(DomainandName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, MemberOrder, TraversalGroups, DomainName, strUserSidValue, False)
                                     Else
-                                        GetLocalCustomGroupMemberhipForNestedGroups(ServerName, DomainandName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, strUserSidValue)
+                                        GetLocalCustomGroupMemberhipForNestedGroups(ServerName, DomainandName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, MemberOrder, TraversalGroups, DomainName, strUserSidValue)
                                     End If
                                 End If
                             Next
@@ -430,26 +431,26 @@ Partial Public Class BuiltinReports
                             End If
                             ' A direct member is credited to this group alone, e.g. "Inherited
                             ' from:Admins".
-                            TraversalOrder = INHERITEDFRO & GroupName
-                            StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", TraversalOrder, False)
+                            MemberOrder = INHERITEDFRO & GroupName
+                            StoreFolderSecurity(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, DomainandName, Permissions, Inherited, ApplyTo, strAccountType, AccessType, "", MemberOrder, False)
 
-                            StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, TraversalOrder)
+                            StoreUserInfo(ServerName, strUserSidValue, DomainandName, strAccountType, MemberOrder)
 
                         ElseIf (tmpbuf.SidUsage = 2) And (tmpbuf.SidUsage <> 5) Then
                             If (Not String.IsNullOrEmpty(TraversalOrder)) Then
                                 If (Not TraversalOrder.Contains(INHERITEDFRO)) Then
-                                    TraversalOrder = INHERITEDFRO & TraversalOrder & " ->" & DomainandName
+                                    MemberOrder = INHERITEDFRO & TraversalOrder & " ->" & DomainandName
                                 Else
-                                    TraversalOrder = TraversalOrder & " ->" & DomainandName
+                                    MemberOrder = TraversalOrder & " ->" & DomainandName
                                 End If
                             Else
-                                TraversalOrder = INHERITEDFRO
-                                TraversalOrder = TraversalOrder & DomainandName
+                                MemberOrder = INHERITEDFRO
+                                MemberOrder = MemberOrder & DomainandName
                             End If
                             If IsLocalGroupForMembership(DomainandName) = False Then
-                                GetMembershipForGroupFromDCForNestedGroups(DomainandName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, strUserSidValue, False)
+                                GetMembershipForGroupFromDCForNestedGroups(DomainandName, ServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, MemberOrder, TraversalGroups, DomainName, strUserSidValue, False)
                             Else
-                                GetLocalCustomGroupMemberhipForNestedGroups(ServerName, DomainandName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversalGroups, DomainName, strUserSidValue)
+                                GetLocalCustomGroupMemberhipForNestedGroups(ServerName, DomainandName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, MemberOrder, TraversalGroups, DomainName, strUserSidValue)
                             End If
                         End If
                     Next

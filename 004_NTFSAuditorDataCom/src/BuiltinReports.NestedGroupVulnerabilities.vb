@@ -508,6 +508,7 @@ Partial Public Class BuiltinReports
         Dim lpBuffer As IntPtr
         Dim ResumeHandle As Integer
         Dim SubGroupOrder As String
+        Dim MemberOrder As String
 
         Try
 
@@ -614,9 +615,9 @@ Partial Public Class BuiltinReports
 
                                     ' For a direct member, the path starts over at the group being
                                     ' walked.
-                                    TraversalOrder = GroupName
+                                    MemberOrder = GroupName
 
-                                    StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
+                                    StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, MemberName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", MemberOrder, False)
 
 
                                 ElseIf (LocalGrpInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (LocalGrpInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
@@ -725,9 +726,9 @@ Partial Public Class BuiltinReports
 
                             End If
 
-                            TraversalOrder = GroupName
+                            MemberOrder = GroupName
 
-                            StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", TraversalOrder, False)
+                            StoreBasicFolderSecurityNestedGroups(mstrPermissionTable, ServerName, ShareName, ShareFolderName, ShareFolderPath, gName, Permissions, Inherited, ApplyTo, ObjectType, AccessType, "", MemberOrder, False)
 
                         ElseIf (lgrInfo2.SidUsage = NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeGroup) And (lgrInfo2.SidUsage <> NTFSSecurityManagementSuiteCommon.mGlob.SID_NAME_USAGE.SidTypeWellKnownGroup) Then
 
