@@ -170,6 +170,22 @@ Public Class AuditorCollectorTests
     End Sub
 
     ''' <summary>
+    ''' The share DAC collector called without its optional include lists: it still reaches the
+    ''' share's own ACL read (refused here, logged by that step) instead of ending on the lists.
+    ''' </summary>
+    <Fact>
+    Public Sub ShareDacCollectorWithoutIncludeListsReadsTheShareAcl()
+        Dim objData As NTFSAuditorManager.DataHandler = Nothing
+        Dim strFolder As String = Nothing
+        Dim objCollector As NTFSAuditorDataCom.BuiltinReports = NewReportCollector(objData, strFolder)
+        objCollector.GetShareDACPermissions({strFolder, Nothing}, {False, Nothing}, {0, Nothing}, "[tblFolders-Users-DACFolderPermissions]", "[tblFolders-User-DACFolderPermissionsSecurity]", False, {"", Nothing})
+
+        Dim strLog As String = File.ReadAllText(objData.GStr_Path & "PelveraNTFSSecurityManagementSuiteErrorLog.Log")
+        Assert.DoesNotContain("GetShareDACPermissions", strLog)
+        Assert.Contains("GetACLofDACFolder", strLog)
+    End Sub
+
+    ''' <summary>
     ''' Specific-users effective permissions (224): its collector sets its tables (its ACL read is
     ''' refused here); a rule handed to the ACE lister's step lands in the 14-column table's own
     ''' columns and the report window's query returns it.

@@ -207,13 +207,14 @@ Partial Public Class BuiltinReports
             MainTable = strtablename1
             DatabaseName = "NTFSSABR.ark"
             ' The loop stops one short of the upper bound, so the final slot is never read. Every
-            ' parallel list must hold at least as many entries as are processed.
+            ' parallel list passed must hold at least as many entries as are processed; an include
+            ' list left out reads as unchecked.
             For lintLoopCounter = 0 To varShareFolderslist.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
-                IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
-                IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))
-                IncludeOnlyon = CBool(varEnumIncludeOnlyonList(lintLoopCounter))
+                IncludeUpto = varEnumIncludeUptoList IsNot Nothing AndAlso CBool(varEnumIncludeUptoList(lintLoopCounter))
+                IncludeAfter = varEnumIncludeAfterList IsNot Nothing AndAlso CBool(varEnumIncludeAfterList(lintLoopCounter))
+                IncludeLeaf = varEnumIncludeLeafList IsNot Nothing AndAlso CBool(varEnumIncludeLeafList(lintLoopCounter))
+                IncludeOnlyon = varEnumIncludeOnlyonList IsNot Nothing AndAlso CBool(varEnumIncludeOnlyonList(lintLoopCounter))
                 Subfolderlevel = varSubFolderlevelList(lintLoopCounter)
                 strServerName = GetServerNameFromUNCPath(varShareFolderslist(lintLoopCounter))
                 ' The comparison is case-sensitive. A change of server drops the cached
@@ -252,13 +253,14 @@ Partial Public Class BuiltinReports
             DatabaseName = "NTFSSABR.ark"
 
             ' The loop stops one short of the upper bound, so the final slot is never read. Every
-            ' parallel list must hold at least as many entries as are processed.
+            ' parallel list passed must hold at least as many entries as are processed; an include
+            ' list left out reads as unchecked.
             For lintLoopCounter = 0 To varShareFoldersList.GetUpperBound(0) - 1
                 If blnCancelLoading = True Then Exit For
-                IncludeUpto = CBool(varEnumIncludeUptoList(lintLoopCounter))
-                IncludeAfter = CBool(varEnumIncludeAfterList(lintLoopCounter))
-                IncludeLeaf = CBool(varEnumIncludeLeafList(lintLoopCounter))
-                IncludeOnlyon = CBool(varEnumIncludeOnlyonList(lintLoopCounter))
+                IncludeUpto = varEnumIncludeUptoList IsNot Nothing AndAlso CBool(varEnumIncludeUptoList(lintLoopCounter))
+                IncludeAfter = varEnumIncludeAfterList IsNot Nothing AndAlso CBool(varEnumIncludeAfterList(lintLoopCounter))
+                IncludeLeaf = varEnumIncludeLeafList IsNot Nothing AndAlso CBool(varEnumIncludeLeafList(lintLoopCounter))
+                IncludeOnlyon = varEnumIncludeOnlyonList IsNot Nothing AndAlso CBool(varEnumIncludeOnlyonList(lintLoopCounter))
                 Subfolderlevel = varSubFolderlevelList(lintLoopCounter)
                 strServerName = GetServerNameFromUNCPath(varShareFoldersList(lintLoopCounter))
                 ' The comparison is case-sensitive. A server change clears the cached controller,
