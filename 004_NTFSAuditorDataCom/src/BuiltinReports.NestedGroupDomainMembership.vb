@@ -148,7 +148,8 @@ Partial Public Class BuiltinReports
                                         ' Separate handler, so a failed primary-group search is
                                         ' logged and the nested-group pass below still runs.
                                         Try
-                                            For Each objMembers As SearchResult In objPSearch.FindAll
+                                            Using colPResults As SearchResultCollection = objPSearch.FindAll
+                                            For Each objMembers As SearchResult In colPResults
                                                 For Each objDD As Object In objMembers.Properties("objectSid")
 
                                                     Dim StrName As String
@@ -187,6 +188,7 @@ Partial Public Class BuiltinReports
                                                 Next
 
                                             Next
+                                            End Using
                                         Catch ex As Exception
                                             ErrDesc = Err.Description
                                             ' The directory's "operations error" text is logged as
@@ -325,7 +327,8 @@ Partial Public Class BuiltinReports
                 ' Tombstone includes deleted objects that match the filter. Any of them that still
                 ' resolves to a User is stored as well.
                 objSearch.Tombstone = True
-                For Each objResult In objSearch.FindAll
+                Using colResults As SearchResultCollection = objSearch.FindAll
+                For Each objResult In colResults
                     For Each objSidValue As Object In objResult.Properties("objectSid")
                         objMemberSid = New SecurityIdentifier(CType(objSidValue, Byte()), 0)
                         TranslateAccountSid(objMemberSid, AssignedDomainController, strEntityName, strAccountType, "")
@@ -354,6 +357,7 @@ Partial Public Class BuiltinReports
                         Exit For
                     End If
                 Next
+                End Using
             End If
         Catch ex As Exception
             WriteToLog(Err.Number, Err.Description, "Built-in Reports", "EnumerateEntireDirectoryForCriticalGroups")
