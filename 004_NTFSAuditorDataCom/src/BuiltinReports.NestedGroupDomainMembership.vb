@@ -29,6 +29,7 @@ Partial Public Class BuiltinReports
         Dim objAccountStatus As AccountObjectStatus = Nothing
         Dim strTempPath As String = String.Empty
         Dim ErrDesc As String = String.Empty
+        Dim SubGroupOrder As String
         Try
             ' Any non-blank text in CancelTextBox sets mblnStopRequested and ends the call. Nothing in this class
             ' clears mblnStopRequested. After it is set, later calls skip all enumeration, and
@@ -226,33 +227,34 @@ Partial Public Class BuiltinReports
                                         ' "Inherited from:Admins ->CN=Sub".
                                         If Not String.IsNullOrEmpty(TraversalOrder) Then
                                             If Not TraversalOrder.Contains(INHERITEDFRO) Then
-                                                TraversalOrder = INHERITEDFRO + TraversalOrder + " ->" + objOwnerEntry.Name
+                                                SubGroupOrder = INHERITEDFRO + TraversalOrder + " ->" + objOwnerEntry.Name
                                             Else
-                                                TraversalOrder = TraversalOrder + " ->" + objOwnerEntry.Name
+                                                SubGroupOrder = TraversalOrder + " ->" + objOwnerEntry.Name
                                             End If
                                         Else
 
-                                            TraversalOrder = INHERITEDFRO
-                                            TraversalOrder += objOwnerEntry.Name
+                                            SubGroupOrder = INHERITEDFRO
+                                            SubGroupOrder += objOwnerEntry.Name
                                         End If
-                                        ' TraversalOrder is passed ByVal, so segments the
+                                        ' Each subgroup's chain is built from this group's own,
+                                        ' without its earlier siblings, and segments the
                                         ' recursive call adds to the chain are not seen here.
-                                        GetMembershipForGroupFromDCForNestedGroups(Convert.ToString(objOwnerEntry.Path), strServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, TraversalOrder, TraversedGroupList, StrDomainName, strUserSidValue, True)
+                                        GetMembershipForGroupFromDCForNestedGroups(Convert.ToString(objOwnerEntry.Path), strServerName, ShareName, ShareFolderName, ShareFolderPath, Permissions, Inherited, ApplyTo, AccessType, SubGroupOrder, TraversedGroupList, StrDomainName, strUserSidValue, True)
                                     Else
                                         If Not String.IsNullOrEmpty(TraversalOrder) Then
                                             If Not TraversalOrder.Contains(INHERITEDFRO) Then
-                                                TraversalOrder = INHERITEDFRO + TraversalOrder + " ->" + objOwnerEntry.Name
+                                                SubGroupOrder = INHERITEDFRO + TraversalOrder + " ->" + objOwnerEntry.Name
                                             Else
-                                                TraversalOrder = TraversalOrder + " ->" + objOwnerEntry.Name
+                                                SubGroupOrder = TraversalOrder + " ->" + objOwnerEntry.Name
                                             End If
                                         Else
 
-                                            TraversalOrder = INHERITEDFRO
-                                            TraversalOrder += objOwnerEntry.Name
+                                            SubGroupOrder = INHERITEDFRO
+                                            SubGroupOrder += objOwnerEntry.Name
                                         End If
                                         ' A nested group already expanded is logged with the chain
                                         ' that reached it and is not expanded again.
-                                        WriteToLog(0, "Looping detected from path:" + TraversalOrder, "Built-in Reports", "GetMembershipForGroupFromDCForNestedGroups")
+                                        WriteToLog(0, "Looping detected from path:" + SubGroupOrder, "Built-in Reports", "GetMembershipForGroupFromDCForNestedGroups")
                                     End If
 
                                 End If
