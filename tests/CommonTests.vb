@@ -122,4 +122,23 @@ Public Class CommonTests
         Assert.Contains("Full Control", File.ReadAllText(strHtml))
     End Sub
 
+    <Fact>
+    Public Sub ListenerStatusIsWrittenAndReadWithoutKeepingTheLocalFileOpen()
+        ' The listener table of the local ChangeAuditor.dat, as the analyser makes it.
+        Dim strDatabase As String = mGlob.CurrentPath("ChangeAuditor.dat", True)
+        Dim objConnection As Object = CreateObject("ADOX.Catalog").Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strDatabase)
+        objConnection.Execute("Create Table [NTFS_Listener_Info] ([Host Name] Text(255), [Domain Name] Text(255), [Status] Text(255), [Log Path Name] Text(20))")
+        objConnection.Close()
+
+        Channel.Operations.ListenerStatusInfo.SetListenerStatusInfo(New List(Of Channel.Operations.ListenerStatusInfo) From {New Channel.Operations.ListenerStatusInfo("FS01", "CORP", "Security", "Running")})
+        Channel.Operations.ListenerStatusInfo.SetListenerStatusInfo(New Channel.Operations.ListenerStatusInfo("FS01", "CORP", "Security", "Stopped"))
+        Assert.Equal("Stopped", Channel.Operations.ListenerStatusInfo.GetListenerStatusInfo()(0).Status)
+
+        ' The process's open files (Linux): none is the database any more.
+        Dim objList As Process = Process.Start(New ProcessStartInfo("ls", "-l /proc/" & Process.GetCurrentProcess().Id & "/fd") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim strOpenFiles As String = objList.StandardOutput.ReadToEnd()
+        objList.WaitForExit()
+        Assert.DoesNotContain("ChangeAuditor.dat", strOpenFiles)
+    End Sub
+
 End Class

@@ -182,7 +182,7 @@ Public Class ListenerStatusInfo
             mGlob.WriteToLog(Err.Number, ex.Message, Module_Name, "GetListenerStatusInfo")
         Finally
             If SqlConnection IsNot Nothing Then SqlConnection.Close()
-            If CNN IsNot Nothing Then CNN = Nothing
+            If CNN IsNot Nothing Then CNN.Dispose()
             If adapter IsNot Nothing Then adapter = Nothing
             If table IsNot Nothing Then table = Nothing
         End Try
@@ -329,7 +329,7 @@ Public Class ListenerStatusInfo
         Finally
             If SqlConnection IsNot Nothing Then mGlob.CloseSQLConnection(SqlConnection, False)
             If Table IsNot Nothing Then Table.Dispose()
-            If CNN IsNot Nothing Then CNN = Nothing
+            If CNN IsNot Nothing Then mGlob.CloseConnection(CNN)
         End Try
 
     End Function
@@ -388,7 +388,7 @@ Public Class ListenerStatusInfo
             mGlob.WriteToLog(Err.Number, ex.Message, Module_Name, "SetListenerStatusInfo-OverLoad")
         Finally
             If SqlConnection IsNot Nothing Then mGlob.CloseSQLConnection(SqlConnection, False)
-            If CNN IsNot Nothing Then CNN = Nothing
+            If CNN IsNot Nothing Then mGlob.CloseConnection(CNN)
         End Try
 
         Return False
