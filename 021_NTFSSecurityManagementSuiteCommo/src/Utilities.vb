@@ -794,6 +794,7 @@ Public Class Utilities
             WriteToLog(Err.Number, Err.Description, MODULE_NAME, "CheckSQLExistence")
             CloseSQLConnection(objcn, False)
         Finally
+            CloseSQLConnection(objcn, False)
             objcn = Nothing
             objCmd = Nothing
         End Try
