@@ -29,6 +29,20 @@ Public Class TaskConfigTests
     End Sub
 
     <Fact>
+    Public Sub SQLServerUserAndPasswordWithASlash_AreWrittenWhole()
+        Dim objSettings As New NTFSSATaskConfig.SQLSettings("/FP tasks.xml /D SQL /SRV 127.0.0.1 /U CORP/sa /P se/cret /SQLAM False")
+        Try
+            Assert.True(objSettings.SetInputsInConfigFile())
+
+            Assert.True(Utilities.IsDataBaseSettingsAvailable())
+            Assert.Equal("CORP/sa", ADConnectionManager.SQLServerUserName)
+            Assert.Equal("se/cret", ADConnectionManager.SQLServerUserPassword)
+        Finally
+            ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SQLServerWithWindowsAuthentication_NeedsNoUserOrPassword()
         Dim objSettings As New NTFSSATaskConfig.SQLSettings("/FP tasks.xml /D SQL /SRV 127.0.0.1 /SQLAM True")
         Try

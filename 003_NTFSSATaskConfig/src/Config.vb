@@ -145,13 +145,13 @@ Public Class SQLSettings
     Public Function GetInputParamtersFromCLI(ByVal InputCommandInput As String) As Boolean
         Dim ReturnValue As Boolean = True
         Dim InputString As String()
-        Dim SplitInputString() As String = {"/"}
+        Dim SplitInputString() As String = {" /"}
 
         Try
             If Not String.IsNullOrEmpty(InputCommandInput) Then
-                ' Splitting on every "/" means a value containing "/" is cut there, and the
-                ' remainder is read as a separate switch or ignored.
-                InputString = InputCommandInput.Split(SplitInputString, StringSplitOptions.RemoveEmptyEntries)
+                ' A switch is a "/" at the start or after a space, so a value such as a password
+                ' may hold a "/" of its own.
+                InputString = (" " & InputCommandInput).Split(SplitInputString, StringSplitOptions.RemoveEmptyEntries)
                 For Each item As String In InputString
                     ' Switch order matters: a value like "/SRVHOST" would also start with "S";
                     ' "SRV" and "SQLAM" are kept distinct only by their full prefixes. "D" and
