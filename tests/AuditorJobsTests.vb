@@ -914,6 +914,29 @@ Public Class AuditorJobsTests
     End Sub
 
     ''' <summary>
+    ''' The DAC wizard's domain step: two servers checked under one domain both go to the report's
+    ''' server list.
+    ''' </summary>
+    <Fact>
+    Public Sub DacWizard_CollectsEveryCheckedServerOfADomain()
+        DataHandler.CheckDb("Reports")
+        ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
+        Dim objInfo As New BuiltinReportSelectionInfo With {.ReportKey = "Report216"}
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = objInfo}
+        Dim nodServers As TreeNode = CType(Field(frmWizard, "tvwDomServers"), TreeView).Nodes.Add("CORP").Nodes.Add("Servers")
+        For Each strServer As String In {"SRV01", "SRV02"}
+            With nodServers.Nodes.Add(strServer)
+                .Tag = "server"
+                .Checked = True
+            End With
+        Next
+
+        CType(Field(frmWizard, "optDomServers1"), RadioButton).Checked = True
+        Call_(frmWizard, "CollectReportData")
+        Assert.Contains("\\SRV02", CType(objInfo.ServerList, Object()))
+    End Sub
+
+    ''' <summary>
     ''' The share picker's domain tree with no node selected (still empty): Space changes nothing
     ''' and raises no error.
     ''' </summary>

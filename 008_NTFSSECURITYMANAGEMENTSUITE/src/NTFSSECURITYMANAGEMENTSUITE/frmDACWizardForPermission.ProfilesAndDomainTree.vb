@@ -342,12 +342,7 @@ Partial Public Class frmDACWizardForPermission
                         ' below a node, because Parent.Parent is read.
                         If tvwRoot.Tag = "server" Then
                             If Not varServer.ContainsKey("\\" & tvwRoot.Text) Then
-                                ' At most one server is kept per grandparent text. If \\A and \\B
-                                ' are both checked under the same domain node, only the first one
-                                ' reached is added.
-                                If Not varServer.ContainsValue(tvwRoot.Parent.Parent.Text) Then
-                                    varServer.Add("\\" & tvwRoot.Text, tvwRoot.Parent.Parent.Text)
-                                End If
+                                varServer.Add("\\" & tvwRoot.Text, tvwRoot.Parent.Parent.Text)
                             End If
                         End If
                     End If
@@ -376,9 +371,7 @@ Partial Public Class frmDACWizardForPermission
             If tvwChildReference.Checked = True And tvwChildReference.ImageKey <> "domainerror" Then
                 If tvwChildReference.Tag = "server" Then
                     If Not varServer.ContainsKey("\\" & tvwChildReference.Text) Then
-                        If Not varServer.ContainsValue(tvwChildReference.Parent.Parent.Text) Then
-                            varServer.Add("\\" & tvwChildReference.Text, tvwChildReference.Parent.Parent.Text)
-                        End If
+                        varServer.Add("\\" & tvwChildReference.Text, tvwChildReference.Parent.Parent.Text)
                     End If
                 End If
             End If
