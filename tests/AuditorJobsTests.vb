@@ -937,6 +937,28 @@ Public Class AuditorJobsTests
     End Sub
 
     ''' <summary>
+    ''' The DAC wizard's domain step: a checked domain that follows a domain with a checked server is
+    ''' collected as a domain too.
+    ''' </summary>
+    <Fact>
+    Public Sub DacWizard_CollectsACheckedDomainAfterADomainWithACheckedServer()
+        DataHandler.CheckDb("Reports")
+        ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION
+        Dim objInfo As New BuiltinReportSelectionInfo With {.ReportKey = "Report216"}
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = objInfo}
+        Dim tvwDomains As TreeView = Field(frmWizard, "tvwDomServers")
+        With tvwDomains.Nodes.Add("CORP").Nodes.Add("Servers").Nodes.Add("SRV01")
+            .Tag = "server"
+            .Checked = True
+        End With
+        tvwDomains.Nodes.Add("WORKGROUP").Checked = True
+
+        CType(Field(frmWizard, "optDomServers1"), RadioButton).Checked = True
+        Call_(frmWizard, "CollectReportData")
+        Assert.Contains("WORKGROUP", CType(objInfo.DomainList, Object()))
+    End Sub
+
+    ''' <summary>
     ''' The share picker's domain tree with no node selected (still empty): Space changes nothing
     ''' and raises no error.
     ''' </summary>

@@ -66,14 +66,15 @@ Partial Public Class frmDACWizardForPermission
                 ' servers selected beneath it are collected.
                 If objTvwDomNode.Checked = True AndAlso Not objTvwDomNode.ImageKey = "domainerror" Then
                     If ADConnectionManager.EnumerationMode = mGlob.ADEnumerationMode.NTFS_DOMAIN_ENUMERATION Then
+                        Dim intServersBefore As Integer = htServer.Count
                         Do While objTvwSubNode IsNot Nothing
                             GetSelectedServersInTreeView(objTvwSubNode, htServer)
                             objTvwSubNode = objTvwSubNode.NextNode()
                         Loop
-                        ' htServer gathers servers across all domain nodes. This test is zero only
-                        ' if no server was selected under this node or any earlier one. In that
-                        ' case the checked domain is added as a whole.
-                        If htServer.Count = 0 Then
+                        ' htServer gathers servers across all domain nodes, so only the servers
+                        ' added under this node count. When none was selected here, the checked
+                        ' domain is added as a whole.
+                        If htServer.Count = intServersBefore Then
 
                             _domainCount = _domainCount + 1
                             ReDim Preserve varDomain(_domainCount)
@@ -105,11 +106,12 @@ Partial Public Class frmDACWizardForPermission
                                 _reportSelection.ReportKey = "Report7"
                                 ) Then
 
+                            Dim intServersBefore As Integer = htServer.Count
                             Do While objTvwSubNode IsNot Nothing
                                 GetSelectedServersInTreeView(objTvwSubNode, htServer)
                                 objTvwSubNode = objTvwSubNode.NextNode()
                             Loop
-                            If htServer.Count = 0 Then
+                            If htServer.Count = intServersBefore Then
 
                                 _domainCount = _domainCount + 1
                                 ReDim Preserve varDomain(_domainCount)
