@@ -959,6 +959,37 @@ Public Class AuditorJobsTests
     End Sub
 
     ''' <summary>
+    ''' The DAC wizard's account step, option three, with the share permission list unselected: the
+    ''' placeholder of its own profile list turns Next off and a profile turns it on.
+    ''' </summary>
+    <Fact>
+    Public Sub DacWizard_ProfileOptionSetsNextFromItsOwnList()
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = New BuiltinReportSelectionInfo With {.ReportKey = "Report216"}}
+        CType(Field(frmWizard, "RadioOptionThree"), RadioButton).Checked = True
+        Dim cmbProfiles As ComboBox = Field(frmWizard, "CmbAccountType")
+        cmbProfiles.Items.AddRange({"--Select a Profile--", "Admins"})
+        Dim lstNext As New List(Of Boolean)
+        For intIndex As Integer = 0 To 1
+            cmbProfiles.SelectedIndex = intIndex
+            lstNext.Add(CType(Field(frmWizard, "cmdCancel"), Button).Enabled)
+        Next
+        Assert.Equal({False, True}, lstNext.ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The DAC wizard's account step, option one, with no scan profile selected: showing the
+    ''' accounts lists those of no profile and raises no error.
+    ''' </summary>
+    <Fact>
+    Public Sub DacWizard_ShowAccountsWithNoScanProfileSelectedListsNone()
+        Dim frmWizard As New frmDACWizardForPermission With {.BRSelectionInfoObject = New BuiltinReportSelectionInfo With {.ReportKey = "Report216"}}
+        CType(Field(frmWizard, "RadioOptionOne"), RadioButton).Checked = True
+        CType(Field(frmWizard, "chkUser"), CheckBox).Checked = True
+        Call_(frmWizard, "OnNextClicked", Nothing, EventArgs.Empty)
+        Assert.Empty(CType(Field(frmWizard, "lvwAccountsList"), ListView).Items)
+    End Sub
+
+    ''' <summary>
     ''' The share picker's domain tree with no node selected (still empty): Space changes nothing
     ''' and raises no error.
     ''' </summary>

@@ -202,8 +202,8 @@ Partial Public Class frmDACWizardForPermission
         If RadioOptionThree.Checked = True Then
             If CmbAccountType.Items.Count > 0 Then
                 ' Only applies in option three. Cancel is disabled while the placeholder profile
-                ' is selected or no share permission text is chosen.
-                If CmbAccountType.SelectedItem.ToString = "--Select a Profile--" Or CmbSharePermission.SelectedItem.ToString = "" Then
+                ' or an empty entry is selected.
+                If CmbAccountType.SelectedItem.ToString = "--Select a Profile--" Or CmbAccountType.SelectedItem.ToString = "" Then
                     cmdCancel.Enabled = False
                 Else
                     cmdCancel.Enabled = True

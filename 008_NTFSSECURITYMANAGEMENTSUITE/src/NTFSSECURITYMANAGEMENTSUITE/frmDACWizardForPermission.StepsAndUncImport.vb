@@ -44,9 +44,8 @@ Partial Public Class frmDACWizardForPermission
                 BuildAccountTypeFilter(lvwAccountsList, strDomainName, CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))))
             End If
         ElseIf RadioOptionOne.Checked = True Then
-            ' The placeholder entry means no profile was chosen. SelectedItem must not be Nothing
-            ' here.
-            If Me.CmbSharePermission.SelectedItem.ToString() <> "--Select a Profile--" Then
+            ' No selection or the placeholder entry means no profile was chosen.
+            If Me.CmbSharePermission.SelectedItem IsNot Nothing AndAlso Me.CmbSharePermission.SelectedItem.ToString() <> "--Select a Profile--" Then
                 ReportHelpers.GetComputerListView(Me.CmbSharePermission.SelectedItem.ToString, ListComputers)
                 Dim HostsColl As New List(Of String)
                 FindMissingStatusHosts(ListComputers, "Reports-Enumeration-UserGroups", CStr(IIf(ADConnectionManager.BackEndDatabase = mGlob.backendDatabase.MSAccess, GObj_DataHandler.DbName("Enumerator"), GObj_DataHandler.SingleSQLDbName("Enumerator"))), HostsColl)
