@@ -9,9 +9,9 @@ Partial Module ReportHelpers
     ''' every row of the read table, stamped with TaskName.
     ''' </summary>
     Private Sub SaveTaskRecords(ByRef TaskType As String, ByRef destDB As String, ByRef sourceDB As String, ByRef IsBackup As Boolean, ByVal Permission As String, ByVal SourceTab As String, Optional ByRef TaskName As String = "", Optional ByRef IsPermList As Boolean = False, Optional ByRef IsSecurityReportHostList As Boolean = False, Optional ByRef IsInputHostList As Boolean = False)
-        ' A failing statement is skipped and the next one runs, so a failed delete or open does
-        ' not stop the inserts that follow, and the caller sees no error.
-        On Error Resume Next
+        ' Any failing delete, insert or field read stops the copy; the error is logged and the
+        ' connections are closed.
+        On Error GoTo SaveTaskRecordsErr
         Dim Dest_Conn As Object = Nothing, Dest_RS As Object, Src_Conn As Object
         Src_Conn = Nothing : Dest_RS = Nothing
         If OpenDBConnectionEx(Dest_Conn, destDB) Then
@@ -136,6 +136,16 @@ Partial Module ReportHelpers
             CloseDBConnectionEx(Dest_Conn)
         End If
         ' Drops the references so the connection and recordset objects can be released.
+        Dest_RS = Nothing : Dest_Conn = Nothing : Src_Conn = Nothing
+        Exit Sub
+
+SaveTaskRecordsErr:
+        WriteToLog(Err.Number, Err.Description, "mGlob", "SaveTaskRecords")
+        On Error GoTo -1
+        On Error Resume Next
+        Dest_RS.Close()
+        CloseDBConnectionEx(Src_Conn)
+        CloseDBConnectionEx(Dest_Conn)
         Dest_RS = Nothing : Dest_Conn = Nothing : Src_Conn = Nothing
     End Sub
 End Module
