@@ -297,6 +297,9 @@ Partial Public Class frmBRWizardForPermission
                         rstSharedFolder("DomainName") = strDomainName
                         rstSharedFolder("IsEnumerateShare") = blnEnumerateShare
                         rstSharedFolder.Update()
+                        ' The flag is declared outside the loop, so it is reset after each row
+                        ' to keep a local server's mark from carrying over to the next folder.
+                        blnEnumerateShare = False
                     End If
                 Next
                 NtfsSecurityReports.ReportHelpers.CloseRecordsetEx(rstSharedFolder)
