@@ -465,7 +465,11 @@ L1:      'If error occurs in this function
         If _reportSelection.ReportKey = "Report211" Or _reportSelection.ReportKey = "Report212" Or _reportSelection.ReportKey = "Report213" Or _reportSelection.ReportKey = "Report214" Or _reportSelection.ReportKey = "Report215" Then
             cbIncludeOwner.Visible = True
             cbResolveAccNam.Visible = True
+            cbIncludeOwner.Enabled = True
+            cbResolveAccNam.Enabled = True
         ElseIf _reportSelection.ReportKey = "Report222" Or _reportSelection.ReportKey = "Report223" Then
+            cbIncludeOwner.Visible = True
+            cbResolveAccNam.Visible = True
             cbIncludeOwner.Enabled = False
             cbIncludeOwner.Checked = False
             cbResolveAccNam.Enabled = False
